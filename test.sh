@@ -1,0 +1,22 @@
+#!/usr/bin/env bash
+# Builds the program, its stubs and its tests, then runs the tests under Mono (Xvfb for the forms).
+# The last line says "N passed, N failed"; the exit code is non-zero when the build or a test fails.
+set -eo pipefail
+cd "$(dirname "$0")"
+export MONO_IOMAP=all
+dotnet build JallavikMacchine.slnx -nologo -v q -clp:ErrorsOnly
+pkgs=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')
+runner="$pkgs/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
+out=$(mktemp)
+set +e
+(cd tests/bin/Debug/net48 && xvfb-run -a mono "$runner" Tests.dll -noshadow -noappdomain) 2>&1 | tee "$out"
+set -e
+total=$(grep -oP 'Total: \K[0-9]+' "$out" | tail -1)
+failed=$(grep -oP 'Failed: \K[0-9]+' "$out" | tail -1)
+errors=$(grep -oP 'Errors: \K[0-9]+' "$out" | tail -1)
+skipped=$(grep -oP 'Skipped: \K[0-9]+' "$out" | tail -1)
+rm -f "$out"
+if [ -z "$total" ]; then echo "0 passed, 1 failed"; exit 1; fi
+failed=$((failed + errors))
+echo "$((total - failed - skipped)) passed, $failed failed"
+[ "$failed" -eq 0 ]
