@@ -90,17 +90,17 @@ Partial Public Class mdiMain
 		If panCheckList IsNot Nothing AndAlso Not panCheckList.Visible Then panCheckList.Activate()
 	End Sub
 
-	Private Sub mnuToolManPericoli_Click(ByVal sender As Object, ByVal e As EventArgs)
+	Private Sub mnuToolManPericoli_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuToolManPericoli.Click
 		Dim aDOCArgs As New OpenDocFormEventArgs("norPericolo")
 		WinMan.Current.OpenDOC(aDOCArgs)
 	End Sub
 
-	Private Sub mnuToolManCartelli_Click(ByVal sender As Object, ByVal e As EventArgs)
+	Private Sub mnuToolManCartelli_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuToolManCartelli.Click
 		Dim aDOCArgs As New OpenDocFormEventArgs("norCartello")
 		WinMan.Current.OpenDOC(aDOCArgs)
 	End Sub
 
-	Private Sub mnuToolManUtenti_Click(ByVal sender As Object, ByVal e As EventArgs)
+	Private Sub mnuToolManUtenti_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuToolManUtenti.Click
         Dim aMANArgs As New OpenManFormEventArgs("Utente")
         With aMANArgs.Parameters
             .Add("TitleWin", BaseApp.GetString("Gestione utenti"))
@@ -112,7 +112,7 @@ Partial Public Class mdiMain
         WinMan.Current.OpenMAN(aMANArgs)
     End Sub
 
-	Private Sub mnuToolManSezioni_Click(ByVal sender As Object, ByVal e As EventArgs)
+	Private Sub mnuToolManSezioni_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuToolManSezioni.Click
 		Dim aDOCArgs As New OpenDocFormEventArgs("FascicoloTecnico")
 		WinMan.Current.OpenDOC(aDOCArgs)
 	End Sub
@@ -131,7 +131,7 @@ Partial Public Class mdiMain
 		End If
 	End Sub
 
-	Private Sub mnuToolCnnOption_Click(ByVal sender As Object, ByVal e As EventArgs)
+	Private Sub mnuToolCnnOption_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuToolCnnOption.Click
 		With BaseApp.Current.ConnectionMan
 			' Settings are written to the registry only when the dialog is confirmed.
 			If .LoadFromWindow = DialogResult.OK Then
@@ -160,10 +160,10 @@ Partial Public Class mdiMain
         rptManager.ChooseReport(Me)
     End Sub
 
-    Private Sub mnuToolDebug_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuToolDebug_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuToolDebug.Click
     End Sub
 
-    Private Sub mnuToolEvents_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuToolEvents_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuToolEvents.Click
         ' With no localisation set, the event log reports fall back to Italian.
         rptManager = New clReportMan("EventLog", If(BaseApp.Localisation = String.Empty, "it", BaseApp.Localisation))
         Dim sClass As String = rptManager.ChooseReport(Me)
@@ -188,7 +188,7 @@ Partial Public Class mdiMain
 
 #Region " Menu Finestra "
 
-    Private Sub mnuWindowLastSession_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuWindowLastSession_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuWindowLastSession.Click
         Try
             Dim sFile As String = Path.Combine(Application.StartupPath, "DockPanel.config")
             If File.Exists(sFile) Then
@@ -210,14 +210,14 @@ Partial Public Class mdiMain
         End Try
     End Sub
 
-    Private Sub mnuWindowCloseAll_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuWindowCloseAll_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuWindowCloseAll.Click
         ' MdiChildren returns an array, so closing children does not disturb the loop.
         For Each f As Form In Me.MdiChildren
             f.Close()
         Next
     End Sub
 
-    Private Sub mnuHelpAbout_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuHelpAbout_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuHelpAbout.Click
         Dim frm As New frmAbout
         frm.SetImages(My.Resources.CEM4v4s32, My.Resources.CEM4v4s256)
 
@@ -225,15 +225,15 @@ Partial Public Class mdiMain
         frm.ShowDialog(Me)
     End Sub
 
-    Private Sub mnuHelpContents_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuHelpContents_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuHelpContents.Click
         Help.ShowHelp(Me, BaseApp.HelpFile, HelpNavigator.TableOfContents)
     End Sub
 
-    Private Sub mnuHelpIndex_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuHelpIndex_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuHelpIndex.Click
         Help.ShowHelp(Me, BaseApp.HelpFile, HelpNavigator.Index)
     End Sub
 
-    Private Sub mnuHelpSearch_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuHelpSearch_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuHelpSearch.Click
         Help.ShowHelp(Me, BaseApp.HelpFile, HelpNavigator.Find)
     End Sub
 
@@ -356,24 +356,24 @@ Partial Public Class mdiMain
 
 #Region " Apertura forms PRO da toolbar e menu "
 
-	Private Sub mnuNewMacchina_Click(ByVal sender As Object, ByVal e As EventArgs)
+	Private Sub mnuNewMacchina_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuNewMacchina.Click
 		Dim aProArgs As New OpenProFormEventArgs("Macchina")
 		' The tree is reloaded only when the form opened and was closed with OK; a cancelled edit
 		' leaves it as it is.
 		If WinMan.Current.OpenPRO(aProArgs) AndAlso aProArgs.FormResult = DialogResult.OK Then WinMan.Current.ReloadTree()
 	End Sub
 
-	Private Sub mnuNewProgetto_Click(ByVal sender As Object, ByVal e As EventArgs)
+	Private Sub mnuNewProgetto_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuNewProgetto.Click
 		Dim aProArgs As New OpenProFormEventArgs("Progetto")
 		If WinMan.Current.OpenPRO(aProArgs) AndAlso aProArgs.FormResult = DialogResult.OK Then WinMan.Current.ReloadTree()
 	End Sub
 
-	Private Sub mnuNewAzienda_Click(ByVal sender As Object, ByVal e As EventArgs)
+	Private Sub mnuNewAzienda_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuNewAzienda.Click
 		Dim aProArgs As New OpenProFormEventArgs("Azienda")
 		If WinMan.Current.OpenPRO(aProArgs) AndAlso aProArgs.FormResult = DialogResult.OK Then WinMan.Current.ReloadTree()
 	End Sub
 
-	Private Sub mnuNewNorma_Click(ByVal sender As Object, ByVal e As EventArgs)
+	Private Sub mnuNewNorma_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuNewNorma.Click
 		Dim aProArgs As New OpenProFormEventArgs("Norma")
 		' Standards have their own panel, so only that tree is reloaded.
 		If WinMan.Current.OpenPRO(aProArgs) AndAlso aProArgs.FormResult = DialogResult.OK Then panNormativa.ReloadTree()
@@ -387,7 +387,7 @@ Partial Public Class mdiMain
 		If WinMan.Current.OpenPRO(aProArgs) AndAlso aProArgs.FormResult = DialogResult.OK Then panCheckList.ReloadTree()
 	End Sub
 
-	Private Sub buManage_Click(ByVal sender As Object, ByVal e As EventArgs)
+	Private Sub buManage_Click(ByVal sender As Object, ByVal e As EventArgs) Handles buManage.Click, mnuFileManage.Click
 		Dim aManArgs As New OpenManFormEventArgs("Azienda", String.Empty)
 
         With aManArgs.Parameters

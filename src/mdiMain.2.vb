@@ -71,14 +71,14 @@ Partial Public Class mdiMain
 
 #Region " Menu File "
 
-    Private Sub mnuFileExit_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub mnuFileExit_Click(sender As System.Object, e As System.EventArgs) Handles mnuFileExit.Click
 
         ' Exits through the application object rather than by closing this form.
         App.BaseApp.Current.Exit()
 
     End Sub
 
-    Private Sub mnuFileSaveAll_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub mnuFileSaveAll_Click(sender As System.Object, e As System.EventArgs) Handles mnuFileSaveAll.Click, buSaveAll.Click
 
         ' Only frmDoc children marked as modified are saved. A failed UpdateItem shows the pending
         ' event. An exception is caught per form, so the remaining forms are still saved.
@@ -99,7 +99,7 @@ Partial Public Class mdiMain
 
     End Sub
 
-    Private Sub mnuFileBackupDB_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub mnuFileBackupDB_Click(sender As System.Object, e As System.EventArgs) Handles mnuFileBackupDB.Click
 
         Dim bll As Boolean
         Dim isBLL As Boolean
@@ -543,7 +543,7 @@ Partial Public Class mdiMain
 
     End Sub
 
-    Private Sub mnuFilePrintSetup_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub mnuFilePrintSetup_Click(sender As System.Object, e As System.EventArgs) Handles mnuFilePrintSetup.Click
         Try
             ' A new PrinterSettings starts from the system default printer every time, and the
             ' page settings are built from it.
@@ -563,7 +563,7 @@ Partial Public Class mdiMain
 
 #Region " Events "
 
-    Private Sub mnuView_DropDownOpening(sender As Object, e As System.EventArgs)
+    Private Sub mnuView_DropDownOpening(sender As Object, e As System.EventArgs) Handles mnuView.DropDownOpening
 
         ' Each check mark follows the panel's actual visibility. AndAlso keeps a panel that was
         ' never created from being read.
@@ -573,14 +573,14 @@ Partial Public Class mdiMain
         Me.mnuViewFileSharing.Checked = Not (Me.panFileSharing Is Nothing) AndAlso Me.panFileSharing.Visible
 
     End Sub
-    Private Sub mnuViewToolBar_Click(sender As System.Object, e As EventArgs)
+    Private Sub mnuViewToolBar_Click(sender As System.Object, e As EventArgs) Handles mnuViewToolBar.Click
 
         ' The bar follows the menu item's check state as read after the click.
         Me.barMain.Visible = Me.mnuViewToolBar.Checked
 
     End Sub
 
-    Private Sub mnuViewStatusBar_Click(sender As System.Object, e As EventArgs)
+    Private Sub mnuViewStatusBar_Click(sender As System.Object, e As EventArgs) Handles mnuViewStatusBar.Click
 
         Me.barStatus.Visible = Me.mnuViewStatusBar.Checked
 
@@ -652,7 +652,7 @@ Partial Public Class mdiMain
 
     End Sub
 
-    Private Sub mnuViewHome_Click(sender As System.Object, e As EventArgs)
+    Private Sub mnuViewHome_Click(sender As System.Object, e As EventArgs) Handles mnuViewHome.Click, buHome.Click
 
         Me.GoHome()
 
@@ -800,7 +800,7 @@ Partial Public Class mdiMain
 
 #Region " Menu Locale "
 
-    Private Sub mnuLocaleITA_Click(sender As Object, e As System.EventArgs) Handles mnuLocaleITA.Click
+    Private Sub mnuLocaleITA_Click(sender As Object, e As System.EventArgs) Handles mnuLocaleITA.Click, mnuViewLocaleITA.Click
         ' The language setting is changed first, then event 110 is shown with the language name in
         ' both Italian and English.
         App.BaseApp.Localisation = "it"
@@ -808,7 +808,7 @@ Partial Public Class mdiMain
         App.BaseApp.Current.EventMan.Display()
     End Sub
 
-    Private Sub mnuLocaleENG_Click(sender As Object, e As System.EventArgs) Handles mnuLocaleENG.Click
+    Private Sub mnuLocaleENG_Click(sender As Object, e As System.EventArgs) Handles mnuLocaleENG.Click, mnuViewLocaleENG.Click
         App.BaseApp.Localisation = "en"
         App.BaseApp.Current.EventMan.Generate(110, New String() {"Inglese", "English"})
         App.BaseApp.Current.EventMan.Display()

@@ -62,4 +62,74 @@ Partial Class mdiMain
     Friend WithEvents mnuFileImportCEM As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuFileExportMacchina As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuFileExportNorma As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuFile As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuFileNew As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuFileManage As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuFileSep01 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuFileSaveAll As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuFileSep02 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuFilePrintSetup As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuFileSep03 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuFileBackupDB As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuFileExit As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuEdit As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuUndo As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuRedo As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuEditSep01 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuCut As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuCopy As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuPaste As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuEditSep02 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuDel As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuSelectAll As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuEditSep03 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuProperties As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuView As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuViewHome As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuLocale As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuViewLocaleITA As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuViewLocaleENG As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuStrumenti As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuToolManPericoli As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuToolManCartelli As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuToolManSezioni As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuToolManUtenti As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuToolCnnOption As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuToolDebug As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuToolSep01 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuToolEvents As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuWindow As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuWindowDefaultLayout As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuWindowLastSession As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuWindowCloseAll As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuHelp As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuHelpContents As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuHelpIndex As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuHelpSearch As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuHelpSep01 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuHelpAbout As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents buNew As System.Windows.Forms.ToolStripSplitButton
+    Friend WithEvents mnuNewMacchina As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuNewProgetto As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuNewAzienda As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuNewSep01 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuNewNorma As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents buManage As System.Windows.Forms.ToolStripButton
+    Friend WithEvents buHome As System.Windows.Forms.ToolStripButton
+    Friend WithEvents barMainSep00 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents buSaveAll As System.Windows.Forms.ToolStripButton
+    Friend WithEvents barMainSep01 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents buUndo As System.Windows.Forms.ToolStripButton
+    Friend WithEvents buRedo As System.Windows.Forms.ToolStripButton
+    Friend WithEvents barMainSep02 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents buCut As System.Windows.Forms.ToolStripButton
+    Friend WithEvents buCopy As System.Windows.Forms.ToolStripButton
+    Friend WithEvents buPaste As System.Windows.Forms.ToolStripButton
+    Friend WithEvents barMainSep03 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents buDelete As System.Windows.Forms.ToolStripButton
+    Friend WithEvents buProperties As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripStatusLabel As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents ToolTip As System.Windows.Forms.ToolTip
+    Private components As System.ComponentModel.IContainer
+    Private manEditMenu As Jallavik.Framework.UI.clEditMenuManager
 End Class

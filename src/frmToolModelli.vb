@@ -1,0 +1,48 @@
+Imports System.Data.SqlClient
+Imports Jallavik.Framework.App
+
+''' <summary>
+''' Modelli di testo: nome e testo, tenuti nella tabella Modelli del database.
+''' </summary>
+Public Class frmToolModelli
+
+    Private WithEvents tabModelli As New DataTable("Modelli")
+    Private adpModelli As SqlDataAdapter
+
+    Private Sub frmToolModelli_Load(sender As Object, e As EventArgs) Handles Me.Load
+        Dim cnn As SqlConnection = BaseApp.Current.ConnectionMan.MyConnection("Modelli")
+        adpModelli = New SqlDataAdapter("SELECT GUID, Nome, Testo FROM Modelli ORDER BY Nome", cnn)
+
+        adpModelli.InsertCommand = New SqlCommand("INSERT INTO Modelli (GUID, Nome, Testo) VALUES (@GUID, @Nome, @Testo)", cnn)
+        adpModelli.UpdateCommand = New SqlCommand("UPDATE Modelli SET Nome = @Nome, Testo = @Testo WHERE GUID = @GUID", cnn)
+        For Each cmd As SqlCommand In New SqlCommand() {adpModelli.InsertCommand, adpModelli.UpdateCommand}
+            cmd.Parameters.Add("@GUID", SqlDbType.UniqueIdentifier, 0, "GUID")
+            cmd.Parameters.Add("@Nome", SqlDbType.NVarChar, 100, "Nome")
+            cmd.Parameters.Add("@Testo", SqlDbType.NText, 0, "Testo")
+        Next
+        adpModelli.DeleteCommand = New SqlCommand("DELETE FROM Modelli WHERE GUID = @GUID", cnn)
+        adpModelli.DeleteCommand.Parameters.Add("@GUID", SqlDbType.UniqueIdentifier, 0, "GUID").SourceVersion = DataRowVersion.Original
+
+        adpModelli.Fill(tabModelli)
+        grdModelli.DataSource = tabModelli
+        grdModelli.Columns("GUID").Visible = False
+        grdModelli.Columns("Testo").AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
+    End Sub
+
+    Private Sub tabModelli_TableNewRow(sender As Object, e As DataTableNewRowEventArgs) Handles tabModelli.TableNewRow
+        e.Row("GUID") = Guid.NewGuid()
+    End Sub
+
+    Private Sub buOk_Click(sender As Object, e As EventArgs) Handles buOk.Click
+        grdModelli.EndEdit()
+        Me.BindingContext(tabModelli).EndCurrentEdit()
+        Try
+            adpModelli.Update(tabModelli)
+            Me.DialogResult = DialogResult.OK
+        Catch ex As Exception
+            BaseApp.Current.EventMan.Generate(ex)
+            BaseApp.Current.EventMan.Display()
+        End Try
+    End Sub
+
+End Class
