@@ -57,6 +57,7 @@ Public MustInherit Class absHomeGenerator
         MacchineDaTerminare
         Normativa
         Amministrazione
+        Store
         News
         LinkEsterni
     End Enum

@@ -1085,7 +1085,7 @@ Public Class clHomeGenerator
 
     Protected Property ResultsInPage() As Integer
         Get
-            If iResultsInPage > RESULTS_PER_PAGE Then
+            If iResultsInPage >= RESULTS_PER_PAGE Then
                 iResultsInPage = 0
             End If
 
