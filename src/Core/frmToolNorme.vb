@@ -44,7 +44,7 @@ Namespace Core
 
         ' le righe di relMacchinaNorma della macchina
         Private Function priRelazioni() As DataRow()
-            Return dsCEM.relMacchinaNorma.Select(String.Format("GUIDP_Macchina = '{0}'", MacchinaGUID))
+            Return dsCEM.relMacchinaNorma.Rows.Cast(Of DataRow).Where(Function(r) r.RowState <> DataRowState.Deleted AndAlso Not r.IsNull("GUIDP_Macchina") AndAlso CType(r("GUIDP_Macchina"), Guid) = MacchinaGUID).ToArray
         End Function
 
         Private Sub frmToolNorme_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
