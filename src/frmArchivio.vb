@@ -321,7 +321,7 @@ Public Class frmArchivio
     ''' <summary>
     ''' Accepts only nodes of this tree; anything else returns False.
     ''' </summary>
-    Public Function EnsureVisibleInTree(ByVal nObject As Object) As Boolean
+    Public Function EnsureVisibleInTree(ByVal nObject As Object) As Boolean Implements IWinManagerHelper.EnsureVisibleInTree
         'Cerca un oggetto dato nella struttura, seleziona e porta in view
         Dim boFound As Boolean = False
         If Not nObject Is Nothing AndAlso TypeOf nObject Is Aga.Controls.Tree.TreeNodeAdv Then
@@ -381,6 +381,7 @@ Public Class frmArchivio
                     Select Case sOggetto
                         Case "Azienda"
                             gAzienda = gGUID
+                            ds.FTRelazioniView.Clear()
                         Case "Progetto"
                             ad.FillByProgettoGUID(ds.FTRelazioniView, gGUID)
                         Case "Macchina"
@@ -392,10 +393,10 @@ Public Class frmArchivio
                 End Using
 
                 drPari = Nothing
-                ' With exactly one relation row that has a machine, the FT ancestors inside that
-                ' machine are pushed too. With several rows, only the first row's company, project
-                ' and machine are used.
-                If ds.FTRelazioniView.Rows.Count = 1 Then
+                ' With exactly one relation row of an FT target that has a machine, the FT ancestors
+                ' inside that machine are pushed too. Otherwise only the first row's company,
+                ' project and machine are used.
+                If ds.FTRelazioniView.Rows.Count = 1 AndAlso sOggetto <> "Progetto" AndAlso sOggetto <> "Macchina" Then
                     If Not ds.FTRelazioniView.Item(0).IsGUIDMacchinaNull Then
                         Dim gPari As Guid = ds.FTRelazioniView.Item(0).GUIDMacchina
                         Dim iNodoSX As Integer
@@ -427,12 +428,12 @@ Public Class frmArchivio
                         ' supply the company, project and machine pushed below.
                         If drTutti.Length > 0 Then drPari = drTutti(0)
                     End If
-                ElseIf ds.FTRelazioniView.Rows.Count > 1 Then
+                ElseIf ds.FTRelazioniView.Rows.Count > 0 Then
                     drPari = CType(ds.FTRelazioniView.Rows(0), Jallavik.Macchine.Datasets.cemfuDataSet.FTRelazioniViewRow)
                 End If
 
-                ' When drPari stays Nothing the stack stays empty, so nothing is expanded and no
-                ' node is selected.
+                ' When drPari stays Nothing only a company target is pushed; otherwise nothing is
+                ' expanded and no node is selected.
                 If Not drPari Is Nothing Then
                     gAzienda = drPari.GUIDAzienda
                     '2) inserisce nello stack i GUID della gerarchia, dal progetto alla FT:
@@ -448,6 +449,8 @@ Public Class frmArchivio
                     End If
                     If Not drPari.IsGUIDProgettoNull Then stkPari.Push(drPari.GUIDProgetto)
                     stkPari.Push(drPari.GUIDAzienda)
+                ElseIf gAzienda <> Guid.Empty Then
+                    stkPari.Push(gAzienda)
                 End If
 
                 '3) spinge l'azienda in cima allo stack

@@ -75,7 +75,7 @@ Public Class frmCheckList
         OnOpenMAN(sObject, String.Empty, String.Empty, dicPara)
     End Sub
 
-    Public Custom Event eOpenForm As OpenFormEventHandler(Of OpenFormEventArgs)
+    Public Custom Event eOpenForm As OpenFormEventHandler(Of OpenFormEventArgs) Implements IWinManagerHelper.eOpenForm
         AddHandler(ByVal value As OpenFormEventHandler(Of OpenFormEventArgs))
             ' Handlers are kept in the component's Events list under the key "eOpenForm", combined
             ' into one delegate.
