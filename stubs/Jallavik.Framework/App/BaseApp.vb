@@ -25,7 +25,7 @@ Namespace Jallavik.Framework.App
         Private mConnectionMan As ConnectionMan
         Private mEventMan As clEvent
         Private mThreadSafeCalls As clThreadSafeCalls
-        Private mTasteSpicy As clWasabiGUI
+        Private mTasteSpicy As absTasteSpicy
         Private mGlobalGUID As New Dictionary(Of String, Guid)(StringComparer.OrdinalIgnoreCase)
 
         Public Event MustCloseCall(ByVal sender As Object, ByVal e As CancelEventArgs)
@@ -65,7 +65,7 @@ Namespace Jallavik.Framework.App
         ''' <summary>
         ''' La licenza del prodotto (sostituto del server delle licenze: sempre dimostrativa).
         ''' </summary>
-        Public ReadOnly Property TasteSpicy() As clWasabiGUI
+        Public ReadOnly Property TasteSpicy() As absTasteSpicy
             Get
                 Return mTasteSpicy
             End Get
@@ -199,15 +199,15 @@ Namespace Jallavik.Framework.App
         End Property
 
         ''' <summary>
-        ''' I GUID noti del database (tabella fraGlobalGUID: Chiave, GUID).
+        ''' I GUID noti del database (tabella fraGlobalGUID: CI, GUID).
         ''' </summary>
         Public Function GlobalGUID(ByVal sKey As String) As Guid
             SyncLock mGlobalGUID
                 Dim g As Guid
                 If mGlobalGUID.TryGetValue(sKey, g) Then Return g
                 Using cn As SqlConnection = ConnectionMan.MyConnection("GlobalGUID")
-                    Using cmd As New SqlCommand("SELECT GUID FROM fraGlobalGUID WHERE Chiave = @Chiave", cn)
-                        cmd.Parameters.AddWithValue("@Chiave", sKey)
+                    Using cmd As New SqlCommand("SELECT GUID FROM fraGlobalGUID WHERE CI = @CI", cn)
+                        cmd.Parameters.AddWithValue("@CI", sKey)
                         cn.Open()
                         Dim o As Object = cmd.ExecuteScalar()
                         If o IsNot Nothing AndAlso Not IsDBNull(o) Then g = If(TypeOf o Is Guid, DirectCast(o, Guid), New Guid(o.ToString()))

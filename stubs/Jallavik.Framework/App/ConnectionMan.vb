@@ -1,10 +1,12 @@
 ' Stand-in for the maker's framework (Jallavik.Framework.App.ConnectionMan): the database connection
-' settings (server, port, database), kept in the program's settings.
+' settings (server, port, database): defaults in the program's settings, saved in the registry.
 Imports System.Data.SqlClient
 
 Namespace Jallavik.Framework.App
 
     Public Class ConnectionMan
+
+        Private Const REG_KEY As String = "Software\Jallavik\Connection"
 
         Public Property Server() As String
         Public Property Port() As Integer
@@ -16,6 +18,13 @@ Namespace Jallavik.Framework.App
                 Port = .Port
                 Database = .Database
             End With
+            Using k As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(REG_KEY)
+                If k IsNot Nothing Then
+                    Server = CStr(k.GetValue("Server", Server))
+                    Port = CInt(k.GetValue("Port", Port))
+                    Database = CStr(k.GetValue("Database", Database))
+                End If
+            End Using
             ' the start script and the tests name the port on which they started the database server
             Dim sPort As String = Environment.GetEnvironmentVariable("JALLAVIK_SQL_PORT")
             If Not String.IsNullOrEmpty(sPort) Then Port = CInt(sPort)
@@ -35,6 +44,60 @@ Namespace Jallavik.Framework.App
             csb.ApplicationName = ("Jallavik " & sName).Trim()
             Return New SqlConnection(csb.ConnectionString)
         End Function
+
+        ''' <summary>
+        ''' True se il database è un file locale: i collegamenti di ConnectionMan vanno sempre a un server.
+        ''' </summary>
+        Public ReadOnly Property CheckDatabaseFile() As Boolean
+            Get
+                Return False
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Mostra la finestra delle impostazioni di collegamento (server, porta, database).
+        ''' </summary>
+        Public Function LoadFromWindow() As DialogResult
+            Using frm As New Form With {.Text = BaseApp.GetString("Impostazioni di collegamento"), .FormBorderStyle = FormBorderStyle.FixedDialog,
+                                        .MaximizeBox = False, .MinimizeBox = False, .StartPosition = FormStartPosition.CenterParent,
+                                        .AutoSize = True, .AutoSizeMode = AutoSizeMode.GrowAndShrink}
+                Dim txtServer As New TextBox With {.Width = 220, .Text = Server}
+                Dim numPort As New NumericUpDown With {.Minimum = 1, .Maximum = 65535, .Width = 80, .Value = Math.Max(1, Port)}
+                Dim txtDatabase As New TextBox With {.Width = 220, .Text = Database}
+                Dim tbl As New TableLayoutPanel With {.AutoSize = True, .ColumnCount = 2, .Padding = New Padding(8)}
+                tbl.Controls.Add(New Label With {.Text = BaseApp.GetString("Server"), .AutoSize = True}, 0, 0)
+                tbl.Controls.Add(txtServer, 1, 0)
+                tbl.Controls.Add(New Label With {.Text = BaseApp.GetString("Porta"), .AutoSize = True}, 0, 1)
+                tbl.Controls.Add(numPort, 1, 1)
+                tbl.Controls.Add(New Label With {.Text = BaseApp.GetString("Database"), .AutoSize = True}, 0, 2)
+                tbl.Controls.Add(txtDatabase, 1, 2)
+                Dim buOk As New Button With {.Text = BaseApp.GetString("OK"), .DialogResult = DialogResult.OK}
+                Dim buCancel As New Button With {.Text = BaseApp.GetString("Annulla"), .DialogResult = DialogResult.Cancel}
+                tbl.Controls.Add(buOk, 0, 3)
+                tbl.Controls.Add(buCancel, 1, 3)
+                frm.Controls.Add(tbl)
+                frm.AcceptButton = buOk
+                frm.CancelButton = buCancel
+                Dim r As DialogResult = frm.ShowDialog()
+                If r = DialogResult.OK Then
+                    Server = txtServer.Text.Trim
+                    Port = CInt(numPort.Value)
+                    Database = txtDatabase.Text.Trim
+                End If
+                Return r
+            End Using
+        End Function
+
+        ''' <summary>
+        ''' Conserva le impostazioni di collegamento nel registro, da cui New le rilegge.
+        ''' </summary>
+        Public Sub SaveToRegistry()
+            Using k As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\" & Application.CompanyName & "\" & Application.ProductName & "\Connection")
+                k.SetValue("Server", Server)
+                k.SetValue("Port", Port)
+                k.SetValue("Database", Database)
+            End Using
+        End Sub
 
     End Class
 

@@ -94,11 +94,14 @@ Namespace Jallavik.Framework.App
             For i As Integer = 0 To args.Length - 1
                 If TypeOf args(i) Is Exception Then args(i) = DirectCast(args(i), Exception).Message
             Next
+            ' un segnaposto senza argomento resta vuoto
+            Dim argsTesto(Math.Max(args.Length, 10) - 1) As Object
+            args.CopyTo(argsTesto, 0)
             If dr Is Nothing Then
                 sTesto = BaseApp.GetString("Evento") & " " & iID & If(args.Length > 0, ": " & String.Join(", ", args), "")
                 mTitolo = BaseApp.Current.PublicName
             Else
-                sTesto = String.Format(dr("Testo").ToString(), args)
+                sTesto = String.Format(dr("Testo").ToString(), argsTesto)
                 mTitolo = If(dr.IsNull("Titolo"), BaseApp.Current.PublicName, dr("Titolo").ToString())
                 If Not dr.IsNull("Pulsanti") Then sPulsanti = dr("Pulsanti").ToString()
                 If Not dr.IsNull("Icona") Then sIcona = dr("Icona").ToString()
@@ -147,12 +150,13 @@ Namespace Jallavik.Framework.App
                 Dim sUtente As String = String.Empty
                 If Users.clUtente.CurrentUser IsNot Nothing AndAlso Users.clUtente.CurrentUser.IsLogged Then sUtente = Users.clUtente.CurrentUser.Campi("CI")
                 Using cn As SqlConnection = BaseApp.Current.ConnectionMan.MyConnection("EventLog")
-                    Using cmd As New SqlCommand("INSERT INTO fraEventLog (GUID, ID, dtEvento, Testo, Utente) VALUES (@GUID, @ID, @dtEvento, @Testo, @Utente)", cn)
+                    Using cmd As New SqlCommand("INSERT INTO fraEventLog (GUID, dtEvento, ID, Livello, DS, UtenteCI) VALUES (@GUID, @dtEvento, @ID, @Livello, @DS, @UtenteCI)", cn)
                         cmd.Parameters.AddWithValue("@GUID", Guid.NewGuid())
-                        cmd.Parameters.AddWithValue("@ID", iID)
                         cmd.Parameters.AddWithValue("@dtEvento", Date.Now)
-                        cmd.Parameters.AddWithValue("@Testo", sTesto)
-                        cmd.Parameters.AddWithValue("@Utente", sUtente)
+                        cmd.Parameters.AddWithValue("@ID", iID)
+                        cmd.Parameters.AddWithValue("@Livello", CInt(mIcona))
+                        cmd.Parameters.AddWithValue("@DS", sTesto)
+                        cmd.Parameters.AddWithValue("@UtenteCI", sUtente)
                         cn.Open()
                         cmd.ExecuteNonQuery()
                     End Using
