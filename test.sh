@@ -9,7 +9,9 @@ pkgs=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')
 runner="$pkgs/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 out=$(mktemp)
 set +e
-(cd tests/bin/Debug/net48 && xvfb-run -a mono "$runner" Tests.dll -noshadow -noappdomain) 2>&1 | tee "$out"
+# the runner is copied beside Tests.dll, so that Application.StartupPath is the folder holding Resources\
+cp -u "$(dirname "$runner")"/* tests/bin/Debug/net48/
+(cd tests/bin/Debug/net48 && xvfb-run -a mono ./xunit.console.exe Tests.dll -noshadow -noappdomain) 2>&1 | tee "$out"
 set -e
 total=$(grep -oP 'Total: \K[0-9]+' "$out" | tail -1)
 failed=$(grep -oP 'Failed: \K[0-9]+' "$out" | tail -1)
