@@ -7,6 +7,13 @@ export MONO_IOMAP=all
 dotnet build JallavikMacchine.slnx -nologo -v q -clp:ErrorsOnly
 pkgs=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')
 runner="$pkgs/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
+# the SQL Server stand-in on a free loopback port, with a fresh data folder; stopped at the end
+data=$(mktemp -d); log=$(mktemp)
+mono stubs/SqlServer/bin/Debug/net48/SqlServer.exe 0 "$data" >"$log" 2>&1 &
+srv=$!
+trap 'kill $srv 2>/dev/null; rm -rf "$data" "$log"' EXIT
+for i in $(seq 100); do port=$(grep -oP '127\.0\.0\.1:\K[0-9]+' "$log") && break; sleep 0.1; done
+export JALLAVIK_SQL_PORT=$port
 out=$(mktemp)
 set +e
 # the runner is copied beside Tests.dll, so that Application.StartupPath is the folder holding Resources\
