@@ -3,6 +3,7 @@
 ' saves; Update writes the changed rows by key and keeps each object's Statistiche row.
 Imports System.Data.SqlClient
 Imports System.Xml
+Imports Jallavik.Framework
 Imports Jallavik.Framework.App
 
 Namespace Jallavik.DataObjects.Library
@@ -232,7 +233,8 @@ Namespace Jallavik.DataObjects.Library
         ''' Il codice dell'utente collegato, che firma le Statistiche.
         ''' </summary>
         Private Shared Function priUtenteCI() As String
-            Return String.Empty
+            If Users.clUtente.CurrentUser Is Nothing Then Return String.Empty
+            Return Users.clUtente.CurrentUser.Campi("CI")
         End Function
 
     End Class

@@ -13,10 +13,7 @@ Namespace Jallavik.DataObjects.Library
 
         Public Sub New(ByVal sName As String, ByVal sFolder As String)
             mName = sName
-            Dim sFile As String = Path.Combine(sFolder, "Resources", "DataObjects", sName & ".xml")
-            ' le definizioni accompagnano il programma: cercate anche accanto a questa libreria
-            If Not File.Exists(sFile) Then sFile = Path.Combine(Path.GetDirectoryName(GetType(DataObjectFactory).Assembly.Location), "Resources", "DataObjects", sName & ".xml")
-            xmlDefinizioni.Load(sFile)
+            xmlDefinizioni.Load(Path.Combine(sFolder, "Resources", "DataObjects", sName & ".xml"))
         End Sub
 
         ''' <summary>
