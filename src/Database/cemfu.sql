@@ -362,3 +362,14 @@ VALUES ('6f0a3c52-1d4e-4b7a-9c21-5e8d7b2a4f10', N'Utente', GETDATE(), GETDATE(),
 INSERT INTO Statistiche (GUID, Tabella, dtCreazione, dtModifica, UtenteCreazioneCI, UtenteModificaCI, ContatoreModifiche, ContatoreImportazioni, ContatoreEsportazioni)
 VALUES ('3b9e1f74-8a25-4c6d-b0e3-2f7a91c4d856', N'Societa', GETDATE(), GETDATE(), N'SYSTEM', N'SYSTEM', 0, 0, 0);
 GO
+
+-- La libreria delle autorizzazioni: i comandi che le chiedono (valore predefinito 0: Mai, salvo l'amministratore).
+INSERT INTO fraAutorizzazione (ID, CI, DS, Valore) VALUES (145, N'BAK', N'Salvataggio del database', 0);
+INSERT INTO fraAutorizzazione (ID, CI, DS, Valore) VALUES (155, N'RST', N'Ripristino del database', 0);
+INSERT INTO fraAutorizzazione (ID, CI, DS, Valore) VALUES (1100, N'EDITPRO', N'Modifica dei progetti', 0);
+INSERT INTO fraAutorizzazione (ID, CI, DS, Valore) VALUES (2655, N'EXPMAC', N'Esportazione delle macchine', 0);
+INSERT INTO fraAutorizzazione (ID, CI, DS, Valore) VALUES (2665, N'EXPNOR', N'Esportazione delle norme', 0);
+INSERT INTO fraAutorizzazione (ID, CI, DS, Valore) VALUES (2755, N'IMPMAC', N'Importazione delle macchine', 0);
+INSERT INTO fraAutorizzazione (ID, CI, DS, Valore) VALUES (2765, N'IMPNOR', N'Importazione delle norme', 0);
+INSERT INTO fraAutorizzazione (ID, CI, DS, Valore) VALUES (12975, N'RACC', N'Esportazione e importazione delle raccolte', 0);
+GO

@@ -162,13 +162,17 @@ Namespace Jallavik.Framework.Users
             ElseIf Not String.Equals(sHash, HashPassword(sPassword), StringComparison.OrdinalIgnoreCase) Then
                 Return False
             End If
+            ' ogni voce della libreria vale per l'utente il suo valore predefinito, salvo le concessioni dell'utente
             mAutorizzazioni.Clear()
+            LibreriaAutorizzazioni(0)
+            For Each oLib As clAutorizzazioneUtente In mLibreria.Values
+                mAutorizzazioni(oLib.ID) = New clAutorizzazioneUtente(oLib.ID, oLib.DS, oLib.Valore)
+            Next
             For Each dr As DataRow In Leggi("SELECT ID, GUIDOggetto, Valore FROM UtenteAutorizzazione WHERE GUIDP_Utente = @p0", UserGUID).Rows
                 Dim iID As Integer = CInt(dr("ID"))
-                Dim oLib As clAutorizzazioneUtente = LibreriaAutorizzazioni(iID)
                 Dim a As clAutorizzazioneUtente = Nothing
                 If Not mAutorizzazioni.TryGetValue(iID, a) Then
-                    a = New clAutorizzazioneUtente(iID, If(oLib Is Nothing, "", oLib.DS), If(oLib Is Nothing, enValoreAutorizzazione.Mai, oLib.Valore))
+                    a = New clAutorizzazioneUtente(iID, String.Empty, enValoreAutorizzazione.Mai)
                     mAutorizzazioni(iID) = a
                 End If
                 Dim iValore As enValoreAutorizzazione = CType(If(dr.IsNull("Valore"), 0, dr("Valore")), enValoreAutorizzazione)
@@ -190,7 +194,7 @@ Namespace Jallavik.Framework.Users
 #Region " Autorizzazioni "
 
         ''' <summary>
-        ''' La concessione dell'utente per un ID della libreria, Nothing se non ne ha.
+        ''' La concessione dell'utente per un ID della libreria (il valore predefinito della libreria se l'utente non ne ha una).
         ''' </summary>
         Public ReadOnly Property Autorizzazioni(ByVal iID As Integer) As clAutorizzazioneUtente
             Get
