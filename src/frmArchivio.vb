@@ -859,7 +859,7 @@ Public Class frmArchivio
                             ' Operator and higher roles get -1; the Nothing role and users not
                             ' logged in get 0.
                             sProg = "-1 AS TotaleProgettiPermessi"
-                        Case enRuoliUtente.Administrator, enRuoliUtente.Programmer
+                        Case enRuoliUtente.Administrator, enRuoliUtente.Programmer, enRuoliUtente.Root
                             sProg = "-1 AS TotaleProgettiPermessi"
                     End Select
                 Else

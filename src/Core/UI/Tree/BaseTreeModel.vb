@@ -1,5 +1,6 @@
 Imports Aga.Controls.Tree
 Imports Jallavik.Framework.App
+Imports Jallavik.Framework.Users
 
 Namespace Core.UI.Tree
 
@@ -151,6 +152,11 @@ Namespace Core.UI.Tree
                     node.IsLeaf = iTotale = 0
                     node.IconState = "AzZZZ"
                 Case "Progetto"
+                    ' chi non puo' modificare tutta l'azienda modifica i progetti autorizzati
+                    If node.UserAllowedOperation <> BaseNode.UserAllowedOperationEnum.WriteClose AndAlso Not clUtente.CurrentUser Is Nothing AndAlso clUtente.CurrentUser.IsLogged Then
+                        Dim auth As clAutorizzazioneUtente = clUtente.CurrentUser.GetAuthorization(enumAuthorizations.EditProgetto)
+                        If Not auth Is Nothing AndAlso Not auth.GetGUIDDictionary Is Nothing AndAlso auth.GetGUIDDictionary.ContainsKey(g) Then node.UserAllowedOperation = BaseNode.UserAllowedOperationEnum.WriteClose
+                    End If
                     node.Text = priStr(row, "CI")
                     node.MoreData = priStr(row, "Stato")
                     node.IconState = "PrZZZ"
