@@ -70,14 +70,15 @@ Public Class clSqlite
         End If
     End Sub
 
-    ''' <summary>A new database from the schema script: its batches are split at the GO lines.</summary>
+    ''' <summary>A new database from the schema script (master stays empty): its batches are split at the GO lines.</summary>
     Private Sub priCrea(ByVal sFile As String)
         Dim sTmp As String = sFile & ".new"
         If File.Exists(sTmp) Then File.Delete(sTmp)
         Using c As New SqliteConnection("Data Source=" & sTmp & ";Version=3;")
             c.Open()
             Using tr = c.BeginTransaction()
-                For Each sBatch As String In Regex.Split(File.ReadAllText(Program.SchemaFile), "^\s*GO\s*$", RegexOptions.Multiline Or RegexOptions.IgnoreCase)
+                Dim sSchema As String = If(Path.GetFileName(sFile).ToLowerInvariant = "master.db", "", File.ReadAllText(Program.SchemaFile))
+                For Each sBatch As String In Regex.Split(sSchema, "^\s*GO\s*$", RegexOptions.Multiline Or RegexOptions.IgnoreCase)
                     For Each s As String In SplitStatements(sBatch)
                         Using cmd As New SqliteCommand(Translate(s), c, tr)
                             cmd.ExecuteNonQuery()

@@ -3,7 +3,7 @@ Imports System.Configuration
 
 Namespace Jallavik.Framework.App
 
-    Public NotInheritable Class FrameworkSettings
+    Partial Public NotInheritable Class FrameworkSettings
         Inherits ApplicationSettingsBase
 
         Private Shared defaultInstance As FrameworkSettings = CType(Synchronized(New FrameworkSettings()), FrameworkSettings)
