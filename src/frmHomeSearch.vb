@@ -243,9 +243,9 @@ Public Class frmHomeSearch
     Public Sub RefreshNode( _
     ByVal sNodeName As String)
         Try
-            webHome.Document.All.Item(sNodeName).InnerHtml = htmGen.Node(sNodeName)
+            webHome.Document.All.Item(sNodeName).InnerHtml = htmGen(sNodeName)
             ' The pager appears at both the top and the bottom, so both copies get the same HTML.
-            If sNodeName = "pages" Then webHome.Document.All.Item(sNodeName & "bottom").InnerHtml = htmGen.Node(sNodeName)
+            If sNodeName = "pages" Then webHome.Document.All.Item(sNodeName & "bottom").InnerHtml = htmGen(sNodeName)
         Catch ex As Exception
 
         End Try
@@ -255,9 +255,9 @@ Public Class frmHomeSearch
         Dim sPages As String
 
         Try
-            webHome.Document.All.Item("status").InnerHtml = htmGen.Node("status")
-            webHome.Document.All.Item("results").InnerHtml = htmGen.Node("results")
-            sPages = htmGen.Node("pages")
+            webHome.Document.All.Item("status").InnerHtml = htmGen("status")
+            webHome.Document.All.Item("results").InnerHtml = htmGen("results")
+            sPages = htmGen("pages")
             webHome.Document.All.Item("pages").InnerHtml = sPages
             webHome.Document.All.Item("pagesbottom").InnerHtml = sPages
             RefreshTitle()
