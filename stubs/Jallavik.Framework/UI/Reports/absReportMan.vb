@@ -34,17 +34,19 @@ Namespace Jallavik.Framework.UI.Reports
         Protected MustOverride Function GetReports() As DataTable
 
         ''' <summary>
-        ''' La tabella di traduzione dei testi e la sua colonna con la traduzione; la chiave e' la
-        ''' chiave primaria della tabella o la sua prima colonna.
+        ''' La tabella di traduzione dei testi e la sua colonna con la traduzione: un testo stampato che
+        ''' compare in un'altra colonna di una riga (la chiave, il testo originale) diventa la traduzione.
         ''' </summary>
         Public Sub SetReportMethodParameters(ByVal dtTable As DataTable, ByVal sColumn As String)
             dicTraduzioni = New Dictionary(Of String, String)
             If dtTable Is Nothing OrElse Not dtTable.Columns.Contains(sColumn) Then Return
-            Dim cKey As DataColumn = If(dtTable.PrimaryKey.Length > 0, dtTable.PrimaryKey(0), dtTable.Columns(0))
             For Each r As DataRow In dtTable.Rows
-                If Not r.IsNull(cKey) AndAlso Not r.IsNull(sColumn) AndAlso Not dicTraduzioni.ContainsKey(r(cKey).ToString) Then
-                    dicTraduzioni.Add(r(cKey).ToString, r(sColumn).ToString)
-                End If
+                If r.IsNull(sColumn) Then Continue For
+                For Each c As DataColumn In dtTable.Columns
+                    If c.ColumnName <> sColumn AndAlso Not r.IsNull(c) AndAlso Not dicTraduzioni.ContainsKey(r(c).ToString) Then
+                        dicTraduzioni.Add(r(c).ToString, r(sColumn).ToString)
+                    End If
+                Next
             Next
         End Sub
 

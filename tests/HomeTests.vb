@@ -1,0 +1,237 @@
+Imports System.Data.SqlClient
+Imports System.IO
+Imports System.Reflection
+Imports System.Text.RegularExpressions
+Imports Jallavik.Framework.App
+Imports Jallavik.Macchine
+Imports Jallavik.Macchine.Core.WinManager
+
+''' <summary>
+''' The home pages: start page, machine home (with its reports) and search, checked through the HTML
+''' files the generators write and the links the browser would follow.
+''' </summary>
+Public Class HomeTests
+
+    Friend Shared Sub Sql(ByVal sSql As String, ByVal ParamArray valori() As Object)
+        Using cn As SqlConnection = BaseApp.Current.ConnectionMan.MyConnection("Tests"), cmd As New SqlCommand(sSql, cn)
+            For i As Integer = 0 To valori.Length - 1
+                cmd.Parameters.AddWithValue("@p" & i, valori(i))
+            Next
+            cn.Open()
+            cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    Friend Shared Function Macchina(ByVal sCI As String, ByVal sStato As String) As Guid
+        Dim g As Guid = Guid.NewGuid
+        Sql("INSERT INTO Macchina (GUID, CI, Tipo, Stato) VALUES (@p0, @p1, 'M1', @p2)", g, sCI, sStato)
+        Sql("INSERT INTO Statistiche (GUID, Tabella, dtCreazione, dtModifica) VALUES (@p0, 'Macchina', @p1, @p1)", g, Now)
+        Return g
+    End Function
+
+    Friend Shared Function Norma(ByVal sCI As String, ByVal sDS As String) As Guid
+        Dim g As Guid = Guid.NewGuid
+        Sql("INSERT INTO Norma (GUID, CI, DS, Tipo) VALUES (@p0, @p1, @p2, 'ARM')", g, sCI, sDS)
+        Return g
+    End Function
+
+    ' the generator behind a home form (the browser's scripting object)
+    Friend Shared Function Generatore(ByVal f As Form) As absHomeGenerator
+        Dim t As Type = f.GetType
+        While t.GetProperty("htmGen", BindingFlags.Instance Or BindingFlags.NonPublic) Is Nothing
+            t = t.BaseType
+        End While
+        Return CType(t.GetProperty("htmGen", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(f, Nothing), absHomeGenerator)
+    End Function
+
+    ' the address of the first link of the page whose text is sTesto
+    Friend Shared Function Link(ByVal sFile As String, ByVal sTesto As String) As Uri
+        Dim m As Match = Regex.Match(File.ReadAllText(sFile), "<a href=""([^""]*)""[^>]*>" & Regex.Escape(sTesto) & "</a>")
+        Assert.True(m.Success, sTesto & " not in " & sFile)
+        Return New Uri(System.Net.WebUtility.HtmlDecode(m.Groups(1).Value))
+    End Function
+
+    ' the browser engine version the forms read (0 under Mono: the Classic generator); "9.0" makes
+    ' them use the modern generator
+    Friend Shared Sub VersioneIE(ByVal sVersione As String)
+        Const KEY As String = "Software\Microsoft\Internet Explorer"
+        If sVersione Is Nothing Then
+            Microsoft.Win32.Registry.LocalMachine.DeleteSubKeyTree(KEY, False)
+        Else
+            Using k As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(KEY)
+                k.SetValue("Version", sVersione)
+            End Using
+        End If
+    End Sub
+
+    ' pumps the window messages until bFatto or 20 seconds
+    Friend Shared Sub Attendi(ByVal bFatto As Func(Of Boolean))
+        Dim t As Date = Now.AddSeconds(20)
+        While Not bFatto() AndAlso Now < t
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        End While
+        Assert.True(bFatto())
+    End Sub
+
+    ''' <summary>
+    ''' The start page (Classic generator under Mono, modern one with IE 6+): its menu links rebuild it
+    ''' with the recent machines, the unfinished ones and the standards.
+    ''' </summary>
+    <Theory>
+    <InlineData(Nothing)>
+    <InlineData("9.0")>
+    Public Sub StartPageListsRecentAndUnfinishedMachinesAndStandards(ByVal sIE As String)
+        TestApp.Start()
+        Dim sId As String = Guid.NewGuid.ToString("N").Substring(0, 8)
+        Macchina("Finita " & sId, "TER")
+        Macchina("Aperta " & sId, "LAV")
+        Norma("EN " & sId, "Norma " & sId)
+        VersioneIE(sIE)
+        Try
+            Using f As New frmHome
+                f.Show()
+                Dim g As absHomeGenerator = Generatore(f)
+                Assert.IsType(If(sIE Is Nothing, GetType(clHomeGeneratorClassic), GetType(clHomeGenerator)), g)
+                Dim iPagina As Integer = -1
+                AddHandler g.eRefresh, Sub(i) iPagina = i
+                Assert.Contains("Pagina iniziale", File.ReadAllText(g.TempFile))
+
+                Assert.True(g.Navigate(Link(g.TempFile, "Macchine recenti")))
+                Assert.Equal(1, iPagina)
+                Dim s As String = File.ReadAllText(g.TempFile)
+                Assert.Contains("Finita " & sId, s)
+                Assert.Contains("Aperta " & sId, s)
+
+                Assert.True(g.Navigate(Link(g.TempFile, "Macchine da terminare")))
+                s = File.ReadAllText(g.TempFile)
+                Assert.Equal(2, iPagina)
+                Assert.Contains("Aperta " & sId, s)
+                Assert.DoesNotContain("Finita " & sId, s)
+
+                Assert.True(g.Navigate(Link(g.TempFile, "Normativa")))
+                Assert.Contains("EN " & sId, File.ReadAllText(g.TempFile))
+            End Using
+        Finally
+            VersioneIE(Nothing)
+        End Try
+    End Sub
+
+    ' a machine with its technical file: root, a chapter with a custom section, a hidden section
+    Friend Shared Function MacchinaConFascicolo(ByVal sId As String) As Guid
+        Dim g As Guid = Macchina("Pressa " & sId, "LAV")
+        Dim sql As String = "INSERT INTO FascicoloTecnico (GUID, GUIDP_Macchina, Tipo, CI, Titolo, Stato, NodoSX, NodoDX) VALUES (@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7)"
+        HomeTests.Sql(sql, Guid.NewGuid, g, "FT2", "0", "Fascicolo " & sId, DBNull.Value, 1, 8)
+        HomeTests.Sql(sql, Guid.NewGuid, g, "S10", "1", "Descrizione " & sId, DBNull.Value, 2, 5)
+        HomeTests.Sql(sql, Guid.NewGuid, g, DBNull.Value, "1.1", "Schemi " & sId, DBNull.Value, 3, 4)
+        HomeTests.Sql(sql, Guid.NewGuid, g, "S20", "2", "Nascosta " & sId, "HID", 6, 7)
+        Return g
+    End Function
+
+    Private Class frmHomeMacchinaProva
+        Inherits frmHomeMacchina
+        Public Function Prepara(ByVal sReport As String) As Boolean
+            Return OnPrepareDataForReport(sReport)
+        End Function
+        Public ReadOnly Property Report() As Framework.UI.Reports.absReportMan
+            Get
+                Return rptManager
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>
+    ''' A machine's home: its data, its standards (chosen with frmToolNorme and saved), its technical
+    ''' file index without the hidden sections.
+    ''' </summary>
+    <Fact>
+    Public Sub MachineHomeShowsDataStandardsAndTechnicalFile()
+        TestApp.Start()
+        Dim sId As String = Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim gM As Guid = MacchinaConFascicolo(sId)
+        Norma("EN " & sId, "Norma " & sId)
+        VersioneIE("9.0")
+        Try
+            Using f As New frmHomeMacchina
+                f.GUID = gM
+                f.Show()
+                Dim g As absHomeGenerator = Generatore(f)
+                Assert.Contains("Pressa " & sId, File.ReadAllText(g.TempFile))
+
+                Assert.True(g.Navigate(Link(g.TempFile, "Norme applicate")))
+                Dim t As New Timer With {.Interval = 50}
+                AddHandler t.Tick,
+                    Sub()
+                        For Each fo As Form In Application.OpenForms
+                            If TypeOf fo Is Core.frmToolNorme Then
+                                t.Stop()
+                                Dim lis As CheckedListBox = fo.Controls.OfType(Of CheckedListBox).First
+                                For i As Integer = 0 To lis.Items.Count - 1
+                                    If lis.GetItemText(lis.Items(i)).StartsWith("EN " & sId) Then lis.SetItemChecked(i, True)
+                                Next
+                                CType(fo.AcceptButton, Button).PerformClick()
+                                Exit For
+                            End If
+                        Next
+                    End Sub
+                t.Start()
+                Assert.True(g.Navigate(Link(g.TempFile, "Seleziona norme...")))
+                Assert.Contains("EN " & sId, File.ReadAllText(g.TempFile))
+                Using cn As SqlConnection = BaseApp.Current.ConnectionMan.MyConnection("Tests"), cmd As New SqlCommand("SELECT COUNT(*) FROM relMacchinaNorma WHERE GUIDP_Macchina = @p0", cn)
+                    cmd.Parameters.AddWithValue("@p0", gM)
+                    cn.Open()
+                    Assert.Equal(1, CInt(cmd.ExecuteScalar))
+                End Using
+
+                Assert.True(g.Navigate(Link(g.TempFile, "Fascicolo tecnico")))
+                Dim s As String = File.ReadAllText(g.TempFile)
+                Assert.Contains("Descrizione " & sId, s)
+                Assert.Contains("Schemi " & sId, s)
+                Assert.DoesNotContain("Nascosta " & sId, s)
+            End Using
+        Finally
+            VersioneIE(Nothing)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The technical-file reports as the machine home prepares them: the selection formula keeps the
+    ''' visible sections (only the chapters for ".cap"), the English variant translates through
+    ''' LocalReportX.
+    ''' </summary>
+    <Fact>
+    Public Sub TechnicalFileReportKeepsSelectedRowsAndTranslates()
+        TestApp.Start()
+        Dim sId As String = Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim gM As Guid = MacchinaConFascicolo(sId)
+        Dim dtX As DataTable = BaseApp.Current.LocaleDataSet.Tables("LocalReportX")
+        Dim rX As DataRow = dtX.Rows.Add("FT." & sId, "Descrizione " & sId, "Description " & sId)
+        Try
+            Using f As New frmHomeMacchinaProva
+                f.GUID = gM
+                f.Show()
+                f.GoToPage(absHomeGenerator.enHomeMacchina.FascicoloTecnico)
+                Dim r As Framework.UI.Reports.absReportMan = f.Report
+
+                Assert.True(f.Prepara("docFTI01.en"))
+                r.NomeClasse = "docFTI01.en"
+                r.DataSetSource = Generatore(f).DataSource
+                Dim s As String = String.Join("|", r.Righe.Select(Function(c) String.Join(";", c)))
+                Assert.Contains("Description " & sId, s)
+                Assert.DoesNotContain("Descrizione " & sId, s)
+                Assert.Contains("Schemi " & sId, s)
+                Assert.DoesNotContain("Nascosta " & sId, s)
+
+                Assert.True(f.Prepara("docFTI01.cap"))
+                r.NomeClasse = "docFTI01.cap"
+                s = String.Join("|", r.Righe.Select(Function(c) String.Join(";", c)))
+                Assert.Contains("Descrizione " & sId, s)
+                Assert.DoesNotContain("Schemi " & sId, s)
+                Assert.DoesNotContain("Fascicolo " & sId, s)
+            End Using
+        Finally
+            dtX.Rows.Remove(rX)
+        End Try
+    End Sub
+
+End Class
