@@ -336,7 +336,7 @@ Namespace Jallavik.DataObjects.Library
         ''' <summary>
         ''' Le righe di lisTabelle legate all'elemento: la riga con GUID = oChiave (o, se Nothing, tutte
         ''' quelle di sRadice), le righe che vi rimandano (a cascata) e poi le righe a cui queste
-        ''' rimandano, padri prima dei figli.
+        ''' rimandano, padri prima dei figli. I documenti del fascicolo hanno lo stesso GUID del loro nodo.
         ''' </summary>
         Private Shared Function priRelazionate(ByVal ds As DataSet, ByVal lisTabelle As List(Of String), ByVal sRadice As String, ByVal oChiave As Object) As List(Of DataRow)
             Dim lisRighe As New List(Of DataRow), hsRighe As New HashSet(Of DataRow), hsGUID As New HashSet(Of Guid)
@@ -354,7 +354,8 @@ Namespace Jallavik.DataObjects.Library
             Do While bNuove
                 bNuove = False
                 For Each r As DataRow In arrTutte
-                    If Not hsRighe.Contains(r) AndAlso priRiferimenti(r).Any(Function(g) hsGUID.Contains(g)) Then
+                    If Not hsRighe.Contains(r) AndAlso (priRiferimenti(r).Any(Function(g) hsGUID.Contains(g)) OrElse
+                       (r.Table.Columns.Contains("GUID") AndAlso Not r.IsNull("GUID") AndAlso hsGUID.Contains(CType(r("GUID"), Guid)))) Then
                         fAggiungi(r)
                         bNuove = True
                     End If
