@@ -346,7 +346,7 @@ Public Class frmExportMacchina
     Private Sub buOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles buOk.Click
         priEsporta()
         'Visualizzo l'avvenuta esportazione
-        If CType(command, ICommandExporter).OperationState <> enImpExpOperationState.Aborted Then
+        If command IsNot Nothing AndAlso CType(command, ICommandExporter).OperationState <> enImpExpOperationState.Aborted Then
             If BaseApp.Current.EventMan.Generate(2601, txtFileName.Text) Then
                 BaseApp.Current.EventMan.Display()
             End If

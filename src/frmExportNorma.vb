@@ -297,7 +297,7 @@ Public Class frmExportNorma
         priEsporta()
         ' The success event 2601 is raised only when the export did not end in Abort. An abort has
         ' already been reported by the state handler.
-        If command.OperationState <> enImpExpOperationState.Abort AndAlso App.BaseApp.Current.EventMan.Generate(2601, txtFileName.Text) Then
+        If command IsNot Nothing AndAlso command.OperationState <> enImpExpOperationState.Abort AndAlso App.BaseApp.Current.EventMan.Generate(2601, txtFileName.Text) Then
             App.BaseApp.Current.EventMan.Display()
         End If
 

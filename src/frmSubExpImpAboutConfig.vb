@@ -9,7 +9,7 @@ Public Class frmSubExpImpAboutConfig
     Private dicSelectedScope As Dictionary(Of String, String)  'sarà un riferimento a uno dei due
     Private boSetUnCheckAsStringEmpty As Boolean = False
 
-    Public Property TitleWin As String Implements IAppWinStyle.TitleWin
+    Public Property TitleWin As String
         Get
             Return labJunk.Text
         End Get
