@@ -63,8 +63,12 @@ Public Class frmImportRaccolta
     Private Sub buBrowse_Click(ByVal sender As Object, ByVal e As EventArgs) Handles buBrowse.Click
         If diaOpen.ShowDialog() <> Windows.Forms.DialogResult.OK OrElse String.IsNullOrEmpty(diaOpen.FileName) Then Return
         txtFileName.Text = diaOpen.FileName
-        buOk.Enabled = False
         InternalCommand.isCompress = diaOpen.FilterIndex = 1
+        priPreview()
+    End Sub
+
+    Private Sub priPreview()
+        buOk.Enabled = False
         InternalCommand.dsExternal = New cemfuDataSet
         InternalCommand.FileName = txtFileName.Text
         InternalCommand.isLoaded = False

@@ -1,6 +1,5 @@
 ' Stand-in for the maker's data-object library (Jallavik.DataObjects.Library.DataObjectCommand): the
-' members of every command that the export/import forms read (state, progress, cancel) and the hook
-' through which a data object's Execute lets a command do its own job.
+' members of every command that the export/import forms read (state, progress, cancel).
 Namespace Jallavik.DataObjects.Library
 
     Partial Public Class DataObjectCommand
@@ -30,14 +29,6 @@ Namespace Jallavik.DataObjects.Library
                 Return oProgress
             End Get
         End Property
-
-        ''' <summary>
-        ''' Chiamato da Execute del data object prima del suo lavoro: True quando il comando ha
-        ''' svolto da sé il proprio compito (export e import).
-        ''' </summary>
-        Protected Friend Overridable Function OnExecute(ByVal ds As DataSet) As Boolean
-            Return False
-        End Function
 
     End Class
 

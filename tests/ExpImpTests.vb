@@ -1,0 +1,295 @@
+Imports System.Data.SqlClient
+Imports System.IO
+Imports System.IO.Compression
+Imports System.Reflection
+Imports System.Xml.Linq
+Imports Jallavik.Framework.App
+Imports Jallavik.DataObjects.Library
+Imports Jallavik.Macchine
+
+''' <summary>
+''' Export and import of machines, standards and collections through the forms' own code, on rows put
+''' in the stand-in database (new GUIDs each time).
+''' </summary>
+Public Class ExpImpTests
+
+    '-- le tabelle seminate, nell'ordine in cui si cancellano e si confrontano
+    Private Shared ReadOnly arrTabelle() As String = {"Azienda", "AziendaLogo", "Progetto", "Macchina", "FascicoloTecnico", "docFTAS", "docFTASScheda", "docFTASSchedaVR",
+        "relVRCartello", "relVRPericolo", "relVRRequisito", "norCartello", "norPericolo", "Norma", "Requisito", "relMacchinaNorma", "fraBLOB", "relRTFAllegato", "Statistiche"}
+
+    Private g As New Dictionary(Of String, Guid)
+    Private sCartella As String = Path.Combine(Path.GetTempPath(), "expimp-" & Guid.NewGuid.ToString("N"))
+
+    Public Sub New()
+        TestApp.Start()
+        Directory.CreateDirectory(sCartella)
+        For Each s As String In {"A", "P", "M", "F1", "F2", "S", "V", "RC", "RP", "RR", "C", "H", "N", "R", "MN", "B", "RA"}
+            g(s) = Guid.NewGuid()
+        Next
+        Esegui("INSERT INTO Azienda (GUID, CI, RagioneSociale) VALUES (@p0, @p1, 'Officine Test')", g("A"), "AZ-" & g("A").ToString.Substring(0, 8))
+        Esegui("INSERT INTO AziendaLogo (GUID, Logo) VALUES (@p0, @p1)", g("A"), New Byte() {1, 2, 3})
+        Esegui("INSERT INTO Progetto (GUID, GUIDP_Azienda, CI, flLinea) VALUES (@p0, @p1, 'Linea 1', 0)", g("P"), g("A"))
+        Esegui("INSERT INTO Macchina (GUID, GUIDP_Progetto, CI, DS, Anno, flLinea) VALUES (@p0, @p1, @p2, 'Pressa idraulica', 2020, 0)", g("M"), g("P"), "MAC-" & g("M").ToString.Substring(0, 8))
+        Esegui("INSERT INTO FascicoloTecnico (GUID, GUIDP_Macchina, Tipo, CI, Titolo, NodoSX, NodoDX) VALUES (@p0, @p1, 'S10', '1', 'Analisi dei rischi', 1, 4)", g("F1"), g("M"))
+        Esegui("INSERT INTO FascicoloTecnico (GUID, GUIDP_Macchina, Tipo, CI, Titolo, NodoSX, NodoDX) VALUES (@p0, @p1, 'AS1', '1.1', 'Scheda pressa', 2, 3)", g("F2"), g("M"))
+        Esegui("INSERT INTO docFTAS (GUID, GUIDP_Norma, CI, Titolo) VALUES (@p0, @p1, '1.1', 'Scheda pressa')", g("F2"), g("N"))
+        Esegui("INSERT INTO docFTASScheda (GUID, GUIDP_DOC, GUIDP_Requisito, CI, Ordine) VALUES (@p0, @p1, @p2, 'Req 1', 1)", g("S"), g("F2"), g("R"))
+        Esegui("INSERT INTO docFTASSchedaVR (GUID, GUIDP_DOC, CI, Rischio) VALUES (@p0, @p1, 'Schiacciamento', 3)", g("V"), g("S"))
+        Esegui("INSERT INTO relVRCartello (GUID, GUIDP_VR, GUIDP_Cartello) VALUES (@p0, @p1, @p2)", g("RC"), g("V"), g("C"))
+        Esegui("INSERT INTO relVRPericolo (GUID, GUIDP_VR, GUIDP_Pericolo) VALUES (@p0, @p1, @p2)", g("RP"), g("V"), g("H"))
+        Esegui("INSERT INTO relVRRequisito (GUID, GUIDP_VR, GUIDP_Requisito) VALUES (@p0, @p1, @p2)", g("RR"), g("V"), g("R"))
+        Esegui("INSERT INTO norCartello (GUID, CI, DS, Immagine) VALUES (@p0, @p1, 'Obbligo guanti', @p2)", g("C"), "CAR-" & g("C").ToString.Substring(0, 8), New Byte() {9, 8, 7})
+        Esegui("INSERT INTO norPericolo (GUID, CI, DS) VALUES (@p0, 'PER-1', 'Schiacciamento')", g("H"))
+        Esegui("INSERT INTO Norma (GUID, CI, Titolo, Tipo, SYS) VALUES (@p0, @p1, 'Sicurezza del macchinario', 'A', 0)", g("N"), "EN-" & g("N").ToString.Substring(0, 8))
+        Esegui("INSERT INTO Requisito (GUID, GUIDP_Norma, CI, Titolo) VALUES (@p0, @p1, '5.1', 'Ripari')", g("R"), g("N"))
+        Esegui("INSERT INTO relMacchinaNorma (GUID, GUIDP_Macchina, GUIDP_Norma) VALUES (@p0, @p1, @p2)", g("MN"), g("M"), g("N"))
+        Esegui("INSERT INTO fraBLOB (GUID, CI, Estensione, Dati) VALUES (@p0, 'foto.png', 'png', @p1)", g("B"), New Byte() {4, 5, 6})
+        Esegui("INSERT INTO relRTFAllegato (GUID, GUIDP_RTF, GUIDP_BLOB) VALUES (@p0, @p1, @p2)", g("RA"), g("F2"), g("B"))
+        For Each k As String In g.Keys
+            Esegui("INSERT INTO Statistiche (GUID, dtCreazione, dtModifica, ContatoreModifiche) VALUES (@p0, @p1, @p1, 1)", g(k), New Date(2024, 1, 1))
+        Next
+    End Sub
+
+#Region "Aiuti"
+    Private Shared Sub Esegui(ByVal sSQL As String, ByVal ParamArray valori() As Object)
+        Using cn As SqlConnection = BaseApp.Current.ConnectionMan.MyConnection("Tests"), cmd As New SqlCommand(sSQL, cn)
+            For i As Integer = 0 To valori.Length - 1
+                cmd.Parameters.AddWithValue("@p" & i, valori(i))
+            Next
+            cn.Open()
+            cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    Private Shared Function Leggi(ByVal sSQL As String, ByVal ParamArray valori() As Object) As DataTable
+        Dim dt As New DataTable
+        Using da As New SqlDataAdapter(sSQL, BaseApp.Current.ConnectionMan.MyConnection("Tests"))
+            For i As Integer = 0 To valori.Length - 1
+                da.SelectCommand.Parameters.AddWithValue("@p" & i, valori(i))
+            Next
+            da.Fill(dt)
+        End Using
+        Return dt
+    End Function
+
+    ''' <summary>
+    ''' Le righe seminate di ogni tabella, come testo ordinato.
+    ''' </summary>
+    Private Function Fotografia() As List(Of String)
+        Dim lis As New List(Of String)
+        For Each t As String In arrTabelle
+            For Each k As String In g.Keys
+                For Each r As DataRow In Leggi("SELECT * FROM " & t & " WHERE GUID = @p0", g(k)).Rows
+                    lis.Add(t & ":" & String.Join("|", r.ItemArray.Select(Function(o) If(TypeOf o Is Byte(), Convert.ToBase64String(CType(o, Byte())), o.ToString))))
+                Next
+            Next
+        Next
+        lis.Sort()
+        Return lis
+    End Function
+
+    Private Sub Svuota()
+        For Each t As String In arrTabelle
+            For Each k As String In g.Keys
+                Esegui("DELETE FROM " & t & " WHERE GUID = @p0", g(k))
+            Next
+        Next
+    End Sub
+
+    Private Shared Function Controllo(Of T)(ByVal frm As Form, ByVal sNome As String) As T
+        Dim p As PropertyInfo = frm.GetType.GetProperty(sNome, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic)
+        Return CType(p.GetValue(frm), T)
+    End Function
+
+    Private Shared Sub Chiama(ByVal frm As Form, ByVal sMetodo As String)
+        frm.GetType.GetMethod(sMetodo, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(frm, Nothing)
+    End Sub
+
+    ''' <summary>
+    ''' Risponde al dialogo dei conflitti (frmImportMessage) quando si apre.
+    ''' </summary>
+    Private Shared Function Rispondi(ByVal eScelta As enUserFeedback, ByVal bSempre As Boolean) As Timer
+        Dim tim As New Timer With {.Interval = 100}
+        AddHandler tim.Tick, Sub()
+                                 For Each f As Form In Application.OpenForms
+                                     Dim m As frmImportMessage = TryCast(f, frmImportMessage)
+                                     If m Is Nothing OrElse Not m.Modal Then Continue For
+                                     m.UserFeedback = eScelta
+                                     Controllo(Of CheckBox)(m, "cheAlways").Checked = bSempre
+                                     Controllo(Of Button)(m, "buOk").PerformClick()
+                                     Exit For
+                                 Next
+                             End Sub
+        tim.Start()
+        Return tim
+    End Function
+
+    Private Function EsportaMacchina(ByVal iFiltro As Integer, ByVal sEstensione As String) As String
+        Dim sFile As String = Path.Combine(sCartella, "macchina." & sEstensione)
+        Using frm As New frmExportMacchina
+            frm.Show()
+            Controllo(Of TextBox)(frm, "txtFileName").Text = sFile
+            Controllo(Of SaveFileDialog)(frm, "diaSave").FilterIndex = iFiltro
+            Controllo(Of Framework.UI.ucDataListView)(frm, "grdPreview").CheckedAll()
+            Controllo(Of Button)(frm, "buOk").PerformClick()
+        End Using
+        Return sFile
+    End Function
+
+    ''' <summary>
+    ''' Importa tutte le macchine del file; i conflitti (anche con righe di altri test) hanno la risposta eScelta.
+    ''' </summary>
+    Private Function ImportaMacchina(ByVal sFile As String, ByVal bCompresso As Boolean, Optional ByVal eScelta As enUserFeedback = enUserFeedback.eUserSkip, Optional ByVal bSimula As Boolean = False) As String
+        Using tim As Timer = Rispondi(eScelta, True), cmd As New DataObjectCommandImpExp("Import"), frm As New frmImportMacchina(cmd)
+            frm.Show()
+            Controllo(Of TextBox)(frm, "txtFileName").Text = sFile
+            cmd.isCompress = bCompresso
+            Chiama(frm, "priPreview")
+            Controllo(Of CheckBox)(frm, "cheSimulation").Checked = bSimula
+            Controllo(Of Button)(frm, "buAll").PerformClick()
+            Controllo(Of Button)(frm, "buOk").PerformClick()
+            Return Controllo(Of Label)(frm, "labFileError").Text
+        End Using
+    End Function
+#End Region
+
+    <Fact>
+    Public Sub MacchinaCEM_EsportataEImportataInDatabaseSvuotato()
+        Dim arrPrima As List(Of String) = Fotografia()
+        Dim sFile As String = EsportaMacchina(1, "CEM")
+        Using gz As New GZipStream(File.OpenRead(sFile), CompressionMode.Decompress), sr As New StreamReader(gz)
+            Assert.Contains(g("M").ToString, sr.ReadToEnd())
+        End Using
+        Svuota()
+        Assert.Empty(Fotografia())
+        ImportaMacchina(sFile, True)
+        Assert.Equal(arrPrima, Fotografia())
+    End Sub
+
+    <Fact>
+    Public Sub MacchinaXML_EsportataEImportataInDatabaseSvuotato()
+        Dim arrPrima As List(Of String) = Fotografia()
+        Dim sFile As String = EsportaMacchina(2, "XML")
+        Assert.Contains(g("RA").ToString, File.ReadAllText(sFile))
+        Svuota()
+        ImportaMacchina(sFile, False)
+        Assert.Equal(arrPrima, Fotografia())
+    End Sub
+
+    <Fact>
+    Public Sub MacchinaImportataSuSeStessa_ConflittiRispostiInOgniModo()
+        Dim sFile As String = EsportaMacchina(1, "CEM")
+        Dim arrPrima As List(Of String) = Fotografia()
+        Dim sCI As String = Leggi("SELECT CI FROM Macchina WHERE GUID = @p0", g("M")).Rows(0)(0).ToString
+        Esegui("UPDATE Macchina SET DS = 'cambiata' WHERE GUID = @p0", g("M"))
+        '-- salta: resta il dato del database
+        ImportaMacchina(sFile, True, enUserFeedback.eUserSkip)
+        Assert.Equal("cambiata", Leggi("SELECT DS FROM Macchina WHERE GUID = @p0", g("M")).Rows(0)(0))
+        '-- sovrascrivi se più recente: il database (modificato ora) è più recente del file
+        Esegui("UPDATE Statistiche SET dtModifica = @p1 WHERE GUID = @p0", g("M"), New Date(2030, 1, 1))
+        ImportaMacchina(sFile, True, enUserFeedback.eUserOverwriteNew)
+        Assert.Equal("cambiata", Leggi("SELECT DS FROM Macchina WHERE GUID = @p0", g("M")).Rows(0)(0))
+        '-- sovrascrivi: tornano le righe del file
+        ImportaMacchina(sFile, True, enUserFeedback.eUserOverwrite)
+        Assert.Equal(arrPrima, Fotografia())
+        '-- crea copia: una seconda macchina con il suo fascicolo
+        ImportaMacchina(sFile, True, enUserFeedback.eUserCreateCopy)
+        Dim dtCopie As DataTable = Leggi("SELECT GUID FROM Macchina WHERE CI = @p0", sCI)
+        Assert.Equal(2, dtCopie.Rows.Count)
+        Dim gCopia As Guid = dtCopie.Rows.Cast(Of DataRow).Select(Function(r) CType(r(0), Guid)).First(Function(x) x <> g("M"))
+        Assert.Equal(2, Leggi("SELECT GUID FROM FascicoloTecnico WHERE GUIDP_Macchina = @p0", gCopia).Rows.Count)
+        Assert.Equal(arrPrima, Fotografia())
+    End Sub
+
+    <Fact>
+    Public Sub ImportazioneSimulata_NonCambiaIlDatabase()
+        Dim sFile As String = EsportaMacchina(1, "CEM")
+        Svuota()
+        ImportaMacchina(sFile, True, bSimula:=True)
+        Assert.Empty(Fotografia())
+    End Sub
+
+    <Fact>
+    Public Sub FileDanneggiatoOEstraneo_Rifiutati()
+        Dim sDanneggiato As String = Path.Combine(sCartella, "rotto.CEM")
+        File.WriteAllBytes(sDanneggiato, New Byte() {31, 139, 8, 0, 1, 2, 3})
+        Assert.Equal(BaseApp.GetString("Non è stato possibile caricare il file."), ImportaMacchina(sDanneggiato, True))
+        Dim sEstraneo As String = Path.Combine(sCartella, "altro.XML")
+        Dim ds As New DataSet("AltroDataSet")
+        ds.Tables.Add("Macchina").Columns.Add("GUID", GetType(Guid))
+        ds.WriteXml(sEstraneo, XmlWriteMode.WriteSchema)
+        Assert.Equal(BaseApp.GetString("Il formato o la versione del file non è valido."), ImportaMacchina(sEstraneo, False))
+    End Sub
+
+    <Fact>
+    Public Sub MacchinaEPUB_LibroValido()
+        Dim sFile As String = EsportaMacchina(3, "EPUB")
+        Using z As New ZipArchive(File.OpenRead(sFile))
+            Assert.Equal("mimetype", z.Entries(0).FullName)
+            Using sr As New StreamReader(z.Entries(0).Open())
+                Assert.Equal("application/epub+zip", sr.ReadToEnd())
+            End Using
+            Dim xContainer As XDocument = XDocument.Load(z.GetEntry("META-INF/container.xml").Open())
+            Dim sOPF As String = xContainer.Descendants().First(Function(x) x.Name.LocalName = "rootfile").Attribute("full-path").Value
+            Dim xOPF As XDocument = XDocument.Load(z.GetEntry(sOPF).Open())
+            Dim arrPagine = xOPF.Descendants().Where(Function(x) x.Name.LocalName = "item").Select(Function(x) "OEBPS/" & x.Attribute("href").Value).ToList()
+            Dim sTesti As String = String.Join("", arrPagine.Select(Function(p) XDocument.Load(z.GetEntry(p).Open()).ToString))
+            Assert.Contains("Pressa idraulica", sTesti)
+            Assert.Contains("Scheda pressa", sTesti)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NormaCEM_EsportataEImportata()
+        Dim sFile As String = Path.Combine(sCartella, "norma.CEM")
+        Dim arrPrima As List(Of String) = Fotografia().Where(Function(s) s.StartsWith("Norma:") OrElse s.StartsWith("Requisito:")).ToList()
+        Using frm As New frmExportNorma
+            frm.Show()
+            Controllo(Of TextBox)(frm, "txtFileName").Text = sFile
+            Dim grd As Framework.UI.ucDataListView = Controllo(Of Framework.UI.ucDataListView)(frm, "grdPreview")
+            grd.SelectedIndex = IndiceDi(grd, g("N"))
+            Controllo(Of Button)(frm, "buOk").PerformClick()
+        End Using
+        Svuota()
+        Using tim As Timer = Rispondi(enUserFeedback.eUserSkip, True), cmd As New DataObjectCommandImpExp("ImportNorma", Nothing, {"Norma", "Statistiche"}), frm As New frmImportNorma(cmd)
+            frm.Show()
+            Controllo(Of TextBox)(frm, "txtFileName").Text = sFile
+            Chiama(frm, "priPreview")
+            Dim grd As Framework.UI.ucDataListView = Controllo(Of Framework.UI.ucDataListView)(frm, "grdPreview")
+            grd.SelectedIndex = IndiceDi(grd, g("N"))
+            Controllo(Of Button)(frm, "buOk").PerformClick()
+        End Using
+        Assert.Equal(arrPrima, Fotografia().Where(Function(s) s.StartsWith("Norma:") OrElse s.StartsWith("Requisito:")).ToList())
+    End Sub
+
+    <Fact>
+    Public Sub RaccoltaXML_EsportataEImportata()
+        Dim sFile As String = Path.Combine(sCartella, "cartelli.XML")
+        Dim arrPrima As List(Of String) = Fotografia().Where(Function(s) s.StartsWith("norCartello:")).ToList()
+        Using frm As New frmExportRaccolta
+            frm.Show()
+            Controllo(Of TextBox)(frm, "txtFileName").Text = sFile
+            Controllo(Of SaveFileDialog)(frm, "diaSave").FilterIndex = 2
+            Controllo(Of Button)(frm, "buOk").Enabled = True
+            Controllo(Of Button)(frm, "buOk").PerformClick()
+        End Using
+        Svuota()
+        Using tim As Timer = Rispondi(enUserFeedback.eUserSkip, True), cmd As New DataObjectCommandImpExp("ImportRaccolta", Nothing, {"norCartello", "Statistiche"}), frm As New frmImportRaccolta(cmd)
+            frm.Show()
+            Controllo(Of TextBox)(frm, "txtFileName").Text = sFile
+            cmd.isCompress = False
+            Chiama(frm, "priPreview")
+            Controllo(Of Button)(frm, "buOk").PerformClick()
+        End Using
+        Assert.Equal(arrPrima, Fotografia().Where(Function(s) s.StartsWith("norCartello:")).ToList())
+    End Sub
+
+    Private Shared Function IndiceDi(ByVal grd As Framework.UI.ucDataListView, ByVal gGUID As Guid) As Integer
+        For i As Integer = 0 To grd.Items.Count - 1
+            grd.SelectedIndex = i
+            If grd.SelectedGUID = gGUID Then Return i
+        Next
+        Return -1
+    End Function
+
+End Class
