@@ -18,6 +18,8 @@ Namespace Core.WinManager
         Private dpMain As DockPanel
         ' I pannelli IWinManagerHelper agganciati al DockPanel da Init
         Private lstHelpers As New List(Of IWinManagerHelper)
+        ' Le finestre MAN e DOC aperte da WinMan
+        Private lstFinestre As New List(Of Form)
 
         Public Shared ReadOnly Property Current() As WinMan
             Get
@@ -58,6 +60,9 @@ Namespace Core.WinManager
         Public Sub Reset()
             RaiseEvent eResetDockPanel()
             lstHelpers.Clear()
+            For Each frm As Form In lstFinestre.ToArray
+                frm.Close()
+            Next
         End Sub
 
 #End Region
@@ -79,20 +84,73 @@ Namespace Core.WinManager
         ''' Rende True se la finestra è stata aperta.
         ''' </summary>
         Public Function OpenPRO(ByVal e As OpenProFormEventArgs) As Boolean
-            Return False
+            Dim frm As frmPro
+            Try
+                frm = New frmPro(e)
+            Catch ex As Exception
+                BaseApp.Current.EventMan.Generate(ex)
+                BaseApp.Current.EventMan.Display()
+                Return False
+            End Try
+            Using frm
+                If Not CheckAuthorization(frm) Then Return False
+                e.FormResult = frm.ShowDialog(priProprietario)
+            End Using
+            Return True
         End Function
 
+        ''' <summary>
+        ''' Apre la finestra gestione, o porta avanti quella già aperta con la stessa richiesta.
+        ''' </summary>
         Public Sub OpenMAN(ByVal e As OpenManFormEventArgs)
+            For Each frm As frmMan In lstFinestre.OfType(Of frmMan)()
+                With frm.Args
+                    If .Object = e.Object AndAlso .ObjectParent = e.ObjectParent AndAlso .Filter = e.Filter AndAlso Object.Equals(.Parametro("GUIDP"), e.Parametro("GUIDP")) Then
+                        frm.Activate()
+                        Return
+                    End If
+                End With
+            Next
+            Try
+                priMostra(New frmMan(e))
+            Catch ex As Exception
+                BaseApp.Current.EventMan.Generate(ex)
+                BaseApp.Current.EventMan.Display()
+            End Try
         End Sub
 
+        ''' <summary>
+        ''' Apre il documento, o porta avanti quello già aperto; GUIDSEL ne seleziona una riga.
+        ''' </summary>
         Public Sub OpenDOC(ByVal e As OpenDocFormEventArgs)
+            Dim frmD As frmDoc = lstFinestre.OfType(Of frmDoc)().FirstOrDefault(Function(f) f.Oggetto = e.Object AndAlso f.GUID = e.GUID)
+            Try
+                If frmD Is Nothing Then
+                    frmD = New frmDoc(e.Object, e.GUID)
+                    If Not priMostra(frmD) Then Return
+                Else
+                    frmD.Activate()
+                End If
+                If e.Parametro("GUIDSEL") IsNot Nothing Then frmD.Seleziona(CType(e.Parametro("GUIDSEL"), Guid))
+            Catch ex As Exception
+                BaseApp.Current.EventMan.Generate(ex)
+                BaseApp.Current.EventMan.Display()
+            End Try
         End Sub
 
         ''' <summary>
         ''' Ricrea un documento dalla sua stringa di persistenza "frmDoc,oggetto,GUID".
         ''' </summary>
         Public Function GetDocRef(ByVal sObject As String, ByVal sGUID As String) As IDockContent
-            Return Nothing
+            Try
+                Dim frm As New frmDoc(sObject, New Guid(sGUID))
+                If Not CheckAuthorization(frm) Then Return Nothing
+                priRegistra(frm)
+                Return frm
+            Catch ex As Exception
+                BaseApp.Current.EventMan.Generate(ex)
+                Return Nothing
+            End Try
         End Function
 
         ''' <summary>
@@ -100,6 +158,42 @@ Namespace Core.WinManager
         ''' </summary>
         Public Function CheckAuthorization(ByVal frm As Form) As Boolean
             Return frm IsNot Nothing
+        End Function
+
+        ' Mostra una finestra MAN o DOC nel DockPanel (da sola senza DockPanel), se l'utente può aprirla
+        Private Function priMostra(ByVal frm As DockContent) As Boolean
+            If Not CheckAuthorization(frm) Then
+                frm.Dispose()
+                Return False
+            End If
+            priRegistra(frm)
+            If dpMain Is Nothing Then frm.Show() Else frm.Show(dpMain)
+            Return True
+        End Function
+
+        Private Sub priRegistra(ByVal frm As Form)
+            lstFinestre.Add(frm)
+            AddHandler frm.FormClosed, Sub(s As Object, ea As FormClosedEventArgs) lstFinestre.Remove(CType(s, Form))
+        End Sub
+
+        Private Function priProprietario() As Form
+            If dpMain Is Nothing Then Return Nothing
+            Return TryCast(CObj(dpMain), Control).FindForm
+        End Function
+
+        ''' <summary>
+        ''' La tabella di un oggetto: il nome stesso, salvo i documenti del fascicolo e le check list.
+        ''' </summary>
+        Friend Shared Function Tabella(ByVal sObject As String) As String
+            Select Case sObject.ToUpper
+                Case "DOCFTAS"
+                    Return "docFTASScheda"
+                Case "DOCFTMC"
+                    Return "docFTMCDato"
+                Case "CHECKLIST"
+                    Return "Norma"
+            End Select
+            Return sObject
         End Function
 
 #End Region

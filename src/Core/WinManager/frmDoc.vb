@@ -1,0 +1,144 @@
+Imports Jallavik.Framework.App
+Imports Jallavik.Framework.UI.Docking
+
+Namespace Core.WinManager
+
+    ''' <summary>
+    ''' Finestra documento (DOC): le righe della tabella dell'oggetto per il GUID (tutte con il GUID vuoto)
+    ''' in una griglia modificabile. isModi dice se ci sono modifiche da salvare, UpdateItem le salva.
+    ''' Si ricrea dalla stringa di persistenza "frmDoc,oggetto,GUID".
+    ''' </summary>
+    Public Class frmDoc
+        Inherits DockContent
+
+        Private dati As clOggettoDati
+        Private sOggetto As String
+        Private gGUID As Guid
+        Private sColonnaChiave As String
+        Private WithEvents grdRighe As New DataGridView
+        Private WithEvents tbrSave As New ToolStripButton
+        Private WithEvents tbrDel As New ToolStripButton
+
+        Public Sub New(ByVal sOggetto As String, ByVal gGUID As Guid)
+            Me.sOggetto = sOggetto
+            Me.gGUID = gGUID
+            ' Il documento di una norma sono i suoi requisiti
+            dati = New clOggettoDati(If(sOggetto = "Norma", "Requisito", sOggetto))
+            ' Le righe del documento sono i figli del GUID; senza padre nella tabella, la riga stessa
+            If gGUID <> Guid.Empty Then sColonnaChiave = If(dati.ColonnaPadre, "GUID")
+            InitializeComponent()
+            dati.Carica(sColonnaChiave, gGUID)
+            grdRighe.DataSource = dati.Righe
+            For Each col As DataGridViewColumn In grdRighe.Columns
+                col.Visible = col.ValueType IsNot GetType(Guid)
+                col.HeaderText = BaseApp.GetString(col.DataPropertyName)
+            Next
+        End Sub
+
+        Public ReadOnly Property Oggetto() As String
+            Get
+                Return sOggetto
+            End Get
+        End Property
+
+        Public ReadOnly Property GUID() As Guid
+            Get
+                Return gGUID
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Le righe del documento.
+        ''' </summary>
+        Public ReadOnly Property Righe() As DataTable
+            Get
+                Return dati.Righe
+            End Get
+        End Property
+
+        Private Sub InitializeComponent()
+            Me.Text = BaseApp.GetString(sOggetto)
+            Me.TabText = Me.Text
+
+            Dim tbrDoc As New ToolStrip
+            tbrSave.Text = BaseApp.GetString("Salva")
+            tbrDel.Text = BaseApp.GetString("Elimina")
+            tbrDoc.Items.AddRange(New ToolStripItem() {tbrSave, tbrDel})
+
+            grdRighe.Dock = DockStyle.Fill
+            grdRighe.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.DisplayedCells
+
+            Me.Controls.Add(grdRighe)
+            Me.Controls.Add(tbrDoc)
+            Me.ClientSize = New Size(640, 400)
+        End Sub
+
+        ''' <summary>
+        ''' Seleziona la riga con il GUID dato (il parametro GUIDSEL).
+        ''' </summary>
+        Public Sub Seleziona(ByVal gSel As Guid)
+            For Each r As DataGridViewRow In grdRighe.Rows
+                If r.DataBoundItem IsNot Nothing AndAlso CType(r.DataBoundItem, DataRowView)("GUID").Equals(gSel) Then
+                    grdRighe.CurrentCell = r.Cells(grdRighe.Columns.GetFirstColumn(DataGridViewElementStates.Visible).Index)
+                    Exit For
+                End If
+            Next
+        End Sub
+
+        ''' <summary>
+        ''' Ci sono modifiche non salvate?
+        ''' </summary>
+        Public ReadOnly Property isModi() As Boolean
+            Get
+                Me.Validate()
+                Return dati.ds.HasChanges
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Salva le modifiche; rende False, con l'evento generato, se il salvataggio non riesce.
+        ''' </summary>
+        Public Function UpdateItem() As Boolean
+            Me.Validate()
+            grdRighe.EndEdit()
+            Return dati.Salva()
+        End Function
+
+        Protected Overrides Function GetPersistString() As String
+            Return "frmDoc," & sOggetto & "," & gGUID.ToString
+        End Function
+
+        ' Le righe nuove ricevono il loro GUID e la chiave del documento
+        Private Sub grdRighe_DefaultValuesNeeded(ByVal sender As Object, ByVal e As DataGridViewRowEventArgs) Handles grdRighe.DefaultValuesNeeded
+            Dim drv As DataRowView = TryCast(e.Row.DataBoundItem, DataRowView)
+            If drv Is Nothing Then Return
+            drv("GUID") = Guid.NewGuid
+            If sColonnaChiave IsNot Nothing AndAlso sColonnaChiave <> "GUID" Then drv(sColonnaChiave) = gGUID
+        End Sub
+
+        Private Sub tbrSave_Click(ByVal sender As Object, ByVal e As EventArgs) Handles tbrSave.Click
+            If Not UpdateItem() Then BaseApp.Current.EventMan.Display()
+        End Sub
+
+        Private Sub tbrDel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles tbrDel.Click
+            For Each r As DataGridViewRow In grdRighe.SelectedRows
+                If Not r.IsNewRow Then grdRighe.Rows.Remove(r)
+            Next
+        End Sub
+
+        Private Sub frmDoc_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
+            If e.Cancel OrElse Not isModi Then Return
+            Select Case MessageBox.Show(Me, BaseApp.GetString("Salvare le modifiche?"), Me.Text, MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
+                Case DialogResult.Yes
+                    If Not UpdateItem() Then
+                        BaseApp.Current.EventMan.Display()
+                        e.Cancel = True
+                    End If
+                Case DialogResult.Cancel
+                    e.Cancel = True
+            End Select
+        End Sub
+
+    End Class
+
+End Namespace

@@ -1,0 +1,152 @@
+Imports Jallavik.Framework.App
+Imports Jallavik.Framework.UI.Docking
+
+Namespace Core.WinManager
+
+    ''' <summary>
+    ''' Finestra gestione (MAN): le righe dell'oggetto elencato sotto il padre (GUIDP), con il filtro e i
+    ''' Parameters ORDER, TitleWin/TitleBig, ICON32, GUIDSEL e ADMIN.NEW/ADMIN.DEL. Apre la finestra
+    ''' proprietà di una riga, ne crea di nuove ed elimina.
+    ''' </summary>
+    Public Class frmMan
+        Inherits DockContent
+
+        Private dati As clOggettoDati
+        Private eArgs As OpenManFormEventArgs
+        Private sColonnaPadre As String
+        Private gPadre As Guid = Guid.Empty
+        Private dvRighe As DataView
+        Private WithEvents grdRighe As New DataGridView
+        Private WithEvents tbrNew As New ToolStripButton
+        Private WithEvents tbrProp As New ToolStripButton
+        Private WithEvents tbrDel As New ToolStripButton
+
+        Public Sub New(ByVal e As OpenManFormEventArgs)
+            eArgs = e
+            dati = New clOggettoDati(e.ObjectListed)
+            If e.Parametro("GUIDP") IsNot Nothing Then gPadre = CType(e.Parametro("GUIDP"), Guid)
+            ' ("Azienda","Progetto") elenca i progetti con GUIDP_Azienda = GUIDP
+            If e.ObjectParent <> String.Empty AndAlso dati.Righe.Columns.Contains("GUIDP_" & e.Object) Then sColonnaPadre = "GUIDP_" & e.Object
+            InitializeComponent()
+            Ricarica()
+            If e.Parametro("GUIDSEL") IsNot Nothing Then priSeleziona(CType(e.Parametro("GUIDSEL"), Guid))
+        End Sub
+
+        ''' <summary>
+        ''' La richiesta che ha aperto la finestra.
+        ''' </summary>
+        Public ReadOnly Property Args() As OpenManFormEventArgs
+            Get
+                Return eArgs
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' La vista delle righe elencate, filtrate e ordinate.
+        ''' </summary>
+        Public ReadOnly Property Righe() As DataView
+            Get
+                Return dvRighe
+            End Get
+        End Property
+
+        Private Sub InitializeComponent()
+            Dim sTitolo As String = If(eArgs.Parametro("TitleWin"), BaseApp.GetString("Gestione") & " " & BaseApp.GetString(dati.Oggetto))
+            Me.Text = sTitolo
+            Me.TabText = sTitolo
+
+            Dim panTitolo As New Panel
+            panTitolo.Dock = DockStyle.Top
+            panTitolo.Height = 44
+            Dim picIcona As New PictureBox
+            picIcona.SetBounds(6, 6, 32, 32)
+            picIcona.Image = TryCast(eArgs.Parametro("ICON32"), Image)
+            Dim labTitolo As New Label
+            labTitolo.SetBounds(44, 6, 600, 32)
+            labTitolo.Font = New Font(Me.Font.FontFamily, 14, FontStyle.Bold)
+            labTitolo.Text = If(eArgs.Parametro("TitleBig"), sTitolo)
+            panTitolo.Controls.Add(picIcona)
+            panTitolo.Controls.Add(labTitolo)
+
+            Dim tbrMan As New ToolStrip
+            tbrNew.Text = BaseApp.GetString("Nuovo")
+            tbrProp.Text = BaseApp.GetString("Proprietà")
+            tbrDel.Text = BaseApp.GetString("Elimina")
+            tbrNew.Enabled = Not Object.Equals(eArgs.Parametro("ADMIN.NEW"), False)
+            tbrDel.Enabled = Not Object.Equals(eArgs.Parametro("ADMIN.DEL"), False)
+            tbrMan.Items.AddRange(New ToolStripItem() {tbrNew, tbrProp, tbrDel})
+
+            grdRighe.Dock = DockStyle.Fill
+            grdRighe.ReadOnly = True
+            grdRighe.AllowUserToAddRows = False
+            grdRighe.AllowUserToDeleteRows = False
+            grdRighe.SelectionMode = DataGridViewSelectionMode.FullRowSelect
+            grdRighe.MultiSelect = False
+            grdRighe.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.DisplayedCells
+
+            Me.Controls.Add(grdRighe)
+            Me.Controls.Add(tbrMan)
+            Me.Controls.Add(panTitolo)
+            Me.ClientSize = New Size(640, 400)
+        End Sub
+
+        ''' <summary>
+        ''' Rilegge le righe dal database.
+        ''' </summary>
+        Public Sub Ricarica()
+            dati.Carica(sColonnaPadre, gPadre)
+            dvRighe = New DataView(dati.Righe, eArgs.Filter, If(eArgs.Parametro("ORDER"), String.Empty), DataViewRowState.CurrentRows)
+            grdRighe.DataSource = dvRighe
+            For Each col As DataGridViewColumn In grdRighe.Columns
+                col.Visible = col.ValueType IsNot GetType(Guid)
+                col.HeaderText = BaseApp.GetString(col.DataPropertyName)
+            Next
+        End Sub
+
+        Private Sub priSeleziona(ByVal gGUID As Guid)
+            For Each r As DataGridViewRow In grdRighe.Rows
+                If CType(r.DataBoundItem, DataRowView)("GUID").Equals(gGUID) Then
+                    r.Selected = True
+                    Exit For
+                End If
+            Next
+        End Sub
+
+        Private Function priRigaSelezionata() As DataRowView
+            If grdRighe.SelectedRows.Count = 0 Then Return Nothing
+            Return CType(grdRighe.SelectedRows(0).DataBoundItem, DataRowView)
+        End Function
+
+        Private Sub priApri(ByVal e As OpenProFormEventArgs)
+            If WinMan.Current.OpenPRO(e) AndAlso e.FormResult = DialogResult.OK Then
+                Ricarica()
+                priSeleziona(e.GUID)
+            End If
+        End Sub
+
+        Private Sub tbrNew_Click(ByVal sender As Object, ByVal e As EventArgs) Handles tbrNew.Click
+            Dim ea As New OpenProFormEventArgs(dati.Oggetto)
+            If sColonnaPadre IsNot Nothing Then ea.Parameters.Add(sColonnaPadre, gPadre)
+            For Each sTipo As String In New String() {"Tipo", "TIPO"}
+                If eArgs.Parametro(sTipo) IsNot Nothing Then ea.Parameters(sTipo) = eArgs.Parametro(sTipo)
+            Next
+            priApri(ea)
+        End Sub
+
+        Private Sub tbrProp_Click(ByVal sender As Object, ByVal e As EventArgs) Handles tbrProp.Click, grdRighe.DoubleClick
+            Dim drv As DataRowView = priRigaSelezionata()
+            If drv IsNot Nothing Then priApri(New OpenProFormEventArgs(dati.Oggetto, CType(drv("GUID"), Guid)))
+        End Sub
+
+        Private Sub tbrDel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles tbrDel.Click
+            Dim drv As DataRowView = priRigaSelezionata()
+            If drv Is Nothing Then Return
+            If MessageBox.Show(Me, BaseApp.GetString("Eliminare l'elemento selezionato?"), Me.Text, MessageBoxButtons.YesNo, MessageBoxIcon.Question) <> DialogResult.Yes Then Return
+            drv.Row.Delete()
+            If Not dati.Salva() Then BaseApp.Current.EventMan.Display()
+            Ricarica()
+        End Sub
+
+    End Class
+
+End Namespace

@@ -1,0 +1,170 @@
+Imports Jallavik.Framework.App
+
+Namespace Core.WinManager
+
+    ''' <summary>
+    ''' Finestra proprietà (PRO) di un oggetto: una riga della sua tabella, nuova o per GUID, con un campo
+    ''' per colonna. I Parameters impostano le colonne della riga nuova (TIPO/Tipo, GUIDP per la chiave del
+    ''' padre...). OK salva la riga e la sua Statistiche.
+    ''' </summary>
+    Public Class frmPro
+        Inherits Form
+
+        Private dati As clOggettoDati
+        Private drRiga As DataRow
+        Private boNuova As Boolean
+        Private dicCampi As New Dictionary(Of String, Control)
+        Private tlpCampi As New TableLayoutPanel
+        Private WithEvents buOk As New Button
+        Private WithEvents buCancel As New Button
+
+        Public Sub New(ByVal e As OpenProFormEventArgs)
+            dati = New clOggettoDati(e.Object)
+            If e.GUID <> Guid.Empty Then
+                dati.Carica("GUID", e.GUID)
+                drRiga = dati.Righe.Rows.Find(e.GUID)
+            End If
+            If drRiga Is Nothing Then
+                boNuova = True
+                drRiga = dati.NuovaRiga
+                priImpostaParametri(e.Parameters)
+            End If
+            InitializeComponent()
+        End Sub
+
+        ''' <summary>
+        ''' Il nome dell'oggetto della finestra.
+        ''' </summary>
+        Public ReadOnly Property Oggetto() As String
+            Get
+                Return dati.Oggetto
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' La riga modificata dalla finestra.
+        ''' </summary>
+        Public ReadOnly Property Riga() As DataRow
+            Get
+                Return drRiga
+            End Get
+        End Property
+
+        Private Sub priImpostaParametri(ByVal dicPara As Dictionary(Of String, Object))
+            If dicPara Is Nothing Then Return
+            For Each kv As KeyValuePair(Of String, Object) In dicPara
+                Dim sColonna As String = If(kv.Key = "GUIDP", dati.ColonnaPadre, kv.Key)
+                ' DataColumnCollection cerca i nomi senza distinguere le maiuscole: TIPO imposta Tipo
+                If sColonna IsNot Nothing AndAlso dati.Righe.Columns.Contains(sColonna) AndAlso sColonna <> "GUID" Then
+                    drRiga(sColonna) = If(kv.Value, DBNull.Value)
+                End If
+            Next
+        End Sub
+
+        Private Sub InitializeComponent()
+            Me.Text = BaseApp.GetString("Proprietà") & " - " & BaseApp.GetString(dati.Oggetto)
+            Me.StartPosition = FormStartPosition.CenterParent
+            Me.FormBorderStyle = FormBorderStyle.FixedDialog
+            Me.MinimizeBox = False
+            Me.MaximizeBox = False
+            Me.ShowInTaskbar = False
+            Me.ClientSize = New Size(460, 120)
+
+            tlpCampi.ColumnCount = 2
+            tlpCampi.ColumnStyles.Add(New ColumnStyle(SizeType.Absolute, 140))
+            tlpCampi.ColumnStyles.Add(New ColumnStyle(SizeType.Percent, 100))
+            tlpCampi.Dock = DockStyle.Fill
+            tlpCampi.AutoScroll = True
+            tlpCampi.Padding = New Padding(8)
+
+            For Each c As DataColumn In dati.Righe.Columns
+                ' Le chiavi (GUID e GUIDP_) non si scrivono a mano: vengono dai Parameters
+                If c.DataType Is GetType(Guid) OrElse c.DataType Is GetType(Byte()) Then Continue For
+                Dim ctl As Control
+                If c.DataType Is GetType(Boolean) Then
+                    Dim chk As New CheckBox
+                    chk.Checked = Not drRiga.IsNull(c) AndAlso CBool(drRiga(c))
+                    ctl = chk
+                ElseIf c.DataType Is GetType(DateTime) Then
+                    Dim dtp As New DateTimePicker
+                    dtp.ShowCheckBox = True
+                    If drRiga.IsNull(c) Then dtp.Checked = False Else dtp.Value = CDate(drRiga(c))
+                    ctl = dtp
+                Else
+                    Dim txt As New TextBox
+                    txt.Text = drRiga(c).ToString
+                    If c.ColumnName = "DS" Then
+                        txt.Multiline = True
+                        txt.ScrollBars = ScrollBars.Vertical
+                        txt.Height = 60
+                    End If
+                    ctl = txt
+                End If
+                ctl.Name = "txt" & c.ColumnName
+                ctl.Dock = DockStyle.Fill
+                Dim lab As New Label
+                lab.Text = BaseApp.GetString(c.ColumnName)
+                lab.TextAlign = ContentAlignment.MiddleLeft
+                lab.Dock = DockStyle.Fill
+                tlpCampi.Controls.Add(lab)
+                tlpCampi.Controls.Add(ctl)
+                dicCampi.Add(c.ColumnName, ctl)
+                Me.ClientSize = New Size(460, Math.Min(600, Me.ClientSize.Height + ctl.Height + 6))
+            Next
+
+            Dim panBottoni As New FlowLayoutPanel
+            panBottoni.FlowDirection = FlowDirection.RightToLeft
+            panBottoni.Dock = DockStyle.Bottom
+            panBottoni.Height = 36
+            buCancel.Text = BaseApp.GetString("Annulla")
+            buCancel.DialogResult = DialogResult.Cancel
+            buOk.Text = BaseApp.GetString("OK")
+            panBottoni.Controls.Add(buCancel)
+            panBottoni.Controls.Add(buOk)
+
+            Me.Controls.Add(tlpCampi)
+            Me.Controls.Add(panBottoni)
+            Me.AcceptButton = buOk
+            Me.CancelButton = buCancel
+        End Sub
+
+        ''' <summary>
+        ''' Riporta i campi nella riga; rende False se un valore non è del tipo della colonna.
+        ''' </summary>
+        Private Function priLeggiCampi() As Boolean
+            For Each kv As KeyValuePair(Of String, Control) In dicCampi
+                Dim c As DataColumn = dati.Righe.Columns(kv.Key)
+                Try
+                    If TypeOf kv.Value Is CheckBox Then
+                        drRiga(c) = CType(kv.Value, CheckBox).Checked
+                    ElseIf TypeOf kv.Value Is DateTimePicker Then
+                        With CType(kv.Value, DateTimePicker)
+                            drRiga(c) = If(.Checked, CObj(.Value), DBNull.Value)
+                        End With
+                    ElseIf kv.Value.Text = String.Empty AndAlso c.DataType IsNot GetType(String) Then
+                        drRiga(c) = DBNull.Value
+                    ElseIf kv.Value.Text <> drRiga(c).ToString Then
+                        drRiga(c) = Convert.ChangeType(kv.Value.Text, c.DataType)
+                    End If
+                Catch ex As Exception
+                    kv.Value.Focus()
+                    Return False
+                End Try
+            Next
+            Return True
+        End Function
+
+        Private Sub buOk_Click(ByVal sender As Object, ByVal e As EventArgs) Handles buOk.Click
+            If Not priLeggiCampi() Then Return
+            ' Se il salvataggio non riesce la riga nuova resta nella tabella per il tentativo successivo
+            If boNuova AndAlso drRiga.RowState = DataRowState.Detached Then dati.Righe.Rows.Add(drRiga)
+            If dati.Salva() Then
+                Me.DialogResult = DialogResult.OK
+            Else
+                BaseApp.Current.EventMan.Display()
+            End If
+        End Sub
+
+    End Class
+
+End Namespace
