@@ -1,5 +1,6 @@
 Imports Jallavik.Framework.App
 Imports Jallavik.Framework.UI.Docking
+Imports Jallavik.Framework.Users
 
 Namespace Core.WinManager
 
@@ -40,7 +41,8 @@ Namespace Core.WinManager
             RaiseEvent eLoadDockPanel(dp, boCaricato)
             If Not boCaricato Then RaiseEvent eInitDockPanel(dp)
             lstHelpers.Clear()
-            priFindHelpers(TryCast(CObj(dp), Control))
+            ' I pannelli stanno nelle aree che il DockPanel apre sul suo form
+            priFindHelpers(TryCast(CObj(dp), Control).FindForm)
         End Sub
 
         Private Sub priFindHelpers(ByVal ctl As Control)
@@ -157,7 +159,30 @@ Namespace Core.WinManager
         ''' L'utente corrente può aprire la finestra?
         ''' </summary>
         Public Function CheckAuthorization(ByVal frm As Form) As Boolean
-            Return frm IsNot Nothing
+            Dim u As clUtente = clUtente.CurrentUser
+            If frm Is Nothing OrElse u Is Nothing OrElse Not u.IsLogged OrElse u.Ruolo = enRuoliUtente.Nothing Then Return False
+            Dim sOggetto As String = Nothing
+            If TypeOf frm Is frmPro Then sOggetto = CType(frm, frmPro).Oggetto
+            If TypeOf frm Is frmMan Then sOggetto = CType(frm, frmMan).Args.ObjectListed
+            If TypeOf frm Is frmDoc Then sOggetto = CType(frm, frmDoc).Oggetto
+            Select Case sOggetto
+                Case "UtenteConfigurazione"
+                    ' la configurazione dal vivo (about:config) è del solo Root
+                    Return u.Ruolo >= enRuoliUtente.Root
+                Case "Utente"
+                    ' gli utenti si gestiscono dall'amministratore in su; le proprie proprietà le apre ognuno
+                    If TypeOf frm Is frmPro AndAlso u.UserGUID.Equals(CType(frm, frmPro).Riga("GUID")) Then Return True
+                    Return u.Ruolo >= enRuoliUtente.Administrator
+            End Select
+            If TypeOf frm Is frmPro AndAlso u.Ruolo = enRuoliUtente.Guest Then
+                ' l'ospite modifica soltanto i progetti concessi (EditProgetto per GUID)
+                If sOggetto <> "Progetto" Then Return False
+                Dim auth As clAutorizzazioneUtente = u.GetAuthorization(enumAuthorizations.EditProgetto)
+                Dim dic As Dictionary(Of Guid, enValoreAutorizzazione) = If(auth Is Nothing, Nothing, auth.GetGUIDDictionary)
+                Dim v As enValoreAutorizzazione
+                Return dic IsNot Nothing AndAlso dic.TryGetValue(CType(CType(frm, frmPro).Riga("GUID"), Guid), v) AndAlso v <> enValoreAutorizzazione.Mai
+            End If
+            Return True
         End Function
 
         ' Mostra una finestra MAN o DOC nel DockPanel (da sola senza DockPanel), se l'utente può aprirla

@@ -5,7 +5,7 @@ Imports Jallavik.Macchine.Datasets
 Namespace Core.WinManager
 
     ''' <summary>
-    ''' Le righe della tabella di un oggetto, lette e salvate con la sua Statistiche attraverso i data object:
+    ''' Le righe della tabella di un oggetto, lette e salvate con le loro Statistiche attraverso i data object:
     ''' il lavoro comune alle finestre PRO, MAN e DOC.
     ''' </summary>
     Friend Class clOggettoDati
@@ -21,6 +21,8 @@ Namespace Core.WinManager
             ' Le righe nuove precedono la loro Statistiche: i vincoli si verificano nel database.
             ds.EnforceConstraints = False
             oDati = New DataObjectFactory("cemfu", Application.StartupPath).Create(Tabella)
+            ' Una tabella che il DataSet tipizzato non ha riceve le sue colonne da una lettura senza righe
+            If Not ds.Tables.Contains(Tabella) Then Carica("GUID", Guid.Empty)
         End Sub
 
         Public ReadOnly Property Righe() As DataTable
@@ -52,7 +54,7 @@ Namespace Core.WinManager
         End Function
 
         ''' <summary>
-        ''' Una riga nuova con un GUID nuovo e la sua riga Statistiche.
+        ''' Una riga nuova, staccata, con un GUID nuovo.
         ''' </summary>
         Public Function NuovaRiga() As DataRow
             Dim dr As DataRow = Righe.NewRow
@@ -61,52 +63,11 @@ Namespace Core.WinManager
         End Function
 
         ''' <summary>
-        ''' Prima del salvataggio: le righe aggiunte ricevono la loro riga Statistiche, quelle modificate
-        ''' ne aggiornano data, utente e contatore; le Statistiche delle righe eliminate sono eliminate.
-        ''' </summary>
-        Private Sub priStatistiche()
-            Dim sUtente As String = String.Empty
-            If Framework.Users.clUtente.CurrentUser IsNot Nothing Then sUtente = Framework.Users.clUtente.CurrentUser.Campi("CI")
-            For Each dr As DataRow In Righe.Rows
-                Dim gRiga As Guid
-                If dr.RowState = DataRowState.Deleted Then
-                    gRiga = CType(dr("GUID", DataRowVersion.Original), Guid)
-                Else
-                    gRiga = CType(dr("GUID"), Guid)
-                End If
-                Dim drStat As cemfuDataSet.StatisticheRow = ds.Statistiche.FindByGUID(gRiga)
-                Select Case dr.RowState
-                    Case DataRowState.Added
-                        If drStat Is Nothing Then
-                            drStat = ds.Statistiche.NewStatisticheRow
-                            drStat.GUID = gRiga
-                            drStat.Tabella = Tabella
-                            drStat.dtCreazione = Now
-                            drStat.UtenteCreazioneCI = sUtente
-                            drStat.ContatoreModifiche = 0
-                            drStat.dtModifica = Now
-                            drStat.UtenteModificaCI = sUtente
-                            ds.Statistiche.AddStatisticheRow(drStat)
-                        End If
-                    Case DataRowState.Modified
-                        If drStat IsNot Nothing Then
-                            drStat.dtModifica = Now
-                            drStat.UtenteModificaCI = sUtente
-                            drStat.ContatoreModifiche = If(drStat.IsContatoreModificheNull, 0, drStat.ContatoreModifiche) + 1
-                        End If
-                    Case DataRowState.Deleted
-                        If drStat IsNot Nothing Then drStat.Delete()
-                End Select
-            Next
-        End Sub
-
-        ''' <summary>
-        ''' Salva le modifiche della tabella e delle Statistiche. Rende False, con l'evento generato, se il
+        ''' Salva le modifiche della tabella; il data object tiene le righe Statistiche. Rende False, con l'evento generato, se il
         ''' salvataggio non riesce.
         ''' </summary>
         Public Function Salva() As Boolean
             Try
-                priStatistiche()
                 oDati.Update(ds, New DataObjectCommand("Update" & Tabella, Nothing, "Statistiche", Tabella))
                 ds.AcceptChanges()
                 Return True

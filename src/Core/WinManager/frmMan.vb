@@ -24,9 +24,11 @@ Namespace Core.WinManager
         Public Sub New(ByVal e As OpenManFormEventArgs)
             eArgs = e
             dati = New clOggettoDati(e.ObjectListed)
-            If e.Parametro("GUIDP") IsNot Nothing Then gPadre = CType(e.Parametro("GUIDP"), Guid)
-            ' ("Azienda","Progetto") elenca i progetti con GUIDP_Azienda = GUIDP
-            If e.ObjectParent <> String.Empty AndAlso dati.Righe.Columns.Contains("GUIDP_" & e.Object) Then sColonnaPadre = "GUIDP_" & e.Object
+            ' ("Azienda","Progetto") elenca i progetti con GUIDP_Azienda = GUIDP; senza GUIDP tutta la tabella
+            If e.ObjectParent <> String.Empty AndAlso e.Parametro("GUIDP") IsNot Nothing Then
+                gPadre = CType(e.Parametro("GUIDP"), Guid)
+                sColonnaPadre = "GUIDP_" & e.Object
+            End If
             InitializeComponent()
             Ricarica()
             If e.Parametro("GUIDSEL") IsNot Nothing Then priSeleziona(CType(e.Parametro("GUIDSEL"), Guid))

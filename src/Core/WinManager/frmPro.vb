@@ -20,10 +20,9 @@ Namespace Core.WinManager
 
         Public Sub New(ByVal e As OpenProFormEventArgs)
             dati = New clOggettoDati(e.Object)
-            If e.GUID <> Guid.Empty Then
-                dati.Carica("GUID", e.GUID)
-                drRiga = dati.Righe.Rows.Find(e.GUID)
-            End If
+            ' Con il GUID vuoto non si legge alcuna riga, ma la tabella riceve le sue colonne
+            dati.Carica("GUID", e.GUID)
+            If e.GUID <> Guid.Empty Then drRiga = dati.Righe.Rows.Find(e.GUID)
             If drRiga Is Nothing Then
                 boNuova = True
                 drRiga = dati.NuovaRiga
