@@ -30,9 +30,10 @@ Namespace Core.WinManager
             dati.Carica(sColonnaChiave, gGUID)
             grdRighe.DataSource = dati.Righe
             For Each col As DataGridViewColumn In grdRighe.Columns
-                col.Visible = col.ValueType IsNot GetType(Guid)
+                col.Visible = dati.Righe.Columns(col.DataPropertyName).DataType IsNot GetType(Guid)
                 col.HeaderText = BaseApp.GetString(col.DataPropertyName)
             Next
+            grdRighe.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.DisplayedCells)
         End Sub
 
         Public ReadOnly Property Oggetto() As String
@@ -66,7 +67,6 @@ Namespace Core.WinManager
             tbrDoc.Items.AddRange(New ToolStripItem() {tbrSave, tbrDel})
 
             grdRighe.Dock = DockStyle.Fill
-            grdRighe.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.DisplayedCells
 
             Me.Controls.Add(grdRighe)
             Me.Controls.Add(tbrDoc)

@@ -84,7 +84,6 @@ Namespace Core.WinManager
             grdRighe.AllowUserToDeleteRows = False
             grdRighe.SelectionMode = DataGridViewSelectionMode.FullRowSelect
             grdRighe.MultiSelect = False
-            grdRighe.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.DisplayedCells
 
             Me.Controls.Add(grdRighe)
             Me.Controls.Add(tbrMan)
@@ -100,9 +99,10 @@ Namespace Core.WinManager
             dvRighe = New DataView(dati.Righe, eArgs.Filter, If(eArgs.Parametro("ORDER"), String.Empty), DataViewRowState.CurrentRows)
             grdRighe.DataSource = dvRighe
             For Each col As DataGridViewColumn In grdRighe.Columns
-                col.Visible = col.ValueType IsNot GetType(Guid)
+                col.Visible = dati.Righe.Columns(col.DataPropertyName).DataType IsNot GetType(Guid)
                 col.HeaderText = BaseApp.GetString(col.DataPropertyName)
             Next
+            grdRighe.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.DisplayedCells)
         End Sub
 
         Private Sub priSeleziona(ByVal gGUID As Guid)
