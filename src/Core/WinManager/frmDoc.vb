@@ -29,11 +29,6 @@ Namespace Core.WinManager
             InitializeComponent()
             dati.Carica(sColonnaChiave, gGUID)
             grdRighe.DataSource = dati.Righe
-            For Each col As DataGridViewColumn In grdRighe.Columns
-                col.Visible = dati.Righe.Columns(col.DataPropertyName).DataType IsNot GetType(Guid)
-                col.HeaderText = BaseApp.GetString(col.DataPropertyName)
-            Next
-            grdRighe.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.DisplayedCells)
         End Sub
 
         Public ReadOnly Property Oggetto() As String
@@ -90,7 +85,7 @@ Namespace Core.WinManager
         ''' </summary>
         Public ReadOnly Property isModi() As Boolean
             Get
-                Me.Validate()
+                priConfermaModifica()
                 Return dati.ds.HasChanges
             End Get
         End Property
@@ -99,10 +94,15 @@ Namespace Core.WinManager
         ''' Salva le modifiche; rende False, con l'evento generato, se il salvataggio non riesce.
         ''' </summary>
         Public Function UpdateItem() As Boolean
-            Me.Validate()
-            grdRighe.EndEdit()
+            priConfermaModifica()
             Return dati.Salva()
         End Function
+
+        ' Porta nella tabella la cella e la riga in modifica nella griglia
+        Private Sub priConfermaModifica()
+            grdRighe.EndEdit()
+            Me.BindingContext(dati.Righe).EndCurrentEdit()
+        End Sub
 
         Protected Overrides Function GetPersistString() As String
             Return "frmDoc," & sOggetto & "," & gGUID.ToString
@@ -137,6 +137,16 @@ Namespace Core.WinManager
                 Case DialogResult.Cancel
                     e.Cancel = True
             End Select
+        End Sub
+
+        ' Le colonne si generano a ogni collegamento dei dati (anche alla creazione della griglia): le chiavi
+        ' restano nascoste, i titoli tradotti
+        Private Sub grdRighe_DataBindingComplete(ByVal sender As Object, ByVal e As DataGridViewBindingCompleteEventArgs) Handles grdRighe.DataBindingComplete
+            For Each col As DataGridViewColumn In grdRighe.Columns
+                col.Visible = dati.Righe.Columns(col.DataPropertyName).DataType IsNot GetType(Guid)
+                col.HeaderText = BaseApp.GetString(col.DataPropertyName)
+            Next
+            grdRighe.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.DisplayedCells)
         End Sub
 
     End Class

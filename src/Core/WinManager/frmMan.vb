@@ -98,11 +98,6 @@ Namespace Core.WinManager
             dati.Carica(sColonnaPadre, gPadre)
             dvRighe = New DataView(dati.Righe, eArgs.Filter, If(eArgs.Parametro("ORDER"), String.Empty), DataViewRowState.CurrentRows)
             grdRighe.DataSource = dvRighe
-            For Each col As DataGridViewColumn In grdRighe.Columns
-                col.Visible = dati.Righe.Columns(col.DataPropertyName).DataType IsNot GetType(Guid)
-                col.HeaderText = BaseApp.GetString(col.DataPropertyName)
-            Next
-            grdRighe.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.DisplayedCells)
         End Sub
 
         Private Sub priSeleziona(ByVal gGUID As Guid)
@@ -147,6 +142,16 @@ Namespace Core.WinManager
             drv.Row.Delete()
             If Not dati.Salva() Then BaseApp.Current.EventMan.Display()
             Ricarica()
+        End Sub
+
+        ' Le colonne si generano a ogni collegamento dei dati (anche alla creazione della griglia): le chiavi
+        ' restano nascoste, i titoli tradotti
+        Private Sub grdRighe_DataBindingComplete(ByVal sender As Object, ByVal e As DataGridViewBindingCompleteEventArgs) Handles grdRighe.DataBindingComplete
+            For Each col As DataGridViewColumn In grdRighe.Columns
+                col.Visible = dati.Righe.Columns(col.DataPropertyName).DataType IsNot GetType(Guid)
+                col.HeaderText = BaseApp.GetString(col.DataPropertyName)
+            Next
+            grdRighe.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.DisplayedCells)
         End Sub
 
     End Class
