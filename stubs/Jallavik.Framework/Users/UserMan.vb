@@ -9,7 +9,7 @@ Namespace Jallavik.Framework.Users
         Private mUtenti As DataTable
 
         ''' <summary>
-        ''' Chiamato per ogni eccezione: Cancel = True la fa ignorare (l'operazione fallisce), altrimenti è rilanciata.
+        ''' Chiamato per ogni eccezione: Cancel = True la fa ignorare (l'operazione fallisce), altrimenti è rilanciata; senza delegato l'operazione fallisce.
         ''' </summary>
         Public Property ExceptionThrownDelegate() As Action(Of UserMan, CancelEventArgs(Of Exception))
         ''' <summary>
@@ -29,7 +29,8 @@ Namespace Jallavik.Framework.Users
         Private Function priEccezione(ByVal ex As Exception) As Boolean
             If BaseApp.Current.EventMan.Generate(ex) Then LastError = 1
             Dim e As New CancelEventArgs(Of Exception)(ex)
-            If ExceptionThrownDelegate IsNot Nothing Then ExceptionThrownDelegate.Invoke(Me, e)
+            If ExceptionThrownDelegate Is Nothing Then Return False
+            ExceptionThrownDelegate.Invoke(Me, e)
             If Not e.Cancel Then Throw New ApplicationException(ex.Message, ex)
             Return False
         End Function
