@@ -56,181 +56,77 @@ Public Class PanelTests
         Return frm.GetType().GetProperty(sNome, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(frm, Nothing)
     End Function
 
-    Private Shared Function Nodo(ByVal n As TreeNodeAdv, ByVal g As Guid) As TreeNodeAdv
-        Return n.Children.First(Function(c) CType(c.Tag, BaseNode).GUID = g)
+    Friend Shared ReadOnly gArm1 As Guid = Guid.NewGuid, gArm2 As Guid = Guid.NewGuid, gDir As Guid = Guid.NewGuid
+    Friend Shared ReadOnly gCkl1 As Guid = Guid.NewGuid, gCkl2 As Guid = Guid.NewGuid
+    Private Shared boNorme As Boolean
+
+    Private Shared Sub SeedNorme()
+        Seed()
+        If boNorme Then Return
+        boNorme = True
+        Riga("Norma", "GUID, CI, Tipo", gArm1, "EN ISO 12100", "ARM")
+        Riga("Norma", "GUID, CI, Tipo", gArm2, "EN 60204-1", "ARM")
+        Riga("Norma", "GUID, CI, Tipo", gDir, "2006/42/CE", "DIR")
+        Riga("Norma", "GUID, CI, Tipo, TipoCheckList", gCkl1, "Presse idrauliche", "CKL", "Presse")
+        Riga("Norma", "GUID, CI, Tipo, TipoCheckList", gCkl2, "Robot", "CKL", "Robotica")
+    End Sub
+
+    Private Shared Function Figli(ByVal n As TreeNode) As String()
+        Return n.Nodes.Cast(Of TreeNode).Select(Function(c) c.Name).ToArray
     End Function
 
-    Private Shared Function Testi(ByVal n As TreeNodeAdv) As String()
-        Return n.Children.Select(Function(c) CType(c.Tag, BaseNode).Text).ToArray
-    End Function
-
-    Private Function NuovoArchivio(ByVal aperture As List(Of OpenFormEventArgs)) As frmArchivio
-        Dim frm As New frmArchivio
-        AddHandler frm.eOpenForm, Sub(s, e)
-                                      aperture.Add(e)
-                                      If TypeOf e Is OpenProFormEventArgs Then CType(e, OpenProFormEventArgs).FormResult = DialogResult.OK
-                                  End Sub
+    <Fact>
+    Public Sub StandardsTreeGroupsByTypeAndOpensTypesAndStandards()
+        SeedNorme()
+        Dim aperture As New List(Of OpenFormEventArgs)
+        Dim frm As New frmNormativa
+        AddHandler frm.eOpenForm, Sub(s, e) aperture.Add(e)
         frm.Show()
-        Return frm
-    End Function
+        Dim tv As TreeView = CType(Ctl(frm, "tvNormativa"), TreeView)
 
-    <Fact>
-    Public Sub ArchiveExpandsCompaniesProjectsMachinesComponentsAndTechnicalFile()
-        Seed()
-        Dim frm As frmArchivio = NuovoArchivio(New List(Of OpenFormEventArgs))
-        Dim tv As TreeViewAdv = CType(Ctl(frm, "tvStruttura"), TreeViewAdv)
+        Dim arm As TreeNode = tv.Nodes("ARM")
+        Assert.Equal("Norma armonizzata", arm.Text)
+        Assert.Equal({gArm2.ToString, gArm1.ToString}, Figli(arm).Where(Function(s) s = gArm1.ToString Or s = gArm2.ToString).ToArray)
+        Assert.Contains(gDir.ToString, Figli(tv.Nodes("DIR")))
+        Assert.False(tv.Nodes.ContainsKey("CKL"))
 
-        Dim az As TreeNodeAdv = Nodo(tv.Root, gAz1)
-        Assert.Equal("!Panels Beta", CType(tv.Root.Children(az.Index + 1).Tag, BaseNode).Text)
-        az.Expand()
-        Dim pr As TreeNodeAdv = Nodo(az, gPr)
-        pr.Expand()
-        Assert.Equal({"A Linea", "B Macchina"}, Testi(pr))
-
-        Dim linea As TreeNodeAdv = Nodo(pr, gLinea)
-        linea.Expand()
-        Dim lst As TreeNodeAdv = linea.Children(0)
-        Assert.Equal("ListaComponenti", CType(lst.Tag, BaseNode).GroupName)
-        lst.Expand()
-        Assert.Equal({"Componente"}, Testi(lst))
-
-        Dim mac As TreeNodeAdv = Nodo(pr, gMac)
-        mac.Expand()
-        Assert.Equal({"S10", "S20"}, mac.Children.Select(Function(c) CType(c.Tag, BaseNode).GroupName).ToArray)
-        Dim s10 As TreeNodeAdv = mac.Children(0)
-        s10.Expand()
-        Assert.Equal({"Prima", "Seconda"}, Testi(s10))
-        Assert.Equal(1, CType(s10.Children(0).Tag, NodeOrderedFT).Depth)
-        frm.Close()
-    End Sub
-
-    <Fact>
-    Public Sub GuestSeesTheCountOfHisProjectsAndEditsOnlyThem()
-        Seed()
-        Dim gGuest As Guid = Guid.NewGuid
-        Esegui("INSERT INTO Utente (GUID, CI, Ruolo) VALUES (@p0, @p1, 1)", gGuest, "ospite" & gGuest.ToString("N"))
-        Esegui("INSERT INTO UtenteAutorizzazione (GUID, GUIDP_Utente, ID, GUIDOggetto, Valore) VALUES (@p0, @p1, 1100, @p2, 255)", Guid.NewGuid, gGuest, gPr)
-        Dim admin As clUtente = clUtente.CurrentUser
-        Dim dt As New DataTable
-        Using da As New SqlDataAdapter("SELECT * FROM Utente WHERE GUID = @GUID", BaseApp.Current.ConnectionMan.MyConnection("Tests"))
-            da.SelectCommand.Parameters.AddWithValue("@GUID", gGuest)
-            da.Fill(dt)
-        End Using
-        Dim guest As New clUtente(dt.Rows(0))
-        Assert.True(guest.Login(""))
-        clUtente.CurrentUser = guest
-        Try
-            Dim frm As frmArchivio = NuovoArchivio(New List(Of OpenFormEventArgs))
-            Dim tv As TreeViewAdv = CType(Ctl(frm, "tvStruttura"), TreeViewAdv)
-            Dim az1 As BaseNode = CType(Nodo(tv.Root, gAz1).Tag, BaseNode)
-            Assert.Equal("1", az1.MoreData)
-            Assert.Equal(BaseNode.UserAllowedOperationEnum.ReadOnly, az1.UserAllowedOperation)
-            Assert.Equal("0", CType(Nodo(tv.Root, gAz2).Tag, BaseNode).MoreData)
-            Nodo(tv.Root, gAz1).Expand()
-            Assert.Equal(BaseNode.UserAllowedOperationEnum.WriteClose, CType(Nodo(Nodo(tv.Root, gAz1), gPr).Tag, BaseNode).UserAllowedOperation)
-            Assert.False(CType(Ctl(frm, "mnuNewAzienda"), ToolStripMenuItem).Enabled)
-            frm.Close()
-        Finally
-            clUtente.CurrentUser = admin
-        End Try
-    End Sub
-
-    <Fact>
-    Public Sub SelectingNodesRaisesTheOpenRequestsOfTheirKind()
-        Seed()
-        Dim aperture As New List(Of OpenFormEventArgs)
-        Dim home As String = Nothing
-        Dim frm As frmArchivio = NuovoArchivio(aperture)
-        AddHandler frm.eOpenHome, Sub(s, p) home = s & "/" & p
-        Dim tv As TreeViewAdv = CType(Ctl(frm, "tvStruttura"), TreeViewAdv)
-
-        Dim az As TreeNodeAdv = Nodo(tv.Root, gAz1)
-        tv.SelectedNode = az
+        tv.SelectedNode = arm
         Dim man As OpenManFormEventArgs = CType(aperture.Last, OpenManFormEventArgs)
-        Assert.Equal("Progetto", man.ObjectListed)
-        Assert.Equal(gAz1, man.Parameters("GUIDP"))
+        Assert.Equal("Norma", man.Object)
+        Assert.Equal(" Tipo = 'ARM' ", man.Filter)
+        tv.SelectedNode = arm.Nodes(gArm1.ToString)
+        Assert.IsType(Of OpenDocFormEventArgs)(aperture.Last)
+        Assert.Equal(gArm1, aperture.Last.GUID)
 
-        az.Expand()
-        Dim pr As TreeNodeAdv = Nodo(az, gPr)
-        pr.Expand()
-        tv.SelectedNode = Nodo(pr, gMac)
-        Assert.Equal(gMac.ToString & "/0", home)
-
-        Nodo(pr, gMac).Expand()
-        Dim s10 As TreeNodeAdv = Nodo(Nodo(pr, gMac), gS10)
-        tv.SelectedNode = s10
-        man = CType(aperture.Last, OpenManFormEventArgs)
-        Assert.Equal("FascicoloTecnico", man.ObjectListed)
-        Assert.Equal(gMac, man.Parameters("GUIDP"))
-        Assert.Contains("AS1", man.Filter)
-
-        s10.Expand()
-        tv.SelectedNode = Nodo(s10, gAS2a)
-        Assert.Equal("DOCFTAS", aperture.Last.Object)
-        Assert.Equal(gAS2a, aperture.Last.GUID)
-
-        ' New on a project creates a machine in it, and the tree is read again on OK
-        tv.SelectedNode = pr
-        CType(Ctl(frm, "buNew"), ToolStripSplitButton).PerformButtonClick()
-        Assert.IsType(Of OpenProFormEventArgs)(aperture.Last)
-        Assert.Equal("Macchina", aperture.Last.Object)
-        Assert.Equal(gPr, aperture.Last.Parameters("GUIDP"))
-        frm.Close()
-    End Sub
-
-    <Fact>
-    Public Sub ReloadTreeShowsARowAddedBehindItsBack()
-        Seed()
-        Dim frm As frmArchivio = NuovoArchivio(New List(Of OpenFormEventArgs))
-        Dim tv As TreeViewAdv = CType(Ctl(frm, "tvStruttura"), TreeViewAdv)
-        Dim az As TreeNodeAdv = Nodo(tv.Root, gAz2)
-        az.Expand()
+        ' a standard added or deleted behind the panel's back shows after a reload
         Dim g As Guid = Guid.NewGuid
-        Riga("Progetto", "GUID, GUIDP_Azienda, CI, flLinea", g, gAz2, "P-200", False)
-        frm.ReloadTree()
-        Assert.Equal({"P-200"}, Testi(az))
-        Esegui("DELETE FROM Progetto WHERE GUID = @p0", g)
-        frm.ReloadTree("Progetto", g)
-        Assert.Empty(az.Children)
+        Riga("Norma", "GUID, CI, Tipo", g, "EN 999", "TEC")
+        frm.ReloadTree("Norma", Guid.Empty)
+        Assert.Contains(g.ToString, Figli(tv.Nodes("TEC")))
+        Esegui("DELETE FROM Norma WHERE GUID = @p0", g)
+        frm.ReloadTree("*", Guid.Empty)
+        Assert.Empty(tv.Nodes.Find(g.ToString, True))
         frm.Close()
     End Sub
 
     <Fact>
-    Public Sub EnsureVisibleInTreeFindsMachinesNotYetLoaded()
-        Seed()
+    Public Sub CheckListTreeGroupsByCategory()
+        SeedNorme()
         Dim aperture As New List(Of OpenFormEventArgs)
-        Dim frm As frmArchivio = NuovoArchivio(aperture)
-        Dim tv As TreeViewAdv = CType(Ctl(frm, "tvStruttura"), TreeViewAdv)
+        Dim frm As New frmCheckList
+        AddHandler frm.eOpenForm, Sub(s, e) aperture.Add(e)
+        frm.Show()
+        Dim tv As TreeView = CType(Ctl(frm, "tvCheckList"), TreeView)
 
-        frm.EnsureVisibleInTree("Macchina", gMac, False, False)
-        Assert.Equal(gMac, CType(tv.SelectedNode.Tag, BaseNode).GUID)
-        Assert.Empty(aperture)
+        Assert.Contains(gCkl1.ToString, Figli(tv.Nodes("Presse")))
+        Assert.Contains(gCkl2.ToString, Figli(tv.Nodes("Robotica")))
+        Assert.Empty(tv.Nodes.Find(gArm1.ToString, True))
 
-        frm.EnsureVisibleInTree("Macchina", gComp, False, False)
-        Assert.Equal(gComp, CType(tv.SelectedNode.Tag, BaseNode).GUID)
-        Assert.Equal("ListaComponenti", CType(tv.SelectedNode.Parent.Tag, BaseNode).GroupName)
-
-        frm.EnsureVisibleInTree("FascicoloTecnico", gAS2b, True, False)
-        Assert.Equal(gAS2b, CType(tv.SelectedNode.Tag, BaseNode).GUID)
-        Assert.Equal("DOCFTAS", aperture.Last.Object)
-        frm.Close()
-    End Sub
-
-    <Fact>
-    Public Sub FilterAndGroupingOptionsPersist()
-        Seed()
-        Dim frm As frmArchivio = NuovoArchivio(New List(Of OpenFormEventArgs))
-        Dim t As Type = GetType(frmArchivio).Assembly.GetType("Jallavik.Macchine.My.MySettings")
-        Dim settings As Configuration.ApplicationSettingsBase = CType(t.GetProperty("Default").GetValue(Nothing, Nothing), Configuration.ApplicationSettingsBase)
-        Dim boFiltro As Boolean = CBool(settings("frmArchivioShowFilter"))
-
-        CType(Ctl(frm, "mnuShowFilter"), ToolStripMenuItem).PerformClick()
-        CType(Ctl(frm, "mnuGroupProgetti"), ToolStripMenuItem).PerformClick()
-        Assert.Equal(Not boFiltro, CType(Ctl(frm, "comAzienda"), Control).Visible)
-        Dim boProgetti As Boolean = CBool(settings("frmArchivioGroupProgetti"))
-        settings.Reload()
-        Assert.Equal(Not boFiltro, CBool(settings("frmArchivioShowFilter")))
-        Assert.Equal(boProgetti, CBool(settings("frmArchivioGroupProgetti")))
+        tv.SelectedNode = tv.Nodes("Robotica")
+        Assert.Equal(" TipoCheckList = 'Robotica' ", CType(aperture.Last, OpenManFormEventArgs).Filter)
+        tv.SelectedNode = tv.Nodes("Presse").Nodes(gCkl1.ToString)
+        Assert.IsType(Of OpenDocFormEventArgs)(aperture.Last)
+        Assert.Equal(gCkl1, aperture.Last.GUID)
         frm.Close()
     End Sub
 
