@@ -39,6 +39,7 @@ Namespace Jallavik.Framework.Users
 
         Private Sub buSalva_Click(ByVal sender As Object, ByVal e As EventArgs) Handles buSalva.Click
             If mGrant Is Nothing Then Return
+            grdAutorizzazioni.EndEdit()
             Dim gUtente As Object = comUtente.SelectedValue
             For Each dr As DataRow In mGrant.Select("", "", DataViewRowState.ModifiedCurrent)
                 clUtente.Esegui("DELETE FROM UtenteAutorizzazione WHERE GUIDP_Utente = @p0 AND ID = @p1 AND GUIDOggetto IS NULL", gUtente, dr("ID"))
