@@ -1,11 +1,12 @@
 Imports Jallavik.Framework.App
 Imports Jallavik.Framework.UI.Docking
+Imports Jallavik.Framework.UI.Icons
 
 Namespace Core.WinManager
 
     ''' <summary>
     ''' Finestra gestione (MAN): le righe dell'oggetto elencato sotto il padre (GUIDP), con il filtro e i
-    ''' Parameters ORDER, TitleWin/TitleBig, ICON32, GUIDSEL e ADMIN.NEW/ADMIN.DEL. Apre la finestra
+    ''' Parameters ORDER, TitleWin/TitleBig, ICON32, IMAGELIST.*, GUIDSEL e ADMIN.NEW/ADMIN.DEL. Apre la finestra
     ''' proprietà di una riga, ne crea di nuove ed elimina.
     ''' </summary>
     Public Class frmMan
@@ -16,6 +17,7 @@ Namespace Core.WinManager
         Private sColonnaPadre As String
         Private gPadre As Guid = Guid.Empty
         Private dvRighe As DataView
+        Private ilIcone As ImageList
         Private WithEvents grdRighe As New DataGridView
         Private WithEvents tbrNew As New ToolStripButton
         Private WithEvents tbrProp As New ToolStripButton
@@ -84,6 +86,15 @@ Namespace Core.WinManager
             grdRighe.AllowUserToDeleteRows = False
             grdRighe.SelectionMode = DataGridViewSelectionMode.FullRowSelect
             grdRighe.MultiSelect = False
+            If eArgs.Parametro("IMAGELIST.NAME") IsNot Nothing AndAlso absIconManager.Current IsNot Nothing Then
+                ' l'icona di ogni riga nella prima misura di IMAGELIST.FORMAT ("16;24;32;48;")
+                Dim sMisura As String = CStr(If(eArgs.Parametro("IMAGELIST.FORMAT"), "16")).Split(";"c)(0)
+                ilIcone = absIconManager.Current.Library(CType(CInt(sMisura), enIconSize))
+                Dim colIcona As New DataGridViewImageColumn With {.Name = "colIcona", .HeaderText = String.Empty}
+                ' le righe senza icona restano vuote (Mono disegna una croce per Nothing)
+                colIcona.DefaultCellStyle.NullValue = New Bitmap(ilIcone.ImageSize.Width, ilIcone.ImageSize.Height)
+                grdRighe.Columns.Add(colIcona)
+            End If
 
             Me.Controls.Add(grdRighe)
             Me.Controls.Add(tbrMan)
@@ -148,10 +159,17 @@ Namespace Core.WinManager
         ' restano nascoste, i titoli tradotti
         Private Sub grdRighe_DataBindingComplete(ByVal sender As Object, ByVal e As DataGridViewBindingCompleteEventArgs) Handles grdRighe.DataBindingComplete
             For Each col As DataGridViewColumn In grdRighe.Columns
+                If col.DataPropertyName = String.Empty Then Continue For
                 col.Visible = dati.Righe.Columns(col.DataPropertyName).DataType IsNot GetType(Guid)
                 col.HeaderText = BaseApp.GetString(col.DataPropertyName)
             Next
             grdRighe.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.DisplayedCells)
+        End Sub
+
+        Private Sub grdRighe_CellFormatting(ByVal sender As Object, ByVal e As DataGridViewCellFormattingEventArgs) Handles grdRighe.CellFormatting
+            If ilIcone Is Nothing OrElse e.RowIndex < 0 OrElse grdRighe.Columns(e.ColumnIndex).Name <> "colIcona" Then Return
+            Dim i As Integer = absIconManager.Current.GetIconIndexFromLibraryForRow(CType(grdRighe.Rows(e.RowIndex).DataBoundItem, DataRowView).Row)
+            e.Value = If(i >= 0, ilIcone.Images(i), grdRighe.Columns(e.ColumnIndex).DefaultCellStyle.NullValue)
         End Sub
 
     End Class
