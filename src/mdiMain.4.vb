@@ -410,10 +410,10 @@ Partial Public Class mdiMain
                     If edele.Value.Ruolo < clUtente.CurrentUser.Ruolo Then
 
                         ' Only a user with a lower Ruolo than the current one triggers this. Open
-                        ' child windows are closed only when the prompt returns YesAll. The count
+                        ' child windows are closed only when the prompt returns Yes. The count
                         ' is read again afterwards because a child may refuse to close, and any
                         ' child still open blocks the switch.
-                        If Me.MdiChildren.Length > 0 AndAlso BaseApp.Current.EventMan.Generate(139) AndAlso BaseApp.Current.EventMan.Display() = clEvent.MsgBoxResult.YesAll Then
+                        If Me.MdiChildren.Length > 0 AndAlso BaseApp.Current.EventMan.Generate(139) AndAlso BaseApp.Current.EventMan.Display() = clEvent.MsgBoxResult.Yes Then
 
                             For Each mChild As Form In Me.MdiChildren
                                 mChild.Close()

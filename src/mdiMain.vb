@@ -167,7 +167,7 @@ Partial Public Class mdiMain
                     End If
             End Select
         Catch ex As Exception
-            BaseApp.Current.EventMan.Generate(151, ex.Message)
+            BaseApp.Current.EventMan.Generate(150, ex.Message)
             BaseApp.Current.EventMan.Display()
         End Try
     End Sub

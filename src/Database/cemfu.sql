@@ -312,6 +312,13 @@ CREATE TABLE fraEventLog (
     DS ntext NULL,
     UtenteCI nvarchar(50) NULL
 );
+
+-- Modelli di testo (Strumenti > Modelli di testo)
+CREATE TABLE Modelli (
+    GUID uniqueidentifier NOT NULL PRIMARY KEY,
+    Nome nvarchar(100) NULL,
+    Testo ntext NULL
+);
 GO
 
 -- Viste
