@@ -156,12 +156,49 @@ Namespace Core.WinManager
         Private Sub buOk_Click(ByVal sender As Object, ByVal e As EventArgs) Handles buOk.Click
             If Not priLeggiCampi() Then Return
             ' Se il salvataggio non riesce la riga nuova resta nella tabella per il tentativo successivo
-            If boNuova AndAlso drRiga.RowState = DataRowState.Detached Then dati.Righe.Rows.Add(drRiga)
+            If boNuova AndAlso drRiga.RowState = DataRowState.Detached Then
+                If dati.Tabella = "FascicoloTecnico" AndAlso Not drRiga.IsNull("GUIDP_Macchina") Then priNodoFascicolo()
+                dati.Righe.Rows.Add(drRiga)
+            End If
             If dati.Salva() Then
                 Me.DialogResult = DialogResult.OK
             Else
                 BaseApp.Current.EventMan.Display()
             End If
+        End Sub
+
+        ''' <summary>
+        ''' Una sezione nuova entra nell'insieme annidato (NodoSX/NodoDX) del fascicolo della sua macchina:
+        ''' in fondo alla sezione del suo gruppo (S10 per AS, S20 per DC, S40 per MC, S50 per AX, S60 per
+        ''' CKL), o in fondo al fascicolo. I nodi che seguono si spostano di due.
+        ''' </summary>
+        Private Sub priNodoFascicolo()
+            ' la lettura svuota la tabella: la riga nuova si ricrea con i suoi valori
+            Dim arrValori() As Object = drRiga.ItemArray
+            dati.Carica("GUIDP_Macchina", CType(drRiga("GUIDP_Macchina"), Guid))
+            drRiga = dati.Righe.NewRow
+            drRiga.ItemArray = arrValori
+            Dim sGruppo As String = Nothing
+            Select Case Strings.Left(drRiga("Tipo").ToString, 2)
+                Case "AS" : sGruppo = "S10"
+                Case "DC" : sGruppo = "S20"
+                Case "MC" : sGruppo = "S40"
+                Case "AX" : sGruppo = "S50"
+                Case "CK" : sGruppo = "S60"
+            End Select
+            Dim iDX As Integer = 1
+            For Each dr As DataRow In dati.Righe.Rows
+                If Not dr.IsNull("NodoDX") AndAlso CInt(dr("NodoDX")) >= iDX Then iDX = CInt(dr("NodoDX")) + 1
+            Next
+            For Each dr As DataRow In dati.Righe.Rows
+                If dr("Tipo").ToString = sGruppo AndAlso Not dr.IsNull("NodoDX") Then iDX = CInt(dr("NodoDX"))
+            Next
+            For Each dr As DataRow In dati.Righe.Rows
+                If Not dr.IsNull("NodoSX") AndAlso CInt(dr("NodoSX")) >= iDX Then dr("NodoSX") = CInt(dr("NodoSX")) + 2
+                If Not dr.IsNull("NodoDX") AndAlso CInt(dr("NodoDX")) >= iDX Then dr("NodoDX") = CInt(dr("NodoDX")) + 2
+            Next
+            drRiga("NodoSX") = iDX
+            drRiga("NodoDX") = iDX + 1
         End Sub
 
     End Class
