@@ -234,4 +234,117 @@ Public Class HomeTests
         End Try
     End Sub
 
+    ' the search engine of a search form
+    Friend Shared Function Motore(ByVal f As frmHomeSearch) As Framework.Data.absSearchEngine
+        Return CType(GetType(frmHomeSearch).GetProperty("cEngine", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(f, Nothing), Framework.Data.absSearchEngine)
+    End Function
+
+    ''' <summary>
+    ''' A search for a word in a machine and in a standard yields both; the per-table choice limits
+    ''' it; once finished, the start link asks and searches again.
+    ''' </summary>
+    <Fact>
+    Public Sub SearchFindsTheWordInTwoTablesAndRestarts()
+        TestApp.Start()
+        Dim sId As String = Guid.NewGuid.ToString("N").Substring(0, 8)
+        Macchina("Pressa " & sId, "LAV")
+        Norma("EN 1", "Norma " & sId)
+        VersioneIE("9.0")
+        Try
+            Using f As New frmHomeSearch
+                f.SearchedText = sId
+                f.Show()
+                Dim g As absHomeGenerator = Generatore(f)
+                Dim c As Framework.Data.absSearchEngine = Motore(f)
+                Attendi(Function() c.ResultsTable.Rows.Count = 2 AndAlso g("mainmenu").Contains("http://ctrl.cem/start"))
+                Dim s As String = g("results")
+                Assert.Contains("Macchine: Pressa " & sId, s)
+                Assert.Contains("Norme: EN 1", s)
+
+                BaseApp.Current.EventMan.AutoReply = clEvent.MsgBoxResult.Yes
+                Try
+                    Assert.True(g.Navigate(New Uri("http://ctrl.cem/start")))
+                Finally
+                    BaseApp.Current.EventMan.AutoReply = clEvent.MsgBoxResult.Ok
+                End Try
+                Attendi(Function() CType(g, clHomeGenerator).ListSearchPages.Count = 1 AndAlso c.ResultsTable.Rows.Count = 2 AndAlso Not c.Running)
+                Assert.Equal(2, Regex.Matches(g("results"), "id=""resultitem""").Count)
+                f.Close()
+            End Using
+            Using f As New frmHomeSearch
+                f.SearchedText = sId
+                f.CriteriaTables.Add("Norma")
+                f.Show()
+                Dim c As Framework.Data.absSearchEngine = Motore(f)
+                Attendi(Function() c.ResultsTable.Rows.Count = 1 AndAlso Not c.Running)
+                Assert.DoesNotContain("Pressa", Generatore(f)("results"))
+                f.Close()
+            End Using
+        Finally
+            VersioneIE(Nothing)
+        End Try
+    End Sub
+
+    ' a generator showing the results of a search run on this thread
+    Private Shared Function Ricerca(ByVal sTesto As String) As clHomeGenerator
+        Dim c As New Framework.Data.Sql.clSQLSearchEngine
+        c.ConnectionString = BaseApp.Current.ConnectionMan.MyConnection("Tests").ConnectionString
+        c.SearchedText = sTesto
+        Dim g As New clHomeGenerator
+        Assert.True(g.Init(c))
+        c.Search()
+        Return g
+    End Function
+
+    ''' <summary>
+    ''' Results come in pages of 20 with a pager that shows any page.
+    ''' </summary>
+    <Fact>
+    Public Sub SearchResultsComeInPagesOf20()
+        TestApp.Start()
+        Dim sId As String = Guid.NewGuid.ToString("N").Substring(0, 8)
+        For i As Integer = 1 To 45
+            Norma("EN " & i, "Norma " & sId)
+        Next
+        Dim g As clHomeGenerator = Ricerca(sId)
+        Assert.Equal(3, g.ListSearchPages.Count)
+        Assert.Equal(20, Regex.Matches(g.NodesHTML("results"), "id=""resultitem""").Count)
+        Assert.Contains("window.external.SearchPageIndex = 2", g.NodesHTML("pages"))
+        g.SearchPageIndex = 2
+        Dim s As String = g.NodesHTML("results")
+        Assert.Equal(5, Regex.Matches(s, "id=""resultitem""").Count)
+        Assert.Contains("<h3>41) ", s)
+        Assert.Contains("window.external.SearchPageIndex = 0", g.NodesHTML("pages"))
+    End Sub
+
+    ''' <summary>
+    ''' The "Apri" link of each result opens the right form: a machine's home, the standards'
+    ''' management on the standard, the machine's technical file on the section.
+    ''' </summary>
+    <Fact>
+    Public Sub SearchResultLinksOpenTheRightForms()
+        TestApp.Start()
+        Dim sId As String = Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim gM As Guid = Macchina("Pressa " & sId, "LAV")
+        Dim gN As Guid = Norma("EN " & sId, "")
+        Dim gF As Guid = Guid.NewGuid
+        Sql("INSERT INTO FascicoloTecnico (GUID, GUIDP_Macchina, CI, Titolo) VALUES (@p0, @p1, '1', @p2)", gF, gM, "Sezione " & sId)
+        Dim g As clHomeGenerator = Ricerca(sId)
+        Dim sHome As String = Nothing
+        Dim lisForm As New List(Of OpenFormEventArgs)
+        AddHandler g.eOpenHome, Sub(sGUID) sHome = sGUID
+        AddHandler g.eOpenForm, Sub(o, e) lisForm.Add(e)
+        For Each m As Match In Regex.Matches(g.NodesHTML("results"), "<a href=""([^""]*)"">Apri</a>")
+            Assert.True(g.Navigate(New Uri(System.Net.WebUtility.HtmlDecode(m.Groups(1).Value))))
+        Next
+        Assert.Equal(gM.ToString, sHome)
+        Dim eN As OpenFormEventArgs = lisForm.Single(Function(e) TypeOf e Is OpenManFormEventArgs)
+        Assert.Equal("Norma", eN.Object)
+        Assert.Equal(gN, CType(eN.Parameters("GUIDSEL"), Guid))
+        Dim eF As OpenFormEventArgs = lisForm.Single(Function(e) TypeOf e Is OpenDocFormEventArgs)
+        Assert.Equal("FascicoloTecnico", eF.Object)
+        Assert.Equal(gM, eF.GUID)
+        Assert.Equal(gF, CType(eF.Parameters("GUIDSEL"), Guid))
+    End Sub
+
 End Class
