@@ -105,7 +105,7 @@ Namespace Jallavik.Framework.UI
             Dim xDoc As New XmlDocument
             xDoc.Load(sFile)
             AllColumns.Clear()
-            If ColumnRadioVisible Then AllColumns.Add(New OLVColumn With {.Width = 40, .Renderer = New RadioRenderer})
+            If ColumnRadioVisible Then AllColumns.Add(New OLVColumn With {.Text = String.Empty, .Width = 40, .Renderer = New RadioRenderer})
             For Each xCol As XmlElement In xDoc.DocumentElement.SelectNodes("Colonna")
                 AllColumns.Add(New OLVColumn With {.AspectName = xCol.GetAttribute("Nome"), .Text = BaseApp.GetString(xCol.GetAttribute("Titolo")), _
                                                    .Width = Integer.Parse(xCol.GetAttribute("Larghezza"))})
