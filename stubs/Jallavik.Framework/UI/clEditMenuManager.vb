@@ -1,0 +1,120 @@
+' Stand-in for the framework's edit-menu manager: the Edit menu items and tool bar buttons whose Tag is a command
+' number (0 Undo, 1 Redo, 3 Cut, 4 Copy, 5 Paste, 7 Delete, 8 Select all, 10 Properties) act on the focused
+' control and are enabled by what it can do.
+Namespace Jallavik.Framework.UI
+
+    Public Class clEditMenuManager
+        Implements IDisposable
+
+        Private Enum enComando
+            Annulla = 0
+            Ripeti = 1
+            Taglia = 3
+            Copia = 4
+            Incolla = 5
+            Elimina = 7
+            SelezionaTutto = 8
+            Proprieta = 10
+        End Enum
+
+        Private ReadOnly mVoci As New List(Of ToolStripItem)
+        Private ReadOnly mMenu As New List(Of ToolStripMenuItem)
+
+        Public Sub New()
+            AddHandler Application.Idle, AddressOf Aggiorna
+        End Sub
+
+        ''' <summary>
+        ''' Collega le voci del menu (e del suo sottomenu) che hanno un comando nel Tag.
+        ''' </summary>
+        Public Sub ConnectMenus(ByVal mnu As ToolStripMenuItem)
+            mMenu.Add(mnu)
+            AddHandler mnu.DropDownOpening, AddressOf Aggiorna
+            For Each tsi As ToolStripItem In mnu.DropDownItems
+                Collega(tsi)
+            Next
+        End Sub
+
+        Public Sub ConnectButtons(ByVal bar As ToolStrip)
+            For Each tsi As ToolStripItem In bar.Items
+                Collega(tsi)
+            Next
+        End Sub
+
+        Private Sub Collega(ByVal tsi As ToolStripItem)
+            Dim iCmd As Integer
+            If tsi.Tag Is Nothing OrElse Not Integer.TryParse(tsi.Tag.ToString(), iCmd) Then Return
+            mVoci.Add(tsi)
+            AddHandler tsi.Click, AddressOf Voce_Click
+        End Sub
+
+        ''' <summary>
+        ''' Il controllo che ha il fuoco: si scende dal form attivo (e dal suo figlio MDI attivo) lungo gli ActiveControl.
+        ''' </summary>
+        Private Shared Function ControlloAttivo() As Control
+            Dim ctl As Control = Form.ActiveForm
+            Do While ctl IsNot Nothing
+                Dim frm As Form = TryCast(ctl, Form)
+                If frm IsNot Nothing AndAlso frm.IsMdiContainer AndAlso frm.ActiveMdiChild IsNot Nothing Then
+                    ctl = frm.ActiveMdiChild
+                ElseIf TypeOf ctl Is ContainerControl AndAlso DirectCast(ctl, ContainerControl).ActiveControl IsNot Nothing Then
+                    ctl = DirectCast(ctl, ContainerControl).ActiveControl
+                Else
+                    Exit Do
+                End If
+            Loop
+            Return ctl
+        End Function
+
+        Private Shared Function Possibile(ByVal ctl As Control, ByVal cmd As enComando) As Boolean
+            Dim tb As TextBoxBase = TryCast(ctl, TextBoxBase)
+            If tb Is Nothing Then Return False
+            Select Case cmd
+                Case enComando.Annulla : Return tb.CanUndo AndAlso Not tb.ReadOnly
+                Case enComando.Ripeti : Return TypeOf tb Is RichTextBox AndAlso DirectCast(tb, RichTextBox).CanRedo
+                Case enComando.Taglia, enComando.Elimina : Return tb.SelectionLength > 0 AndAlso Not tb.ReadOnly
+                Case enComando.Copia : Return tb.SelectionLength > 0
+                Case enComando.Incolla : Return Not tb.ReadOnly AndAlso Clipboard.ContainsText()
+                Case enComando.SelezionaTutto : Return tb.TextLength > 0
+            End Select
+            Return False
+        End Function
+
+        Private Sub Aggiorna(ByVal sender As Object, ByVal e As EventArgs)
+            Dim ctl As Control = ControlloAttivo()
+            For Each tsi As ToolStripItem In mVoci
+                tsi.Enabled = Possibile(ctl, CType(CInt(tsi.Tag), enComando))
+            Next
+        End Sub
+
+        Private Sub Voce_Click(ByVal sender As Object, ByVal e As EventArgs)
+            Dim ctl As Control = ControlloAttivo()
+            Dim cmd As enComando = CType(CInt(DirectCast(sender, ToolStripItem).Tag), enComando)
+            If Not Possibile(ctl, cmd) Then Return
+            Dim tb As TextBoxBase = DirectCast(ctl, TextBoxBase)
+            Select Case cmd
+                Case enComando.Annulla : tb.Undo()
+                Case enComando.Ripeti : DirectCast(tb, RichTextBox).Redo()
+                Case enComando.Taglia : tb.Cut()
+                Case enComando.Copia : tb.Copy()
+                Case enComando.Incolla : tb.Paste()
+                Case enComando.Elimina : tb.SelectedText = String.Empty
+                Case enComando.SelezionaTutto : tb.SelectAll()
+            End Select
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            RemoveHandler Application.Idle, AddressOf Aggiorna
+            For Each mnu As ToolStripMenuItem In mMenu
+                RemoveHandler mnu.DropDownOpening, AddressOf Aggiorna
+            Next
+            For Each tsi As ToolStripItem In mVoci
+                RemoveHandler tsi.Click, AddressOf Voce_Click
+            Next
+            mVoci.Clear()
+            mMenu.Clear()
+        End Sub
+
+    End Class
+
+End Namespace
