@@ -183,4 +183,30 @@ Public Class WinManTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Tree requests reach the panels docked by eInitDockPanel (as mdiMain docks them): a standard added
+    ''' afterwards is found by EnsureVisibleInTree only once ReloadTree has reloaded the standards panel.
+    ''' </summary>
+    <Fact>
+    Public Sub TreeRequestsReachThePanelsDockedAtInit()
+        Avvia()
+        Dim panNormativa As New frmNormativa
+        Dim hInit As WinMan.eInitDockPanelEventHandler = Sub(ByRef dp As DockPanel) panNormativa.Show(dp, DockState.DockLeft)
+        AddHandler WinMan.Current.eInitDockPanel, hInit
+        Try
+            WinMan.Current.Init(dpHost)
+        Finally
+            RemoveHandler WinMan.Current.eInitDockPanel, hInit
+        End Try
+        Dim gNorma As Guid = Guid.NewGuid
+        Sql("INSERT INTO Norma (GUID, CI, Tipo) VALUES (@p0, 'EN WinMan', 'ARM')", gNorma)
+        Sql("INSERT INTO Statistiche (GUID, Tabella) VALUES (@p0, 'Norma')", gNorma)
+
+        Assert.False(WinMan.Current.EnsureVisibleInTree("Norma", gNorma, True, False))
+        WinMan.Current.ReloadTree()
+        Assert.True(WinMan.Current.EnsureVisibleInTree("Norma", gNorma, True, False))
+        panNormativa.HideOnClose = False
+        panNormativa.Close()
+    End Sub
+
 End Class
