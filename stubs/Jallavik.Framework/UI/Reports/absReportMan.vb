@@ -1,5 +1,6 @@
 ' Stand-in for the maker's framework (Jallavik.Framework.UI.Reports.absReportMan): the report manager.
-' The report designer's engine can't be had, so a report is laid out plainly through a PrintDocument:
+' The report designer's engine can't be had, so a report is laid out plainly, drawn alike for the printer
+' (a PrintDocument) and for the preview (its pages as images):
 ' its title, then for each of its tables the column titles and the rows of DataSetSource that the
 ' RecordSelectionFormula keeps. The reports themselves (title, tables, columns) come from the
 ' derived class.
@@ -141,46 +142,62 @@ Namespace Jallavik.Framework.UI.Reports
             Return String.Empty
         End Function
 
-        ' il documento da stampare: titolo, intestazioni e righe, su piu' pagine
+        ' disegna in r le righe da iRiga in poi, finche' ci stanno; rende True se ne restano altre
+        Private Function priDisegna(ByVal gr As Graphics, ByVal r As Rectangle, ByVal lis As List(Of String()), ByRef iRiga As Integer) As Boolean
+            Dim y As Single = r.Top
+            Using fT As New Font("Arial", 14, FontStyle.Bold), fH As New Font("Arial", 9, FontStyle.Bold), fN As New Font("Arial", 9), sf As New StringFormat With {.Trimming = StringTrimming.EllipsisCharacter, .FormatFlags = StringFormatFlags.NoWrap}
+                While iRiga < lis.Count
+                    Dim c() As String = lis(iRiga)
+                    Dim f As Font = If(iRiga = 0, fT, If(c.Length > 0 AndAlso c(0).StartsWith("#"), fH, fN))
+                    Dim h As Single = f.GetHeight(gr) + 4
+                    If y + h > r.Bottom AndAlso y > r.Top Then Return True
+                    Dim w As Single = If(iRiga = 0, r.Width, r.Width / Math.Max(c.Length, 1))
+                    For i As Integer = 0 To c.Length - 1
+                        gr.DrawString(If(f Is fH, c(i).Substring(1), c(i)), f, Brushes.Black, New RectangleF(r.Left + i * w, y, w - 4, h), sf)
+                    Next
+                    y += If(iRiga = 0, h * 1.5F, h)
+                    iRiga += 1
+                End While
+            End Using
+            Return False
+        End Function
+
+        ' il documento da stampare, su piu' pagine
         Private Function priDocumento(ByVal lis As List(Of String())) As PrintDocument
             Dim doc As New PrintDocument
             Dim iRiga As Integer = 0
             doc.DocumentName = If(lis.Count > 0, lis(0)(0), NomeClasse)
             AddHandler doc.BeginPrint, Sub() iRiga = 0
-            AddHandler doc.PrintPage,
-                Sub(sender As Object, e As PrintPageEventArgs)
-                    Dim r As Rectangle = e.MarginBounds
-                    Dim y As Single = r.Top
-                    Using fT As New Font("Arial", 14, FontStyle.Bold), fH As New Font("Arial", 9, FontStyle.Bold), fN As New Font("Arial", 9)
-                        While iRiga < lis.Count
-                            Dim c() As String = lis(iRiga)
-                            Dim f As Font = If(iRiga = 0, fT, If(c.Length > 0 AndAlso c(0).StartsWith("#"), fH, fN))
-                            Dim h As Single = f.GetHeight(e.Graphics) + 4
-                            If y + h > r.Bottom AndAlso y > r.Top Then
-                                e.HasMorePages = True
-                                Return
-                            End If
-                            Dim w As Single = If(iRiga = 0, r.Width, r.Width / Math.Max(c.Length, 1))
-                            For i As Integer = 0 To c.Length - 1
-                                Dim s As String = If(f Is fH, c(i).Substring(1), c(i))
-                                e.Graphics.DrawString(s, f, Brushes.Black, New RectangleF(r.Left + i * w, y, w - 4, h), New StringFormat With {.Trimming = StringTrimming.EllipsisCharacter, .FormatFlags = StringFormatFlags.NoWrap})
-                            Next
-                            y += If(iRiga = 0, h * 1.5F, h)
-                            iRiga += 1
-                        End While
-                    End Using
-                    e.HasMorePages = False
-                End Sub
+            AddHandler doc.PrintPage, Sub(sender As Object, e As PrintPageEventArgs) e.HasMorePages = priDisegna(e.Graphics, e.MarginBounds, lis, iRiga)
             Return doc
         End Function
 
+        ''' <summary>
+        ''' Mostra le pagine del report (A4, disegnate come nella stampa).
+        ''' </summary>
         Public Function PrintPreview(ByVal owner As IWin32Window) As Boolean
             Dim lis As List(Of String()) = Righe()
             If lis.Count = 0 Then Return False
-            Using dlg As New PrintPreviewDialog
-                dlg.Document = priDocumento(lis)
-                dlg.Text = dlg.Document.DocumentName
-                dlg.ShowDialog(owner)
+            Using f As New Form, pan As New FlowLayoutPanel
+                f.Text = lis(0)(0)
+                f.Size = New Size(900, 700)
+                f.StartPosition = FormStartPosition.CenterParent
+                f.ShowInTaskbar = False
+                pan.Dock = DockStyle.Fill
+                pan.AutoScroll = True
+                pan.BackColor = Color.Gray
+                f.Controls.Add(pan)
+                Dim iRiga As Integer = 0
+                Dim boAltre As Boolean = True
+                While boAltre
+                    Dim bmp As New Bitmap(827, 1169)
+                    Using gr As Graphics = Graphics.FromImage(bmp)
+                        gr.Clear(Color.White)
+                        boAltre = priDisegna(gr, New Rectangle(100, 100, 627, 969), lis, iRiga)
+                    End Using
+                    pan.Controls.Add(New PictureBox With {.Image = bmp, .Size = bmp.Size, .Margin = New Padding(12)})
+                End While
+                f.ShowDialog(owner)
             End Using
             Return True
         End Function
