@@ -19,6 +19,7 @@ Namespace Jallavik.Framework.UI
 
         Private ReadOnly mVoci As New List(Of ToolStripItem)
         Private ReadOnly mMenu As New List(Of ToolStripMenuItem)
+        Private mBarra As ToolStrip
 
         Public Sub New()
             AddHandler Application.Idle, AddressOf Aggiorna
@@ -29,6 +30,7 @@ Namespace Jallavik.Framework.UI
         ''' </summary>
         Public Sub ConnectMenus(ByVal mnu As ToolStripMenuItem)
             mMenu.Add(mnu)
+            mBarra = If(mBarra, mnu.Owner)
             AddHandler mnu.DropDownOpening, AddressOf Aggiorna
             For Each tsi As ToolStripItem In mnu.DropDownItems
                 Collega(tsi)
@@ -36,6 +38,7 @@ Namespace Jallavik.Framework.UI
         End Sub
 
         Public Sub ConnectButtons(ByVal bar As ToolStrip)
+            mBarra = If(mBarra, bar)
             For Each tsi As ToolStripItem In bar.Items
                 Collega(tsi)
             Next
@@ -49,10 +52,11 @@ Namespace Jallavik.Framework.UI
         End Sub
 
         ''' <summary>
-        ''' Il controllo che ha il fuoco: si scende dal form attivo (e dal suo figlio MDI attivo) lungo gli ActiveControl.
+        ''' Il controllo che ha il fuoco: si scende dal form attivo (o da quello dei menu) e dal suo figlio MDI attivo
+        ''' lungo gli ActiveControl.
         ''' </summary>
-        Private Shared Function ControlloAttivo() As Control
-            Dim ctl As Control = Form.ActiveForm
+        Private Function ControlloAttivo() As Control
+            Dim ctl As Control = If(Form.ActiveForm, If(mBarra Is Nothing, Nothing, mBarra.FindForm()))
             Do While ctl IsNot Nothing
                 Dim frm As Form = TryCast(ctl, Form)
                 If frm IsNot Nothing AndAlso frm.IsMdiContainer AndAlso frm.ActiveMdiChild IsNot Nothing Then
