@@ -22,7 +22,7 @@ Namespace Reports
             New String() {"FascicoloTecnico", "docFTx01.en", "Fascicolo tecnico (inglese)", "Technical file (English)", "Macchina(CI, Tipo, Matricola); FascicoloTecnico(CI, Titolo, DS)"},
             New String() {"FascicoloTecnico", "docFTSxx", "Schede del fascicolo tecnico", "Technical file sheets", "FascicoloTecnico(CI, Titolo, DS)"},
             New String() {"FascicoloTecnico", "docFTSxx.en", "Schede del fascicolo tecnico (inglese)", "Technical file sheets (English)", "FascicoloTecnico(CI, Titolo, DS)"},
-            New String() {"EventLog", "fraEventLog", "Registro eventi", "Event log", "fraEventLog(dtEvento, IDEvento, Tipo, Messaggio, UtenteCI)"}}
+            New String() {"EventLog", "fraEventLog", "Registro eventi", "Event log", "fraEventLog(dtEvento, ID, Livello, DS, UtenteCI)"}}
 
         Private sCategoria As String
         Private sLingua As String
