@@ -4,6 +4,7 @@ Imports System.IO.Compression
 Imports System.Reflection
 Imports System.Xml.Linq
 Imports Jallavik.Framework.App
+Imports Jallavik.Framework.Users
 Imports Jallavik.DataObjects.Library
 Imports Jallavik.Macchine
 
@@ -106,31 +107,52 @@ Public Class ExpImpTests
     End Sub
 
     ''' <summary>
-    ''' Risponde al dialogo dei conflitti (frmImportMessage) quando si apre.
+    ''' Quando si apre una finestra modale di tipo T, le fa fare azione.
     ''' </summary>
-    Private Shared Function Rispondi(ByVal eScelta As enUserFeedback, ByVal bSempre As Boolean) As Timer
+    Private Shared Function Sul(Of T As Form)(ByVal azione As Action(Of T)) As Timer
         Dim tim As New Timer With {.Interval = 100}
         AddHandler tim.Tick, Sub()
                                  For Each f As Form In Application.OpenForms
-                                     Dim m As frmImportMessage = TryCast(f, frmImportMessage)
-                                     If m Is Nothing OrElse Not m.Modal Then Continue For
-                                     m.UserFeedback = eScelta
-                                     Controllo(Of CheckBox)(m, "cheAlways").Checked = bSempre
-                                     Controllo(Of Button)(m, "buOk").PerformClick()
-                                     Exit For
+                                     If TypeOf f Is T AndAlso f.Modal Then
+                                         azione(DirectCast(f, T))
+                                         Exit For
+                                     End If
                                  Next
                              End Sub
         tim.Start()
         Return tim
     End Function
 
-    Private Function EsportaMacchina(ByVal iFiltro As Integer, ByVal sEstensione As String) As String
+    ''' <summary>
+    ''' Risponde al dialogo dei conflitti (frmImportMessage) quando si apre.
+    ''' </summary>
+    Private Shared Function Rispondi(ByVal eScelta As enUserFeedback, ByVal bSempre As Boolean) As Timer
+        Return Sul(Of frmImportMessage)(Sub(m)
+                                            m.UserFeedback = eScelta
+                                            Controllo(Of CheckBox)(m, "cheAlways").Checked = bSempre
+                                            Controllo(Of Button)(m, "buOk").PerformClick()
+                                        End Sub)
+    End Function
+
+    Private Function EsportaMacchina(ByVal iFiltro As Integer, ByVal sEstensione As String, Optional ByVal bImpostazioni As Boolean = False) As String
         Dim sFile As String = Path.Combine(sCartella, "macchina." & sEstensione)
         Using frm As New frmExportMacchina
             frm.Show()
             Controllo(Of TextBox)(frm, "txtFileName").Text = sFile
             Controllo(Of SaveFileDialog)(frm, "diaSave").FilterIndex = iFiltro
             Controllo(Of Framework.UI.ucDataListView)(frm, "grdPreview").CheckedAll()
+            If bImpostazioni Then
+                '-- nel dialogo delle impostazioni si spuntano quelle generali
+                Using tim As Timer = Sul(Of frmSubExpImpAboutConfig)(Sub(c)
+                                                                        Dim lis As CheckedListBox = Controllo(Of CheckedListBox)(c, "lisConfig")
+                                                                        For i As Integer = 0 To lis.Items.Count - 1
+                                                                            lis.SetItemChecked(i, True)
+                                                                        Next
+                                                                        Controllo(Of Button)(c, "buOk").PerformClick()
+                                                                    End Sub)
+                    Controllo(Of Button)(frm, "buExportConfig").PerformClick()
+                End Using
+            End If
             Controllo(Of Button)(frm, "buOk").PerformClick()
         End Using
         Return sFile
@@ -219,6 +241,27 @@ Public Class ExpImpTests
         ds.Tables.Add("Macchina").Columns.Add("GUID", GetType(Guid))
         ds.WriteXml(sEstraneo, XmlWriteMode.WriteSchema)
         Assert.Equal(BaseApp.GetString("Il formato o la versione del file non è valido."), ImportaMacchina(sEstraneo, False))
+    End Sub
+
+    <Fact>
+    Public Sub ImpostazioniScelte_ViaggianoColFileEAppaionoAllImport()
+        Dim sChiave As String = "CEM464.import:config.CheckVersion.Message"
+        clUtente.SystemUser.Configurazione(sChiave) = "Leggere le istruzioni di montaggio"
+        clUtente.CurrentUser.Configurazione("CEM464.ExpImp.System.Config") = "ALL"
+        Try
+            Dim sFile As String = EsportaMacchina(1, "CEM", True)
+            Dim sMostrato As String = Nothing
+            Using tim As Timer = Sul(Of frmMsgBoxExtraInfo)(Sub(m)
+                                                                sMostrato = m.Info
+                                                                m.Close()
+                                                            End Sub)
+                ImportaMacchina(sFile, True)
+            End Using
+            Assert.Equal("Leggere le istruzioni di montaggio", sMostrato)
+        Finally
+            clUtente.SystemUser.Configurazione(sChiave) = String.Empty
+            clUtente.CurrentUser.Configurazione("CEM464.ExpImp.System.Config") = String.Empty
+        End Try
     End Sub
 
     <Fact>
