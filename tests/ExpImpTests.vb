@@ -282,17 +282,31 @@ Public Class ExpImpTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub NormaCEM_EsportataEImportata()
-        Dim sFile As String = Path.Combine(sCartella, "norma.CEM")
-        Dim arrPrima As List(Of String) = Fotografia().Where(Function(s) s.StartsWith("Norma:") OrElse s.StartsWith("Requisito:")).ToList()
+    Private Function EsportaNorma(ByVal iFiltro As Integer, ByVal sEstensione As String) As String
+        Dim sFile As String = Path.Combine(sCartella, "norma." & sEstensione)
         Using frm As New frmExportNorma
             frm.Show()
             Controllo(Of TextBox)(frm, "txtFileName").Text = sFile
+            Controllo(Of SaveFileDialog)(frm, "diaSave").FilterIndex = iFiltro
             Dim grd As Framework.UI.ucDataListView = Controllo(Of Framework.UI.ucDataListView)(frm, "grdPreview")
             grd.SelectedIndex = IndiceDi(grd, g("N"))
             Controllo(Of Button)(frm, "buOk").PerformClick()
         End Using
+        Return sFile
+    End Function
+
+    <Fact>
+    Public Sub NormaEPUB_UnaPaginaPerNorma()
+        Using z As New ZipArchive(File.OpenRead(EsportaNorma(3, "EPUB")))
+            Assert.Equal("mimetype", z.Entries(0).FullName)
+            Assert.Contains("Sicurezza del macchinario", XDocument.Load(z.GetEntry("OEBPS/p0.xhtml").Open()).ToString)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NormaCEM_EsportataEImportata()
+        Dim arrPrima As List(Of String) = Fotografia().Where(Function(s) s.StartsWith("Norma:") OrElse s.StartsWith("Requisito:")).ToList()
+        Dim sFile As String = EsportaNorma(1, "CEM")
         Svuota()
         Using tim As Timer = Rispondi(enUserFeedback.eUserSkip, True), cmd As New DataObjectCommandImpExp("ImportNorma", Nothing, {"Norma", "Statistiche"}), frm As New frmImportNorma(cmd)
             frm.Show()
