@@ -6,7 +6,7 @@ Namespace Jallavik.Framework.UI.Tabs
         Inherits EventArgs
     End Class
 
-    Public Class TabStrip
+    Partial Public Class TabStrip
         Inherits ToolStrip
 
         Private mSelectedTab As TabStripButton
