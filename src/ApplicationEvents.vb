@@ -1,5 +1,4 @@
 Imports Jallavik.Framework.App
-Imports Jallavik.Framework.UI
 Imports Jallavik.Framework.UI.Icons
 Imports Jallavik.Framework.Users
 
@@ -31,7 +30,7 @@ Namespace My
             clUtente.CurrentUser = oUtente
             My.Settings.UtenteDS = oUtente.Campi("CI")
 
-            SplashScreen.ShowSplash(My.Resources.CEM4v4s256)
+            Global.Jallavik.Framework.UI.SplashScreen.ShowSplash(My.Resources.CEM4v4s256)
         End Sub
 
     End Class
