@@ -64,14 +64,32 @@ Namespace Jallavik.Framework.UI.Tabs
             End Set
         End Property
 
+        ''' <summary>
+        ''' Disegna la linguetta: aperta verso il contenuto (in basso, o in alto con FlipButtons), con gli stili visivi se
+        ''' la striscia li usa e il sistema li ha.
+        ''' </summary>
         Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
+            Dim ts As TabStrip = TryCast(Owner, TabStrip)
+            Dim boFlip As Boolean = ts IsNot Nothing AndAlso ts.FlipButtons
             Dim fnt As Font = If(mIsSelected AndAlso SelectedFont IsNot Nothing, SelectedFont, Font)
             Dim col As Color = If(mIsSelected, SelectedTextColor, If(Selected, HotTextColor, ForeColor))
             Dim r As New Rectangle(Point.Empty, Size)
-            Using b As New SolidBrush(If(mIsSelected, SystemColors.Window, SystemColors.Control))
-                e.Graphics.FillRectangle(b, r)
-            End Using
-            e.Graphics.DrawRectangle(SystemPens.ControlDark, 0, 0, r.Width - 1, r.Height - If(mIsSelected, 0, 1))
+            If ts IsNot Nothing AndAlso ts.UseVisualStyles AndAlso TabRenderer.IsSupported AndAlso Not boFlip Then
+                TabRenderer.DrawTabItem(e.Graphics, r, If(mIsSelected, VisualStyles.TabItemState.Selected, If(Selected, VisualStyles.TabItemState.Hot, VisualStyles.TabItemState.Normal)))
+            Else
+                Using b As New SolidBrush(If(mIsSelected, SystemColors.Window, SystemColors.Control))
+                    e.Graphics.FillRectangle(b, r)
+                End Using
+                e.Graphics.DrawLine(SystemPens.ControlDark, 0, 0, 0, r.Bottom)
+                e.Graphics.DrawLine(SystemPens.ControlDark, r.Right - 1, 0, r.Right - 1, r.Bottom)
+                If boFlip Then
+                    e.Graphics.DrawLine(SystemPens.ControlDark, 0, r.Bottom - 1, r.Right, r.Bottom - 1)
+                    If Not mIsSelected Then e.Graphics.DrawLine(SystemPens.ControlDark, 0, 0, r.Right, 0)
+                Else
+                    e.Graphics.DrawLine(SystemPens.ControlDark, 0, 0, r.Right, 0)
+                    If Not mIsSelected Then e.Graphics.DrawLine(SystemPens.ControlDark, 0, r.Bottom - 1, r.Right, r.Bottom - 1)
+                End If
+            End If
             TextRenderer.DrawText(e.Graphics, Text, fnt, r, col, TextFormatFlags.HorizontalCenter Or TextFormatFlags.VerticalCenter)
         End Sub
 
