@@ -48,3 +48,25 @@ Public Class DataObjectTests
     End Sub
 
 End Class
+
+Public Class EventLogAdapterTests
+
+    ''' <summary>
+    ''' FillBy1000 gives the events EventMan wrote, newest first.
+    ''' </summary>
+    <Fact>
+    Public Sub FillBy1000ReturnsTheEventsNewestFirst()
+        TestApp.Start()
+        Jallavik.Framework.App.BaseApp.Current.EventMan.Generate(141)
+        System.Threading.Thread.Sleep(20)
+        Jallavik.Framework.App.BaseApp.Current.EventMan.Generate(140, "x")
+        Dim ds As New cemfuDataSet
+        Using adapter As New cemfuDataSetTableAdapters.fraEventLogTableAdapter
+            adapter.FillBy1000(ds.fraEventLog)
+        End Using
+        Assert.Equal(140, ds.fraEventLog(0).ID)
+        Assert.Equal(141, ds.fraEventLog(1).ID)
+        Assert.True(ds.fraEventLog(0).dtEvento >= ds.fraEventLog(1).dtEvento)
+    End Sub
+
+End Class
