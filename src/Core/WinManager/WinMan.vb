@@ -156,7 +156,8 @@ Namespace Core.WinManager
         End Function
 
         ''' <summary>
-        ''' L'utente corrente può aprire la finestra?
+        ''' L'utente corrente può aprire la finestra? Ci vuole un utente collegato con un ruolo; per le
+        ''' finestre PRO, MAN e DOC valgono in più le regole del loro oggetto.
         ''' </summary>
         Public Function CheckAuthorization(ByVal frm As Form) As Boolean
             Dim u As clUtente = clUtente.CurrentUser
