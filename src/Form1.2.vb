@@ -1,7 +1,7 @@
 Imports Jallavik.Macchine.Core.App.clClass.clExtension
 Imports System.IO
 Imports Jallavik.Framework.UI.clGridTooltip
-Imports Jallavik.Macchine.Icons.clIconManager
+Imports Jallavik.Macchine.Icons
 
 Imports System.Security.Permissions
 Imports System.Runtime.InteropServices
@@ -11,6 +11,8 @@ Imports Jallavik.Framework.App
 Imports Jallavik.Macchine.Core
 Imports BrightIdeasSoftware
 
+<PermissionSet(SecurityAction.Demand, Name:="FullTrust")> _
+<ComVisible(True)> _
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
@@ -243,6 +245,8 @@ Partial Public Class Form1
         BaseApp.ShowDataSet()
 
     End Sub
+
+    Private bnd1, bnd2 As Binding
 
     Private Sub Button10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button10.Click
 

@@ -91,6 +91,8 @@ Partial Public Class Form1
         dx.Load(file)
     End Sub
 
+    Private tree As Core.UI.Tree.BaseTreeModel
+
     Private Sub Button13_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button13.Click
         Dim do1 As IDataObject(Of DataSet)
         Dim com As DataObjectCommand
@@ -401,6 +403,9 @@ Partial Public Class Form1
     End Sub
 
 
+    Private treo As Core.UI.Tree.BaseOrderedTreeModel
+    Private dsTest As Datasets.cemfuDataSet
+
     Private Sub Button27_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button27.Click
         ' treo and dsTest are created only on the first click; Button28_Click also creates dsTest
         ' when it is missing, so the buttons can be used in any order.
@@ -496,7 +501,7 @@ Partial Public Class Form1
         ' The list is cleared first so that priGeneraIcone does not add a second copy of every
         ' item.
         lisIcone.Items.Clear()
-        lisIcone.SmallImageList = Jallavik.Framework.UI.Icons.absIconManager.Current.Library(enIconSize.Small)
+        lisIcone.LargeImageList = Jallavik.Framework.UI.Icons.absIconManager.Current.Library(enIconSize.Small)
         lisIcone.View = View.LargeIcon
         priGeneraIcone()
     End Sub

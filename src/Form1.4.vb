@@ -4,9 +4,6 @@ Imports Jallavik.Framework.UI
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Public Delegate Function delTEST1(ByVal x As System.Data.DataRowView) As System.Guid
-    Public Delegate Sub delTEST2(ByVal x As System.Data.DataRowView, ByVal newGuid As Object)
-
 #Region "Icone prodotto / pulsanti barra / menu"
     Private Sub buIconeGenera_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles buIconeGenera.Click
 
