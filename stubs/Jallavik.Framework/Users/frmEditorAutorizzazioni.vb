@@ -1,6 +1,5 @@
-' Stand-in for the maker's framework (Jallavik.Framework.Users.frmEditorAutorizzazioni): the editor of the
-' users' authorizations; for the chosen user, the value (0 Mai .. 255 Sempre) of each authorization of the
-' library for all objects, saved in UtenteAutorizzazione.
+' Stand-in for the maker's framework (Jallavik.Framework.Users.frmEditorAutorizzazioni): edits the grants
+' of a user (UtenteAutorizzazione) for each entry of the authorization library (fraAutorizzazione).
 Imports Jallavik.Framework.App
 
 Namespace Jallavik.Framework.Users
@@ -9,15 +8,15 @@ Namespace Jallavik.Framework.Users
         Inherits Form
 
         Private WithEvents comUtente As New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Dock = DockStyle.Top}
-        Private grdAut As New DataGridView With {.Dock = DockStyle.Fill, .AllowUserToAddRows = False, .AllowUserToDeleteRows = False}
+        Private grdAutorizzazioni As New DataGridView With {.Dock = DockStyle.Fill, .AllowUserToAddRows = False, .AllowUserToDeleteRows = False}
         Private WithEvents buSalva As New Button With {.Dock = DockStyle.Bottom}
-        Private mAut As DataTable
+        Private mGrant As DataTable
 
         Public Sub New()
-            Text = BaseApp.GetString("Editor autorizzazioni")
-            Size = New Size(520, 400)
+            Text = BaseApp.GetString("Autorizzazioni degli utenti")
+            Size = New Size(560, 420)
             buSalva.Text = BaseApp.GetString("Salva")
-            Controls.Add(grdAut)
+            Controls.Add(grdAutorizzazioni)
             Controls.Add(comUtente)
             Controls.Add(buSalva)
             comUtente.DisplayMember = "CI"
@@ -25,29 +24,31 @@ Namespace Jallavik.Framework.Users
             comUtente.DataSource = clUtente.Leggi("SELECT GUID, CI FROM Utente WHERE CI <> @p0 ORDER BY CI", "SYSTEM")
         End Sub
 
-        ''' <summary>
-        ''' Le autorizzazioni della libreria con il valore dell'utente scelto (il predefinito se non ne ha uno).
-        ''' </summary>
+        ' Le voci della libreria con il valore concesso all'utente scelto (vuoto: il predefinito della libreria).
         Private Sub comUtente_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles comUtente.SelectedIndexChanged
-            If Not TypeOf comUtente.SelectedValue Is Guid Then Return
-            mAut = clUtente.Leggi("SELECT f.ID, f.CI, f.DS, ISNULL(u.Valore, f.Valore) AS Valore FROM fraAutorizzazione f " &
-                                  "LEFT JOIN UtenteAutorizzazione u ON u.ID = f.ID AND u.GUIDOggetto IS NULL AND u.GUIDP_Utente = @p0 ORDER BY f.ID", comUtente.SelectedValue)
-            grdAut.DataSource = mAut
-            For Each c As DataGridViewColumn In grdAut.Columns
-                c.ReadOnly = c.Name <> "Valore"
+            If comUtente.SelectedValue Is Nothing OrElse TypeOf comUtente.SelectedValue Is DataRowView Then Return
+            mGrant = clUtente.Leggi("SELECT fraAutorizzazione.ID, fraAutorizzazione.DS, fraAutorizzazione.Valore AS Predefinito, " &
+                                    "(SELECT MAX(Valore) FROM UtenteAutorizzazione WHERE UtenteAutorizzazione.ID = fraAutorizzazione.ID " &
+                                    "AND UtenteAutorizzazione.GUIDP_Utente = @p0 AND UtenteAutorizzazione.GUIDOggetto IS NULL) AS Valore " &
+                                    "FROM fraAutorizzazione ORDER BY fraAutorizzazione.ID", comUtente.SelectedValue)
+            For Each c As DataColumn In mGrant.Columns
+                c.ReadOnly = c.ColumnName <> "Valore"
             Next
+            grdAutorizzazioni.DataSource = mGrant
         End Sub
 
         Private Sub buSalva_Click(ByVal sender As Object, ByVal e As EventArgs) Handles buSalva.Click
-            If mAut Is Nothing Then Return
-            grdAut.EndEdit()
-            Dim g As Guid = CType(comUtente.SelectedValue, Guid)
-            For Each dr As DataRow In mAut.Select("", "", DataViewRowState.ModifiedCurrent)
-                clUtente.Esegui("DELETE FROM UtenteAutorizzazione WHERE GUIDP_Utente = @p0 AND ID = @p1 AND GUIDOggetto IS NULL", g, dr("ID"))
-                clUtente.Esegui("INSERT INTO UtenteAutorizzazione (GUID, GUIDP_Utente, ID, GUIDOggetto, Valore) VALUES (@p0, @p1, @p2, NULL, @p3)",
-                                Guid.NewGuid(), g, dr("ID"), Math.Max(0, Math.Min(255, CInt(dr("Valore")))))
+            If mGrant Is Nothing Then Return
+            grdAutorizzazioni.EndEdit()
+            Dim gUtente As Object = comUtente.SelectedValue
+            For Each dr As DataRow In mGrant.Select("", "", DataViewRowState.ModifiedCurrent)
+                clUtente.Esegui("DELETE FROM UtenteAutorizzazione WHERE GUIDP_Utente = @p0 AND ID = @p1 AND GUIDOggetto IS NULL", gUtente, dr("ID"))
+                If Not dr.IsNull("Valore") Then
+                    clUtente.Esegui("INSERT INTO UtenteAutorizzazione (GUID, GUIDP_Utente, ID, GUIDOggetto, Valore) VALUES (@p0, @p1, @p2, NULL, @p3)",
+                                    Guid.NewGuid(), gUtente, dr("ID"), dr("Valore"))
+                End If
             Next
-            mAut.AcceptChanges()
+            mGrant.AcceptChanges()
         End Sub
 
     End Class

@@ -1,0 +1,186 @@
+Imports System.Data.SqlClient
+Imports Jallavik.Framework.App
+Imports Jallavik.Framework.UI.Docking
+Imports Jallavik.Framework.Users
+Imports Jallavik.Macchine.Core.WinManager
+
+''' <summary>
+''' The window manager's PRO, MAN and DOC forms, opened with the requests the program's callers build,
+''' against the SQL Server stand-in.
+''' </summary>
+Public Class WinManTests
+
+    Private Shared frmHost As Form
+    Private Shared dpHost As DockPanel
+
+    ''' <summary>
+    ''' The application, and a main window with its DockPanel given to WinMan as mdiMain does.
+    ''' </summary>
+    Private Shared Sub Avvia()
+        TestApp.Start()
+        If frmHost Is Nothing Then
+            frmHost = New Form With {.IsMdiContainer = True, .Size = New Size(900, 600)}
+            dpHost = New DockPanel
+            frmHost.Controls.Add(dpHost)
+            frmHost.Show()
+        End If
+        WinMan.Current.Init(dpHost)
+    End Sub
+
+    Private Shared Function Sql(ByVal sSQL As String, ByVal ParamArray args() As Object) As Object
+        Using cn As SqlConnection = BaseApp.Current.ConnectionMan.MyConnection("Tests")
+            Using cmd As New SqlCommand(sSQL, cn)
+                For i As Integer = 0 To args.Length - 1
+                    cmd.Parameters.AddWithValue("@p" & i, args(i))
+                Next
+                cn.Open()
+                Return cmd.ExecuteScalar()
+            End Using
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' A company with its Statistiche row, as the program saves them.
+    ''' </summary>
+    Private Shared Function NuovaAzienda() As Guid
+        Dim g As Guid = Guid.NewGuid
+        Sql("INSERT INTO Azienda (GUID, RagioneSociale) VALUES (@p0, @p1)", g, "Az " & g.ToString)
+        Sql("INSERT INTO Statistiche (GUID, Tabella) VALUES (@p0, 'Azienda')", g)
+        Return g
+    End Function
+
+    Private Shared Function NuovoProgetto(ByVal gAzienda As Guid, ByVal sCI As String, ByVal flLinea As Boolean) As Guid
+        Dim g As Guid = Guid.NewGuid
+        Sql("INSERT INTO Progetto (GUID, GUIDP_Azienda, CI, flLinea) VALUES (@p0, @p1, @p2, @p3)", g, gAzienda, sCI, flLinea)
+        Sql("INSERT INTO Statistiche (GUID, Tabella) VALUES (@p0, 'Progetto')", g)
+        Return g
+    End Function
+
+    ''' <summary>
+    ''' Fills in the modal PRO form once it shows (field txt&lt;column&gt;), then presses OK or Cancel.
+    ''' </summary>
+    Private Shared Function Compila(ByVal sCampo As String, ByVal sValore As String, ByVal boOk As Boolean) As Timer
+        Dim tim As New Timer With {.Interval = 100}
+        AddHandler tim.Tick, Sub()
+                                 Dim frm As frmPro = Application.OpenForms.OfType(Of frmPro)().FirstOrDefault
+                                 If frm Is Nothing OrElse Not frm.Visible Then Return
+                                 tim.Stop()
+                                 frm.Controls.Find("txt" & sCampo, True)(0).Text = sValore
+                                 If boOk Then CType(frm.AcceptButton, Button).PerformClick() Else CType(frm.CancelButton, Button).PerformClick()
+                             End Sub
+        tim.Start()
+        Return tim
+    End Function
+
+    ''' <summary>
+    ''' New machine under a project (frmArchivio.Nuovo: "Macchina" with GUIDP): Cancel saves nothing, OK saves
+    ''' the row under the project with its Statistiche row and reports OK.
+    ''' </summary>
+    <Fact>
+    Public Sub ProFormSavesANewMacchinaWithItsStatisticheRowAndCancelSavesNothing()
+        Avvia()
+        Dim gProgetto As Guid = NuovoProgetto(NuovaAzienda(), "PRJ", False)
+        Dim sCI As String = "MAC " & Guid.NewGuid.ToString
+        Dim iStatistiche As Integer = CInt(Sql("SELECT COUNT(*) FROM Statistiche"))
+
+        Dim eAnnulla As New OpenProFormEventArgs("Macchina")
+        eAnnulla.Parameters.Add("GUIDP", gProgetto)
+        Compila("CI", sCI, False)
+        Assert.True(WinMan.Current.OpenPRO(eAnnulla))
+        Assert.Equal(DialogResult.Cancel, eAnnulla.FormResult)
+        Assert.Equal(0, CInt(Sql("SELECT COUNT(*) FROM Macchina WHERE GUIDP_Progetto = @p0", gProgetto)))
+        Assert.Equal(iStatistiche, CInt(Sql("SELECT COUNT(*) FROM Statistiche")))
+
+        Dim e As New OpenProFormEventArgs("Macchina")
+        e.Parameters.Add("GUIDP", gProgetto)
+        Compila("CI", sCI, True)
+        Assert.True(WinMan.Current.OpenPRO(e))
+        Assert.Equal(DialogResult.OK, e.FormResult)
+        Dim gMacchina As Guid = CType(Sql("SELECT GUID FROM Macchina WHERE GUIDP_Progetto = @p0 AND CI = @p1", gProgetto, sCI), Guid)
+        Assert.Equal("Macchina", Sql("SELECT Tabella FROM Statistiche WHERE GUID = @p0", gMacchina))
+        Assert.Equal("admin", Sql("SELECT UtenteCreazioneCI FROM Statistiche WHERE GUID = @p0", gMacchina))
+    End Sub
+
+    ''' <summary>
+    ''' A company's projects (frmArchivio.SelectNode on a company: "Azienda","Progetto" with GUIDP), through
+    ''' the panels' request to WinMan.Open: only that company's, the filter applied, in the ORDER given.
+    ''' </summary>
+    <Fact>
+    Public Sub ManFormListsTheCompanysProjectsFilteredAndOrdered()
+        Avvia()
+        Dim gAzienda As Guid = NuovaAzienda()
+        NuovoProgetto(gAzienda, "B", False)
+        NuovoProgetto(gAzienda, "A", False)
+        NuovoProgetto(gAzienda, "C", True)
+        NuovoProgetto(NuovaAzienda(), "D", False)
+
+        Dim e As New OpenManFormEventArgs("Azienda", "Progetto", " flLinea = false ")
+        e.Parameters.Add("GUIDP", gAzienda)
+        e.Parameters.Add("TitleWin", "Progetti")
+        e.Parameters.Add("ORDER", " CI DESC ")
+        WinMan.Current.Open(e)
+
+        Dim frm As frmMan = frmHost.MdiChildren.OfType(Of frmMan)().Single(Function(f) f.Args Is e)
+        Assert.Equal("Progetti", frm.TabText)
+        Assert.Equal(New String() {"B", "A"}, (From r As DataRowView In frm.Righe Select CStr(r("CI"))).ToArray)
+        frm.Close()
+    End Sub
+
+    ''' <summary>
+    ''' The hazards document (Tools ▸ Hazards: "norPericolo"): an edited and a new hazard make it modified,
+    ''' UpdateItem saves both (the new one with its Statistiche row) and leaves it unmodified.
+    ''' </summary>
+    <Fact>
+    Public Sub DocFormEditsHazardsAndUpdateItemSavesThem()
+        Avvia()
+        Dim gPericolo As Guid = Guid.NewGuid
+        Sql("INSERT INTO norPericolo (GUID, CI, DS) VALUES (@p0, 'PER', 'prima')", gPericolo)
+
+        WinMan.Current.OpenDOC(New OpenDocFormEventArgs("norPericolo"))
+        Dim frm As frmDoc = frmHost.MdiChildren.OfType(Of frmDoc)().Single(Function(f) f.Oggetto = "norPericolo")
+        Assert.False(frm.isModi)
+        frm.Righe.Rows.Find(gPericolo)("DS") = "dopo"
+        Dim gNuovo As Guid = Guid.NewGuid
+        frm.Righe.Rows.Add(gNuovo, "NUOVO")
+        Assert.True(frm.isModi)
+
+        Assert.True(frm.UpdateItem())
+        Assert.False(frm.isModi)
+        Assert.Equal("dopo", Sql("SELECT DS FROM norPericolo WHERE GUID = @p0", gPericolo))
+        Assert.Equal("NUOVO", Sql("SELECT CI FROM norPericolo WHERE GUID = @p0", gNuovo))
+        Assert.Equal("norPericolo", Sql("SELECT Tabella FROM Statistiche WHERE GUID = @p0", gNuovo))
+        frm.Close()
+    End Sub
+
+    ''' <summary>
+    ''' A guest may not open the properties of a project not granted to them: OpenPRO opens nothing.
+    ''' </summary>
+    <Fact>
+    Public Sub CheckAuthorizationRefusesAGuestAProjectNotGranted()
+        Avvia()
+        Dim gProgetto As Guid = NuovoProgetto(NuovaAzienda(), "PRJ", False)
+        Dim gOspite As Guid = Guid.NewGuid
+        Sql("INSERT INTO Utente (GUID, CI, Password, Ruolo) VALUES (@p0, @p1, @p2, 1)", gOspite, "guest" & gOspite.ToString, clUtente.HashPassword("guest"))
+        Dim dt As New DataTable
+        Using da As New SqlDataAdapter("SELECT * FROM Utente WHERE GUID = @p0", BaseApp.Current.ConnectionMan.MyConnection("Tests"))
+            da.SelectCommand.Parameters.AddWithValue("@p0", gOspite)
+            da.Fill(dt)
+        End Using
+        Dim ospite As New clUtente(dt.Rows(0))
+        Assert.True(ospite.Login("guest"))
+
+        Dim admin As clUtente = clUtente.CurrentUser
+        clUtente.CurrentUser = ospite
+        ' a form wrongly opened is cancelled, so the test fails instead of waiting
+        Dim tim As Timer = Compila("CI", "X", False)
+        Try
+            Dim e As New OpenProFormEventArgs("Progetto", gProgetto)
+            Assert.False(WinMan.Current.OpenPRO(e))
+            Assert.Equal(DialogResult.None, e.FormResult)
+        Finally
+            tim.Dispose()
+            clUtente.CurrentUser = admin
+        End Try
+    End Sub
+
+End Class
