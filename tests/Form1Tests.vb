@@ -1,0 +1,156 @@
+Imports System.Data.SqlClient
+Imports System.IO
+Imports System.Reflection
+Imports Jallavik.Framework.App
+Imports Jallavik.Macchine
+Imports Jallavik.Macchine.Datasets
+
+''' <summary>
+''' Form1, the developer's test bench, shown and driven through its buttons; the message boxes its
+''' handlers open are closed (and their texts kept) by a timer.
+''' </summary>
+Public Class Form1Tests
+
+    Private mTesti As New List(Of String)
+
+    Private Shared Function Campo(ByVal f As Form1, ByVal sNome As String) As Object
+        Return GetType(Form1).GetProperty(sNome, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(f, Nothing)
+    End Function
+
+    Private Shared Sub Premi(ByVal f As Form1, ByVal sNome As String)
+        Dim o As Object = Campo(f, sNome)
+        ' the page that holds the control is shown first, as a user would
+        Dim c As Control = If(TypeOf o Is Control, DirectCast(o, Control), DirectCast(o, ToolStripItem).Owner)
+        Do While c IsNot Nothing AndAlso TypeOf c Is ToolStripDropDown
+            c = DirectCast(c, ToolStripDropDown).OwnerItem.Owner
+        Loop
+        Do While c IsNot Nothing
+            If TypeOf c Is TabPage Then DirectCast(c.Parent, TabControl).SelectedTab = DirectCast(c, TabPage)
+            c = c.Parent
+        Loop
+        Application.DoEvents()
+        If TypeOf o Is Button Then DirectCast(o, Button).PerformClick() Else DirectCast(o, ToolStripItem).PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Sub Esegui(ByVal sSQL As String, ByVal ParamArray args() As Object)
+        Using cn As SqlConnection = BaseApp.Current.ConnectionMan.MyConnection("Tests"), cmd As New SqlCommand(sSQL, cn)
+            For i As Integer = 0 To args.Length - 1
+                cmd.Parameters.AddWithValue("@p" & i, args(i))
+            Next
+            cn.Open()
+            cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Closes every other modal window (message boxes, dialogs), keeping the texts it shows.
+    ''' </summary>
+    Private Sub Chiudi(ByVal sender As Object, ByVal e As EventArgs)
+        For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList
+            If frm.Modal Then
+                ' a message box paints its text: it is read from the window's own fields
+                mTesti.Add(frm.Text & "|" & String.Join("|", frm.GetType.GetFields(BindingFlags.Instance Or BindingFlags.NonPublic).
+                                                        Where(Function(fi) fi.FieldType Is GetType(String)).Select(Function(fi) fi.GetValue(frm))))
+                frm.Close()
+            End If
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub Form1FillsUpdatesRaisesEncryptsExportsAndListsIcons()
+        TestApp.Start()
+        Dim sC As String = Path.Combine(Environment.CurrentDirectory, "C:")
+        ' C:\ is, under Mono, the folder "C:" of the current folder
+        If Directory.Exists(sC) Then Directory.Delete(sC, True)
+        Directory.CreateDirectory(sC)
+        Dim gNorma As Guid = Guid.NewGuid, gAz As Guid = Guid.NewGuid, gPr As Guid = Guid.NewGuid
+        Esegui("INSERT INTO Norma (GUID, CI, Tipo) VALUES (@p0, @p1, 'DIR')", gNorma, "98/37/CE")
+        Esegui("INSERT INTO fraGlobalGUID (CI, GUID) VALUES (@p0, @p1)", "98/37/CE", gNorma)
+        Esegui("INSERT INTO Azienda (GUID, RagioneSociale) VALUES (@p0, @p1)", gAz, "Alfa")
+        Using tmr As New Timer With {.Interval = 200}
+            AddHandler tmr.Tick, AddressOf Chiudi
+            tmr.Start()
+            Using f As New Form1
+                f.Show()
+                Application.DoEvents()
+                Dim ds As cemfuDataSet = CType(Campo(f, "dsCemFU"), cemfuDataSet)
+
+                ' the tables: a project added in the grid's dataset is saved by Update and read back by Fill
+                Premi(f, "Button1")
+                Dim rPr As cemfuDataSet.ProgettoRow = ds.Progetto.NewProgettoRow
+                rPr.GUID = gPr
+                rPr.CI = "P-F1"
+                ds.Progetto.AddProgettoRow(rPr)
+                Premi(f, "Button2")
+                ds.Clear()
+                Premi(f, "Button1")
+                Assert.Equal("P-F1", ds.Progetto.FindByGUID(gPr).CI)
+
+                ' the trees: companies under the tree model, the ordered model with the archive icons
+                Premi(f, "Button13")
+                Assert.NotNull(CType(Campo(f, "TV"), Aga.Controls.Tree.TreeViewAdv).Model)
+                Premi(f, "Button14")
+                Premi(f, "Button16")
+                Assert.Equal("Alfa", ds.Azienda.FindByGUID(gAz).RagioneSociale)
+                Premi(f, "Button27")
+                Assert.True(CType(Campo(f, "colStateIco"), Core.UI.Tree.NodeStateIconAdv).ImageList.Images.Count > 0)
+
+                ' the messages: an error raised and logged, then shown without waiting and answered
+                Premi(f, "Button4")
+                Assert.Contains("fusione del nocciolo", BaseApp.Current.EventMan.LastText)
+                Premi(f, "Button17")
+                Assert.Contains(mTesti, Function(s) s.Contains("Per l'errore 1 e' stato premuto il tasto Ok"))
+
+                ' the text encrypted and decrypted back
+                CType(Campo(f, "txtKey"), TextBox).Text = "chiave"
+                CType(Campo(f, "txtTesto"), TextBox).Text = "Stringa di prova"
+                Premi(f, "buConverti")
+                Dim sCifrato As String = CType(Campo(f, "txtConvertiOut"), TextBox).Text
+                Assert.NotEqual("Stringa di prova", sCifrato)
+                Premi(f, "buDeconverti")
+                Assert.Equal("Stringa di prova", CType(Campo(f, "txtDeconvertiOut"), TextBox).Text)
+
+                ' the icon libraries listed in each size
+                For Each s As String In {"X16ToolStripMenuItem", "X24ToolStripMenuItem", "X32ToolStripMenuItem", "X48ToolStripMenuItem"}
+                    Premi(f, s)
+                    Dim lis As ListView = CType(Campo(f, "lisIcone"), ListView)
+                    Assert.Equal(lis.LargeImageList.Images.Count, lis.Items.Count)
+                    Assert.True(lis.Items.Count > 0)
+                Next
+
+                ' the template technical-file rows in English written with their schema
+                Dim gEN As Guid = Guid.NewGuid, gIT As Guid = Guid.NewGuid
+                Esegui("INSERT INTO FascicoloTecnico (GUID, CI, Localizzazione) VALUES (@p0, 'F1-EN', 'EN')", gEN)
+                Esegui("INSERT INTO FascicoloTecnico (GUID, CI, Localizzazione) VALUES (@p0, 'F1-IT', 'IT')", gIT)
+                Premi(f, "Button28")
+                Assert.Contains(mTesti, Function(s) s.Contains("Esportazione completata"))
+                Dim sFT As String = File.ReadAllText(Path.Combine(sC, "FascicoloTecnico.en.xml"))
+                Assert.True(sFT.Contains(gEN.ToString) AndAlso Not sFT.Contains(gIT.ToString))
+
+                ' the other handlers run
+                For Each s As String In {"Button12", "Button10", "Button9", "Button22", "Button19", "Button20", "Button20", "Button26", "Button29", "Button21", "buIconeGenera"}
+                    Premi(f, s)
+                Next
+                ' the authorizations editor lists the library for the chosen user
+                Dim fea As Form = Application.OpenForms.OfType(Of Jallavik.Framework.Users.frmEditorAutorizzazioni).Single
+                Assert.True(fea.Controls.OfType(Of DataGridView).Single.Rows.Count >= 8)
+                fea.Close()
+
+                ' the standard 98/37/CE exported to C:\CEM-<date>.XML
+                Premi(f, "buEsporta")
+            End Using
+            Dim sFile As String = Directory.GetFiles(sC, "CEM-*.XML").Single
+            Assert.Contains(gNorma.ToString, File.ReadAllText(sFile))
+            File.Move(sFile, Path.Combine(sC, "CEM-20090310-103000-400.XML"))
+            ' and imported from the fixed file by a new bench
+            Using f As New Form1
+                f.Show()
+                Premi(f, "buImporta")
+                Assert.NotNull(CType(Campo(f, "dsCemFU"), cemfuDataSet).Norma.FindByGUID(gNorma))
+            End Using
+            Directory.Delete(sC, True)
+        End Using
+    End Sub
+
+End Class
