@@ -101,6 +101,12 @@ Public Class Form1Tests
                 Assert.Contains("fusione del nocciolo", BaseApp.Current.EventMan.LastText)
                 Premi(f, "Button17")
                 Assert.Contains(mTesti, Function(s) s.Contains("Per l'errore 1 e' stato premuto il tasto Ok"))
+                ' and the message box of the framework with the buttons chosen (Yes, No)
+                CType(Campo(f, "cheYesNo"), CheckBox).Checked = True
+                CType(Campo(f, "txtPrompt"), TextBox).Text = "Prova del messaggio"
+                Premi(f, "buMostra")
+                Assert.Contains(mTesti, Function(s) s.Contains("Prova del messaggio"))
+                Assert.Contains(mTesti, Function(s) s.Contains("E' stato premuto il tasto"))
 
                 ' the text encrypted and decrypted back
                 CType(Campo(f, "txtKey"), TextBox).Text = "chiave"
@@ -129,7 +135,7 @@ Public Class Form1Tests
                 Assert.True(sFT.Contains(gEN.ToString) AndAlso Not sFT.Contains(gIT.ToString))
 
                 ' the other handlers run
-                For Each s As String In {"Button12", "Button10", "Button9", "Button22", "Button19", "Button20", "Button20", "Button26", "Button29", "Button21", "buIconeGenera"}
+                For Each s As String In {"Button12", "Button10", "Button6", "Button30", "buShowTooltip", "buINIT", "Button9", "Button22", "Button19", "Button20", "Button20", "Button26", "Button29", "Button21", "buIconeGenera"}
                     Premi(f, s)
                 Next
                 ' the authorizations editor lists the library for the chosen user
