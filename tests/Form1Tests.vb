@@ -145,6 +145,7 @@ Public Class Form1Tests
 
                 ' the standard 98/37/CE exported to C:\CEM-<date>.XML
                 Premi(f, "buEsporta")
+                Esegui("DELETE FROM fraGlobalGUID WHERE CI = @p0", "98/37/CE")
             End Using
             Dim sFile As String = Directory.GetFiles(sC, "CEM-*.XML").Single
             Assert.Contains(gNorma.ToString, File.ReadAllText(sFile))
