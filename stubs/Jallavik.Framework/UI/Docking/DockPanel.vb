@@ -102,6 +102,7 @@ Namespace Jallavik.Framework.UI.Docking
                     c.Dock = DockStyle.None
                     c.ShowIcon = ShowDocumentIcon
                     c.ContextMenuStrip = c.TabPageContextMenuStrip
+                    TrattieniMenu(c)
                     c.MdiParent = frmMain
                     c.WindowState = FormWindowState.Maximized
                     If Not c.IsHidden Then c.Visible = True
@@ -149,6 +150,20 @@ Namespace Jallavik.Framework.UI.Docking
             End If
             If c.ContextMenuStrip Is c.TabPageContextMenuStrip Then c.ContextMenuStrip = Nothing
             DirectCast(c, Form).Hide()
+        End Sub
+
+        ''' <summary>
+        ''' Mono merges the first MenuStrip of an MDI child into the main menu, and its revert fails on a main
+        ''' menu that holds other items than menus (a search box): a document keeps its MenuStrip, in a panel.
+        ''' </summary>
+        Private Shared Sub TrattieniMenu(ByVal c As Form)
+            For Each ms As MenuStrip In c.Controls.OfType(Of MenuStrip)().ToList()
+                Dim pan As New Panel With {.Dock = ms.Dock, .Height = ms.PreferredSize.Height}
+                Dim nIndice As Integer = c.Controls.GetChildIndex(ms)
+                c.Controls.Add(pan)
+                c.Controls.SetChildIndex(pan, nIndice)
+                pan.Controls.Add(ms)
+            Next
         End Sub
 
         ''' <summary>
