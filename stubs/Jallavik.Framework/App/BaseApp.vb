@@ -213,7 +213,7 @@ Namespace Jallavik.Framework.App
                         If o IsNot Nothing AndAlso Not IsDBNull(o) Then g = If(TypeOf o Is Guid, DirectCast(o, Guid), New Guid(o.ToString()))
                     End Using
                 End Using
-                mGlobalGUID(sKey) = g
+                If g <> Guid.Empty Then mGlobalGUID(sKey) = g
                 Return g
             End SyncLock
         End Function
