@@ -109,7 +109,7 @@ Namespace Jallavik.Framework.UI.Docking
                     Dim pag As New TabPage(c.TabText)
                     Ospita(c, pag)
                     mPagine(c) = pag
-                    AreaDi(Lato(stato)).Schede.TabPages.Add(pag)
+                    If Not c.IsHidden Then AreaDi(Lato(stato)).Schede.TabPages.Add(pag)
             End Select
             AggiornaAree()
             Return True
