@@ -61,6 +61,8 @@ Partial Public Class mdiMain
 		hlpProv.SetHelpKeyword(txtSearch.TextBox, "cem4_Rapida_Finestre_Ricerca.htm")
 		hlpProv.SetHelpNavigator(txtSearch.TextBox, HelpNavigator.Topic)
 		hlpProv.SetShowHelp(txtSearch.TextBox, True)
+		' Mono lays a ToolStripTextBox out with no width: its box keeps the designed one.
+		txtSearch.TextBox.MinimumSize = New Size(txtSearch.Width, 0)
 
 		mnuSearchOptions.Font = New Font("Marlett", 11.25!, FontStyle.Regular)
 		mnuSearchOptions.Width = 42

@@ -135,7 +135,7 @@ Namespace Jallavik.Framework.App
 
         Public ReadOnly Property WindowsTitle() As String
             Get
-                Dim v As New Version(Application.ProductVersion)
+                Dim v As New Version(Application.ProductVersion.Split("+"c, "-"c)(0))
                 Return String.Format("{0} {1}.{2}", PublicName, v.Major, v.Minor)
             End Get
         End Property
