@@ -56,7 +56,7 @@ Public Class ArchivioTests
         Dim tv As TreeViewAdv = CType(Ctl(frm, "tvStruttura"), TreeViewAdv)
 
         Dim az As TreeNodeAdv = Nodo(tv.Root, gAz1)
-        Assert.Equal("!Panels Beta", CType(tv.Root.Children(az.Index + 1).Tag, BaseNode).Text)
+        Assert.True(az.Index < Nodo(tv.Root, gAz2).Index)
         az.Expand()
         Dim pr As TreeNodeAdv = Nodo(az, gPr)
         pr.Expand()

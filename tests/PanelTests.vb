@@ -5,6 +5,7 @@ Imports Jallavik.Framework.App
 Imports Jallavik.Framework.Users
 Imports Jallavik.Macchine.Core.UI.Tree
 Imports Jallavik.Macchine.Core.WinManager
+Imports Jallavik.Macchine.Core.Files.Sharing
 
 ''' <summary>
 ''' The docked panels against the stand-in database: an archive (two companies, a project with a
@@ -127,6 +128,56 @@ Public Class PanelTests
         tv.SelectedNode = tv.Nodes("Presse").Nodes(gCkl1.ToString)
         Assert.IsType(Of OpenDocFormEventArgs)(aperture.Last)
         Assert.Equal(gCkl1, aperture.Last.GUID)
+        frm.Close()
+    End Sub
+
+    <Fact>
+    Public Sub FileSharingListsFiltersPausesAndResumesTransfers()
+        TestApp.Start()
+        Dim sLoc As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid.ToString("N")), sCond As String = sLoc & "c"
+        IO.Directory.CreateDirectory(sLoc)
+        IO.Directory.CreateDirectory(sCond)
+        Dim dati(200000) As Byte
+        Call New Random(1).NextBytes(dati)
+        IO.File.WriteAllBytes(IO.Path.Combine(sLoc, "manuale.pdf"), dati)
+        IO.File.WriteAllBytes(IO.Path.Combine(sCond, "schema.dwg"), New Byte(100) {})
+        Dim frm As New frmFileSharing
+        frm.Show()
+        Dim traffic As clFileSharingTraffic = clFileSharingConnectionManager.Traffic
+        traffic.PauseAll()
+        traffic.Sincronizza(sLoc, sCond)
+        Dim grid As ListView = CType(Ctl(frm, "grdTransfer"), ListView)
+        Dim righe = Function() grid.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray
+
+        ' the last transfer queued was a download, which brought its tab forward
+        Assert.Contains("schema.dwg", righe())
+        Assert.DoesNotContain("manuale.pdf", righe())
+        Dim tab As Jallavik.Framework.UI.Tabs.TabStrip = CType(Ctl(frm, "tabFilter"), Jallavik.Framework.UI.Tabs.TabStrip)
+        tab.SelectedTab = CType(Ctl(frm, "pagUpload"), Jallavik.Framework.UI.Tabs.TabStripButton)
+        Assert.DoesNotContain("schema.dwg", righe())
+
+        Dim item As ListViewItem = grid.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "manuale.pdf")
+        item.Selected = True
+        Dim riga As DataRow = traffic.Selected
+        Assert.Equal("manuale.pdf", riga("File"))
+        Assert.True(CType(Ctl(frm, "buPause"), ToolStripItem).Visible)
+        CType(Ctl(frm, "buPause"), ToolStripItem).PerformClick()
+        traffic.Avanza()
+        Assert.Equal(6, CInt(riga("State")))
+        Assert.Equal(0L, CLng(riga("Trasferiti")))
+
+        CType(Ctl(frm, "buPlayAll"), ToolStripItem).PerformClick()
+        Assert.Equal(4, CInt(riga("State")))
+        traffic.Avanza()
+        CType(Ctl(frm, "buShutDown"), ToolStripItem).PerformClick()
+        Assert.Equal(6, CInt(riga("State")))
+        traffic.Selected = riga
+        CType(Ctl(frm, "buPlay"), ToolStripItem).PerformClick()
+        For i As Integer = 1 To 10
+            traffic.Avanza()
+        Next
+        Assert.Equal(5, CInt(riga("State")))
+        Assert.Equal(dati, IO.File.ReadAllBytes(IO.Path.Combine(sCond, "manuale.pdf")))
         frm.Close()
     End Sub
 
