@@ -128,7 +128,6 @@ Partial Class frmArchivio
         resources.ApplyResources(Me.mnuGroupAziende, "mnuGroupAziende")
         Me.mnuGroupAziende.Checked = My.MySettings.Default.frmArchivioGroupAziende
         Me.mnuGroupAziende.CheckOnClick = True
-        Me.mnuGroupAziende.CheckState = System.Windows.Forms.CheckState.Checked
         Me.mnuGroupAziende.Name = "mnuGroupAziende"
         '
         'mnuGroupProgetti
@@ -136,7 +135,6 @@ Partial Class frmArchivio
         resources.ApplyResources(Me.mnuGroupProgetti, "mnuGroupProgetti")
         Me.mnuGroupProgetti.Checked = My.MySettings.Default.frmArchivioGroupProgetti
         Me.mnuGroupProgetti.CheckOnClick = True
-        Me.mnuGroupProgetti.CheckState = System.Windows.Forms.CheckState.Checked
         Me.mnuGroupProgetti.Name = "mnuGroupProgetti"
         '
         'mnuAlberoBeta

@@ -793,6 +793,8 @@ Public Class frmArchivio
         ' off, and hiding it turns grouping on.
         If My.Settings.frmArchivioShowFilter = My.Settings.frmArchivioGroupAziende Then
             My.Settings.frmArchivioGroupAziende = Not My.Settings.frmArchivioShowFilter
+            Me.mnuGroupAziende.Checked = My.Settings.frmArchivioGroupAziende
+            My.Settings.Save()
         End If
     End Sub
 

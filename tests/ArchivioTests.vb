@@ -206,6 +206,14 @@ Public Class ArchivioTests
         settings.Reload()
         Assert.Equal(Not boFiltro, CBool(settings("frmArchivioShowFilter")))
         Assert.Equal(boProgetti, CBool(settings("frmArchivioGroupProgetti")))
+        Assert.Equal(boFiltro, CBool(settings("frmArchivioGroupAziende")))
+        frm.Close()
+
+        ' a panel opened later shows the saved options
+        frm = NuovoArchivio(New List(Of OpenFormEventArgs))
+        Assert.Equal(Not boFiltro, CType(Ctl(frm, "mnuShowFilter"), ToolStripMenuItem).Checked)
+        Assert.Equal(boFiltro, CType(Ctl(frm, "mnuGroupAziende"), ToolStripMenuItem).Checked)
+        Assert.Equal(boProgetti, CType(Ctl(frm, "mnuGroupProgetti"), ToolStripMenuItem).Checked)
         frm.Close()
     End Sub
 
