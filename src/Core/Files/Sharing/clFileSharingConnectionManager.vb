@@ -84,8 +84,9 @@ Namespace Core.Files.Sharing
         ''' download di quelli che mancano o sono piu' vecchi in quella locale.
         ''' </summary>
         Public Sub Sincronizza(ByVal sLocale As String, ByVal sCondivisa As String)
+            ' una cartella condivisa che non si raggiunge non ha nulla da sincronizzare
+            If Not Directory.Exists(sCondivisa) Then Return
             Directory.CreateDirectory(sLocale)
-            Directory.CreateDirectory(sCondivisa)
             For Each sFile As String In Directory.GetFiles(sLocale)
                 Dim sAltro As String = Path.Combine(sCondivisa, Path.GetFileName(sFile))
                 If Not File.Exists(sAltro) OrElse File.GetLastWriteTimeUtc(sFile) > File.GetLastWriteTimeUtc(sAltro) Then priAccoda(sFile, sAltro, True)
