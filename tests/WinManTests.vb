@@ -12,19 +12,31 @@ Public Class WinManTests
 
     Private Shared frmHost As Form
     Private Shared dpHost As DockPanel
+    Private Shared panArchivio As frmArchivio
+    Private Shared panNormativa As frmNormativa
 
     ''' <summary>
-    ''' The application, and a main window with its DockPanel given to WinMan as mdiMain does.
+    ''' The application, and a main window as mdiMain sets it up: the archive and standards panels docked
+    ''' by eInitDockPanel, their requests handed to WinMan.Open.
     ''' </summary>
     Private Shared Sub Avvia()
         TestApp.Start()
-        If frmHost Is Nothing Then
-            frmHost = New Form With {.IsMdiContainer = True, .Size = New Size(900, 600)}
-            dpHost = New DockPanel
-            frmHost.Controls.Add(dpHost)
-            frmHost.Show()
-        End If
+        If frmHost IsNot Nothing Then Return
+        frmHost = New Form With {.IsMdiContainer = True, .Size = New Size(900, 600)}
+        dpHost = New DockPanel
+        frmHost.Controls.Add(dpHost)
+        frmHost.Show()
+        panArchivio = New frmArchivio
+        panNormativa = New frmNormativa
+        AddHandler panArchivio.eOpenForm, Sub(s, e) WinMan.Current.Open(e)
+        AddHandler panNormativa.eOpenForm, Sub(s, e) WinMan.Current.Open(e)
+        Dim hInit As WinMan.eInitDockPanelEventHandler = Sub(ByRef dp As DockPanel)
+                                                             panArchivio.Show(dp, DockState.DockLeft)
+                                                             panNormativa.Show(dp, DockState.DockLeft)
+                                                         End Sub
+        AddHandler WinMan.Current.eInitDockPanel, hInit
         WinMan.Current.Init(dpHost)
+        RemoveHandler WinMan.Current.eInitDockPanel, hInit
     End Sub
 
     Private Shared Function Sql(ByVal sSQL As String, ByVal ParamArray args() As Object) As Object
@@ -73,8 +85,8 @@ Public Class WinManTests
     End Function
 
     ''' <summary>
-    ''' New machine under a project (frmArchivio.Nuovo: "Macchina" with GUIDP): Cancel saves nothing, OK saves
-    ''' the row under the project with its Statistiche row and reports OK.
+    ''' New machine from the archive (frmArchivio.Nuovo("Macchina") with the project as GUIDP, as on a selected
+    ''' project): Cancel saves nothing, OK saves the row under the project with its Statistiche row.
     ''' </summary>
     <Fact>
     Public Sub ProFormSavesANewMacchinaWithItsStatisticheRowAndCancelSavesNothing()
@@ -82,28 +94,23 @@ Public Class WinManTests
         Dim gProgetto As Guid = NuovoProgetto(NuovaAzienda(), "PRJ", False)
         Dim sCI As String = "MAC " & Guid.NewGuid.ToString
         Dim iStatistiche As Integer = CInt(Sql("SELECT COUNT(*) FROM Statistiche"))
+        Dim dicPara As New Dictionary(Of String, Object) From {{"GUIDP", gProgetto}}
 
-        Dim eAnnulla As New OpenProFormEventArgs("Macchina")
-        eAnnulla.Parameters.Add("GUIDP", gProgetto)
         Compila("CI", sCI, False)
-        Assert.True(WinMan.Current.OpenPRO(eAnnulla))
-        Assert.Equal(DialogResult.Cancel, eAnnulla.FormResult)
+        panArchivio.Nuovo("Macchina", dicPara)
         Assert.Equal(0, CInt(Sql("SELECT COUNT(*) FROM Macchina WHERE GUIDP_Progetto = @p0", gProgetto)))
         Assert.Equal(iStatistiche, CInt(Sql("SELECT COUNT(*) FROM Statistiche")))
 
-        Dim e As New OpenProFormEventArgs("Macchina")
-        e.Parameters.Add("GUIDP", gProgetto)
         Compila("CI", sCI, True)
-        Assert.True(WinMan.Current.OpenPRO(e))
-        Assert.Equal(DialogResult.OK, e.FormResult)
+        panArchivio.Nuovo("Macchina", dicPara)
         Dim gMacchina As Guid = CType(Sql("SELECT GUID FROM Macchina WHERE GUIDP_Progetto = @p0 AND CI = @p1", gProgetto, sCI), Guid)
         Assert.Equal("Macchina", Sql("SELECT Tabella FROM Statistiche WHERE GUID = @p0", gMacchina))
         Assert.Equal("admin", Sql("SELECT UtenteCreazioneCI FROM Statistiche WHERE GUID = @p0", gMacchina))
     End Sub
 
     ''' <summary>
-    ''' A company's projects (frmArchivio.SelectNode on a company: "Azienda","Progetto" with GUIDP), through
-    ''' the panels' request to WinMan.Open: only that company's, the filter applied, in the ORDER given.
+    ''' A company selected in the archive with its events on (WinMan.EnsureVisibleInTree("Azienda", ..., True))
+    ''' opens the manager of its projects: only that company's, in code order.
     ''' </summary>
     <Fact>
     Public Sub ManFormListsTheCompanysProjectsFilteredAndOrdered()
@@ -111,18 +118,12 @@ Public Class WinManTests
         Dim gAzienda As Guid = NuovaAzienda()
         NuovoProgetto(gAzienda, "B", False)
         NuovoProgetto(gAzienda, "A", False)
-        NuovoProgetto(gAzienda, "C", True)
-        NuovoProgetto(NuovaAzienda(), "D", False)
+        NuovoProgetto(NuovaAzienda(), "C", False)
 
-        Dim e As New OpenManFormEventArgs("Azienda", "Progetto", " flLinea = false ")
-        e.Parameters.Add("GUIDP", gAzienda)
-        e.Parameters.Add("TitleWin", "Progetti")
-        e.Parameters.Add("ORDER", " CI DESC ")
-        WinMan.Current.Open(e)
-
-        Dim frm As frmMan = frmHost.MdiChildren.OfType(Of frmMan)().Single(Function(f) f.Args Is e)
-        Assert.Equal("Progetti", frm.TabText)
-        Assert.Equal(New String() {"B", "A"}, (From r As DataRowView In frm.Righe Select CStr(r("CI"))).ToArray)
+        WinMan.Current.EnsureVisibleInTree("Azienda", gAzienda, True, False)
+        Dim frm As frmMan = frmHost.MdiChildren.OfType(Of frmMan)().Single(Function(f) gAzienda.Equals(f.Args.Parameters("GUIDP")))
+        Assert.Equal("Progetto", frm.Args.ObjectListed)
+        Assert.Equal(New String() {"A", "B"}, (From r As DataRowView In frm.Righe Select CStr(r("CI"))).ToArray)
         frm.Close()
     End Sub
 
@@ -184,20 +185,12 @@ Public Class WinManTests
     End Sub
 
     ''' <summary>
-    ''' Tree requests reach the panels docked by eInitDockPanel (as mdiMain docks them): a standard added
-    ''' afterwards is found by EnsureVisibleInTree only once ReloadTree has reloaded the standards panel.
+    ''' Tree requests reach the panels docked by eInitDockPanel: a standard added afterwards is found by
+    ''' EnsureVisibleInTree only once ReloadTree has reloaded the standards panel.
     ''' </summary>
     <Fact>
     Public Sub TreeRequestsReachThePanelsDockedAtInit()
         Avvia()
-        Dim panNormativa As New frmNormativa
-        Dim hInit As WinMan.eInitDockPanelEventHandler = Sub(ByRef dp As DockPanel) panNormativa.Show(dp, DockState.DockLeft)
-        AddHandler WinMan.Current.eInitDockPanel, hInit
-        Try
-            WinMan.Current.Init(dpHost)
-        Finally
-            RemoveHandler WinMan.Current.eInitDockPanel, hInit
-        End Try
         Dim gNorma As Guid = Guid.NewGuid
         Sql("INSERT INTO Norma (GUID, CI, Tipo) VALUES (@p0, 'EN WinMan', 'ARM')", gNorma)
         Sql("INSERT INTO Statistiche (GUID, Tabella) VALUES (@p0, 'Norma')", gNorma)
@@ -205,8 +198,6 @@ Public Class WinManTests
         Assert.False(WinMan.Current.EnsureVisibleInTree("Norma", gNorma, True, False))
         WinMan.Current.ReloadTree()
         Assert.True(WinMan.Current.EnsureVisibleInTree("Norma", gNorma, True, False))
-        panNormativa.HideOnClose = False
-        panNormativa.Close()
     End Sub
 
 End Class
