@@ -1,0 +1,91 @@
+Imports System.Data.SqlClient
+Imports System.Reflection
+Imports Jallavik.Framework.App
+Imports Jallavik.Macchine
+
+''' <summary>
+''' Drives the main window as the program shows it: its controls and private handlers by name, and the
+''' modal windows it opens answered by a timer.
+''' </summary>
+Public Module MainWindow
+
+    Private Const Tutti As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
+
+    ''' <summary>
+    ''' A new main window, loaded and shown (panels docked, Home open).
+    ''' </summary>
+    Public Function Open() As mdiMain
+        TestApp.Start()
+        Dim f As New mdiMain
+        f.Show()
+        Application.DoEvents()
+        Return f
+    End Function
+
+    ''' <summary>
+    ''' A control, field or property of the form by name.
+    ''' </summary>
+    Public Function Item(ByVal f As Object, ByVal sNome As String) As Object
+        Dim t As Type = f.GetType
+        Do Until t Is Nothing
+            Dim p As PropertyInfo = t.GetProperty(sNome, Tutti Or BindingFlags.DeclaredOnly)
+            If p IsNot Nothing Then Return p.GetValue(f, Nothing)
+            Dim fi As FieldInfo = t.GetField(sNome, Tutti Or BindingFlags.DeclaredOnly)
+            If fi IsNot Nothing Then Return fi.GetValue(f)
+            t = t.BaseType
+        Loop
+        Throw New MissingMemberException(f.GetType.Name, sNome)
+    End Function
+
+    ''' <summary>
+    ''' Clicks a menu item or button of the form.
+    ''' </summary>
+    Public Sub Click(ByVal f As Form, ByVal sNome As String)
+        Dim o As Object = Item(f, sNome)
+        If TypeOf o Is ToolStripItem Then DirectCast(o, ToolStripItem).PerformClick() Else DirectCast(o, Button).PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>
+    ''' Calls a (private) method of the form.
+    ''' </summary>
+    Public Function Invoke(ByVal f As Object, ByVal sNome As String, ByVal ParamArray args() As Object) As Object
+        Return f.GetType.GetMethod(sNome, Tutti).Invoke(f, args)
+    End Function
+
+    ''' <summary>
+    ''' Runs azione while every modal window that opens is handed to risposta (which closes it).
+    ''' </summary>
+    Public Sub Answering(ByVal risposta As Action(Of Form), ByVal azione As Action)
+        Using tmr As New Timer With {.Interval = 150}
+            AddHandler tmr.Tick, Sub()
+                                     For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList
+                                         If frm.Modal AndAlso frm.Visible Then risposta(frm)
+                                     Next
+                                 End Sub
+            tmr.Start()
+            azione()
+        End Using
+    End Sub
+
+    Public Sub Sql(ByVal sSQL As String, ByVal ParamArray args() As Object)
+        Using cn As SqlConnection = BaseApp.Current.ConnectionMan.MyConnection("Tests"), cmd As New SqlCommand(sSQL, cn)
+            For i As Integer = 0 To args.Length - 1
+                cmd.Parameters.AddWithValue("@p" & i, args(i))
+            Next
+            cn.Open()
+            cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    Public Function Scalar(ByVal sSQL As String, ByVal ParamArray args() As Object) As Object
+        Using cn As SqlConnection = BaseApp.Current.ConnectionMan.MyConnection("Tests"), cmd As New SqlCommand(sSQL, cn)
+            For i As Integer = 0 To args.Length - 1
+                cmd.Parameters.AddWithValue("@p" & i, args(i))
+            Next
+            cn.Open()
+            Return cmd.ExecuteScalar()
+        End Using
+    End Function
+
+End Module
