@@ -347,4 +347,35 @@ Public Class HomeTests
         Assert.Equal(gF, CType(eF.Parameters("GUIDSEL"), Guid))
     End Sub
 
+    ''' <summary>
+    ''' Tools > Event log: the chosen EventLog report is previewed with the events of fraEventLog.
+    ''' </summary>
+    <Fact>
+    Public Sub EventLogReportShowsTheLoggedEvents()
+        TestApp.Start()
+        Dim sId As String = Guid.NewGuid.ToString("N").Substring(0, 8)
+        BaseApp.Current.EventMan.Generate(99999, sId)
+        Using f As New mdiMain
+            Dim boAnteprima As Boolean = False
+            Using t As New Timer With {.Interval = 50}
+                AddHandler t.Tick,
+                    Sub()
+                        For Each fo As Form In Application.OpenForms.OfType(Of Form).ToArray
+                            If fo.Controls.OfType(Of ListBox).Any Then
+                                CType(fo.AcceptButton, Button).PerformClick()
+                            ElseIf fo.Controls.OfType(Of FlowLayoutPanel).Any Then
+                                boAnteprima = fo.Controls.OfType(Of FlowLayoutPanel).Single.Controls.Count > 0
+                                fo.Close()
+                            End If
+                        Next
+                    End Sub
+                t.Start()
+                GetType(mdiMain).GetMethod("mnuToolEvents_Click", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, New Object() {Nothing, EventArgs.Empty})
+            End Using
+            Assert.True(boAnteprima)
+            Dim r As Framework.UI.Reports.absReportMan = CType(GetType(mdiMain).GetField("rptManager", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(f), Framework.UI.Reports.absReportMan)
+            Assert.Contains(r.Righe, Function(c) c.Any(Function(s) s.Contains(sId)))
+        End Using
+    End Sub
+
 End Class
