@@ -112,7 +112,6 @@ Namespace Aga.Controls.Tree
         Public Property MinColumnWidth() As Integer
         Public Property SortOrder() As SortOrder
         Public Property TooltipText() As String
-        Public Property IsVisible() As Boolean = True
     End Class
 
     Public Class ProcessNodeEventArgs

@@ -45,10 +45,7 @@ Namespace Aga.Controls.Tree
 
         Public Event Expanding As EventHandler(Of TreeViewAdvEventArgs)
         Public Event Expanded As EventHandler(Of TreeViewAdvEventArgs)
-        Public Event Collapsing As EventHandler(Of TreeViewAdvEventArgs)
-        Public Event Collapsed As EventHandler(Of TreeViewAdvEventArgs)
         Public Event SelectionChanged As EventHandler
-        Public Event NodeMouseClick As EventHandler(Of TreeNodeAdvMouseEventArgs)
         Public Event NodeMouseDoubleClick As EventHandler(Of TreeNodeAdvMouseEventArgs)
         Public Event DrawControl As EventHandler(Of DrawEventArgs)
         Public Event RowDraw As EventHandler(Of TreeViewRowDrawEventArgs)
@@ -223,9 +220,7 @@ Namespace Aga.Controls.Tree
                 node.SetExpanded(True)
                 RaiseEvent Expanded(Me, New TreeViewAdvEventArgs(node))
             Else
-                RaiseEvent Collapsing(Me, New TreeViewAdvEventArgs(node))
                 node.SetExpanded(False)
-                RaiseEvent Collapsed(Me, New TreeViewAdvEventArgs(node))
             End If
             priRefresh()
         End Sub
@@ -375,7 +370,6 @@ Namespace Aga.Controls.Tree
                 If UseColumns Then
                     Dim x As Integer = 0
                     For Each col As TreeColumn In Columns
-                        If Not col.IsVisible Then Continue For
                         priDrawCell(node, ctx, New Rectangle(x, y, col.Width, RowHeight), col, col Is Columns(0))
                         x += col.Width
                     Next
@@ -386,7 +380,6 @@ Namespace Aga.Controls.Tree
             If UseColumns Then
                 Dim x As Integer = 0
                 For Each col As TreeColumn In Columns
-                    If Not col.IsVisible Then Continue For
                     Dim r As New Rectangle(x, 0, col.Width, top)
                     g.FillRectangle(SystemBrushes.Control, r)
                     g.DrawRectangle(SystemPens.ControlDark, r.X, r.Y, r.Width - 1, r.Height - 1)
@@ -450,7 +443,6 @@ Namespace Aga.Controls.Tree
                 Return
             End If
             SelectedNode = node
-            RaiseEvent NodeMouseClick(Me, New TreeNodeAdvMouseEventArgs(e, node))
         End Sub
 
         Protected Overrides Sub OnMouseDoubleClick(ByVal e As MouseEventArgs)

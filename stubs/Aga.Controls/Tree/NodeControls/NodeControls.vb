@@ -117,7 +117,6 @@ Namespace Aga.Controls.Tree.NodeControls
         Public Property TrimMultiLine() As Boolean
         Public Property VerticalAlign() As VerticalAlignment = VerticalAlignment.Center
         Public Property IncrementalSearchEnabled() As Boolean
-        Public Property TextAlign() As HorizontalAlignment = HorizontalAlignment.Left
 
         Public Event DrawText As EventHandler(Of DrawEventArgs)
 
