@@ -110,7 +110,10 @@ Namespace Jallavik.Framework.UI.Docking
                     Dim pag As New TabPage(c.TabText)
                     Ospita(c, pag)
                     mPagine(c) = pag
-                    If Not c.IsHidden Then AreaDi(Lato(stato)).Schede.TabPages.Add(pag)
+                    If Not c.IsHidden Then
+                        AreaDi(Lato(stato)).Schede.TabPages.Add(pag)
+                        AreaDi(Lato(stato)).Schede.SelectedTab = pag
+                    End If
             End Select
             AggiornaAree()
             Return True
@@ -130,7 +133,7 @@ Namespace Jallavik.Framework.UI.Docking
         Private Sub Stacca(ByVal c As DockContent)
             Dim pag As TabPage = Nothing
             If mPagine.TryGetValue(c, pag) Then
-                If pag.Parent IsNot Nothing Then pag.Parent.Controls.Remove(pag)
+                TogliPagina(pag)
                 pag.Controls.Remove(c)
                 mPagine.Remove(c)
                 pag.Dispose()
@@ -182,6 +185,16 @@ Namespace Jallavik.Framework.UI.Docking
             RemoveHandler c.VisibleChanged, gestore("FormVisibleChangedHandler")
         End Sub
 
+        Private Shared Sub TogliPagina(ByVal pag As TabPage)
+            Dim tab As TabControl = TryCast(pag.Parent, TabControl)
+            If tab Is Nothing Then Return
+            tab.TabPages.Remove(pag)
+            ' Mono leaves hidden the page it selects in place of the one taken away: it is selected again.
+            Dim i As Integer = tab.SelectedIndex
+            tab.SelectedIndex = -1
+            If tab.TabCount > 0 Then tab.SelectedIndex = Math.Max(0, Math.Min(i, tab.TabCount - 1))
+        End Sub
+
         Friend Sub Rimuovi(ByVal c As DockContent)
             If c.IsDisposed Then
                 mPagine.Remove(c)
@@ -196,7 +209,7 @@ Namespace Jallavik.Framework.UI.Docking
         Friend Sub Nascondi(ByVal c As DockContent)
             Dim pag As TabPage = Nothing
             Dim frmFloat As Form = Nothing
-            If mPagine.TryGetValue(c, pag) AndAlso pag.Parent IsNot Nothing Then pag.Parent.Controls.Remove(pag)
+            If mPagine.TryGetValue(c, pag) Then TogliPagina(pag)
             If mFinestre.TryGetValue(c, frmFloat) Then frmFloat.Hide() Else DirectCast(c, Form).Hide()
             AggiornaAree()
         End Sub
