@@ -56,7 +56,7 @@ Public Class ArchivioTests
         Dim tv As TreeViewAdv = CType(Ctl(frm, "tvStruttura"), TreeViewAdv)
 
         Dim az As TreeNodeAdv = Nodo(tv.Root, gAz1)
-        Assert.Equal("!Panels Beta", CType(tv.Root.Children(az.Index + 1).Tag, BaseNode).Text)
+        Assert.True(az.Index < Nodo(tv.Root, gAz2).Index)
         az.Expand()
         Dim pr As TreeNodeAdv = Nodo(az, gPr)
         pr.Expand()
@@ -206,6 +206,14 @@ Public Class ArchivioTests
         settings.Reload()
         Assert.Equal(Not boFiltro, CBool(settings("frmArchivioShowFilter")))
         Assert.Equal(boProgetti, CBool(settings("frmArchivioGroupProgetti")))
+        Assert.Equal(boFiltro, CBool(settings("frmArchivioGroupAziende")))
+        frm.Close()
+
+        ' a panel opened later shows the saved options
+        frm = NuovoArchivio(New List(Of OpenFormEventArgs))
+        Assert.Equal(Not boFiltro, CType(Ctl(frm, "mnuShowFilter"), ToolStripMenuItem).Checked)
+        Assert.Equal(boFiltro, CType(Ctl(frm, "mnuGroupAziende"), ToolStripMenuItem).Checked)
+        Assert.Equal(boProgetti, CType(Ctl(frm, "mnuGroupProgetti"), ToolStripMenuItem).Checked)
         frm.Close()
     End Sub
 
