@@ -128,8 +128,9 @@ Public Class WinManTests
     End Sub
 
     ''' <summary>
-    ''' The hazards document (Tools ▸ Hazards: "norPericolo"): an edited and a new hazard make it modified,
-    ''' UpdateItem saves both (the new one with its Statistiche row) and leaves it unmodified.
+    ''' The hazards document (Tools ▸ Hazards: "norPericolo"): an edited hazard and one typed into the grid's
+    ''' new row make it modified; UpdateItem saves both (the new one with its GUID and Statistiche row, not the
+    ''' empty new row after it) and leaves it unmodified.
     ''' </summary>
     <Fact>
     Public Sub DocFormEditsHazardsAndUpdateItemSavesThem()
@@ -141,14 +142,19 @@ Public Class WinManTests
         Dim frm As frmDoc = frmHost.MdiChildren.OfType(Of frmDoc)().Single(Function(f) f.Oggetto = "norPericolo")
         Assert.False(frm.isModi)
         frm.Righe.Rows.Find(gPericolo)("DS") = "dopo"
-        Dim gNuovo As Guid = Guid.NewGuid
-        frm.Righe.Rows.Add(gNuovo, "NUOVO")
+        ' a row typed into the grid's new row, and the next new row left empty
+        Dim cm As CurrencyManager = CType(frm.BindingContext(frm.Righe), CurrencyManager)
+        cm.AddNew()
+        Dim gNuovo As Guid = CType(CType(cm.Current, DataRowView)("GUID"), Guid)
+        CType(cm.Current, DataRowView)("CI") = "NUOVO"
+        cm.AddNew()
         Assert.True(frm.isModi)
 
         Assert.True(frm.UpdateItem())
         Assert.False(frm.isModi)
         Assert.Equal("dopo", Sql("SELECT DS FROM norPericolo WHERE GUID = @p0", gPericolo))
         Assert.Equal("NUOVO", Sql("SELECT CI FROM norPericolo WHERE GUID = @p0", gNuovo))
+        Assert.Equal(0, CInt(Sql("SELECT COUNT(*) FROM norPericolo WHERE CI IS NULL")))
         Assert.Equal("norPericolo", Sql("SELECT Tabella FROM Statistiche WHERE GUID = @p0", gNuovo))
         frm.Close()
     End Sub

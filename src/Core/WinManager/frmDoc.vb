@@ -28,6 +28,7 @@ Namespace Core.WinManager
             If gGUID <> Guid.Empty Then sColonnaChiave = If(dati.ColonnaPadre, "GUID")
             InitializeComponent()
             dati.Carica(sColonnaChiave, gGUID)
+            AddHandler dati.Righe.TableNewRow, AddressOf priNuovaRiga
             grdRighe.DataSource = dati.Righe
         End Sub
 
@@ -102,6 +103,10 @@ Namespace Core.WinManager
         Private Sub priConfermaModifica()
             grdRighe.EndEdit()
             Me.BindingContext(dati.Righe).EndCurrentEdit()
+            ' le righe nuove lasciate vuote nella griglia non sono righe del documento
+            For Each dr As DataRow In dati.Righe.Select(String.Empty, String.Empty, DataViewRowState.Added)
+                If dati.Righe.Columns.Cast(Of DataColumn).All(Function(c) c.DataType Is GetType(Guid) OrElse dr.IsNull(c)) Then dr.Delete()
+            Next
         End Sub
 
         Protected Overrides Function GetPersistString() As String
@@ -109,11 +114,9 @@ Namespace Core.WinManager
         End Function
 
         ' Le righe nuove ricevono il loro GUID e la chiave del documento
-        Private Sub grdRighe_DefaultValuesNeeded(ByVal sender As Object, ByVal e As DataGridViewRowEventArgs) Handles grdRighe.DefaultValuesNeeded
-            Dim drv As DataRowView = TryCast(e.Row.DataBoundItem, DataRowView)
-            If drv Is Nothing Then Return
-            drv("GUID") = Guid.NewGuid
-            If sColonnaChiave IsNot Nothing AndAlso sColonnaChiave <> "GUID" Then drv(sColonnaChiave) = gGUID
+        Private Sub priNuovaRiga(ByVal sender As Object, ByVal e As DataTableNewRowEventArgs)
+            e.Row("GUID") = Guid.NewGuid
+            If sColonnaChiave IsNot Nothing AndAlso sColonnaChiave <> "GUID" Then e.Row(sColonnaChiave) = gGUID
         End Sub
 
         Private Sub tbrSave_Click(ByVal sender As Object, ByVal e As EventArgs) Handles tbrSave.Click
@@ -147,6 +150,9 @@ Namespace Core.WinManager
                 col.HeaderText = BaseApp.GetString(col.DataPropertyName)
             Next
             grdRighe.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.DisplayedCells)
+            For Each col As DataGridViewColumn In grdRighe.Columns
+                If col.DataPropertyName <> String.Empty AndAlso col.Width < 80 Then col.Width = 80
+            Next
         End Sub
 
     End Class

@@ -164,6 +164,9 @@ Namespace Core.WinManager
                 col.HeaderText = BaseApp.GetString(col.DataPropertyName)
             Next
             grdRighe.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.DisplayedCells)
+            For Each col As DataGridViewColumn In grdRighe.Columns
+                If col.DataPropertyName <> String.Empty AndAlso col.Width < 80 Then col.Width = 80
+            Next
         End Sub
 
         Private Sub grdRighe_CellFormatting(ByVal sender As Object, ByVal e As DataGridViewCellFormattingEventArgs) Handles grdRighe.CellFormatting

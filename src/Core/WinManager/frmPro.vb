@@ -105,11 +105,16 @@ Namespace Core.WinManager
                 lab.Text = BaseApp.GetString(c.ColumnName)
                 lab.TextAlign = ContentAlignment.MiddleLeft
                 lab.Dock = DockStyle.Fill
+                tlpCampi.RowStyles.Add(New RowStyle(SizeType.AutoSize))
                 tlpCampi.Controls.Add(lab)
                 tlpCampi.Controls.Add(ctl)
                 dicCampi.Add(c.ColumnName, ctl)
                 Me.ClientSize = New Size(460, Math.Min(600, Me.ClientSize.Height + ctl.Height + 6))
             Next
+
+            ' l'ultima riga, vuota, prende lo spazio che resta
+            tlpCampi.RowStyles.Add(New RowStyle(SizeType.Percent, 100))
+            tlpCampi.RowCount = tlpCampi.RowStyles.Count
 
             Dim panBottoni As New FlowLayoutPanel
             panBottoni.FlowDirection = FlowDirection.RightToLeft
