@@ -1,7 +1,9 @@
 Imports System.Data.SqlClient
 Imports System.Reflection
 Imports Jallavik.Framework.App
+Imports Jallavik.Framework.Users
 Imports Jallavik.Macchine
+Imports Jallavik.Macchine.Core.WinManager
 
 ''' <summary>
 ''' Drives the main window as the program shows it: its controls and private handlers by name, and the
@@ -17,10 +19,30 @@ Public Module MainWindow
     Public Function Open() As mdiMain
         TestApp.Start()
         Dim f As New mdiMain
+        AddHandler f.FormClosed, Sub()
+                                     For Each o As Object In {WinMan.Current, BaseApp.Current, clUtente.CurrentUser, BaseApp.Current.TasteSpicy, BaseApp.Current.TasteSpicy.AutoUpdater}
+                                         priStacca(o, f)
+                                     Next
+                                 End Sub
         f.Show()
         Application.DoEvents()
         Return f
     End Function
+
+    ''' <summary>
+    ''' The program has one main window, the tests several: a closed one takes off the handlers it left
+    ''' on the objects that outlive it.
+    ''' </summary>
+    Private Sub priStacca(ByVal o As Object, ByVal f As mdiMain)
+        For Each fi As FieldInfo In o.GetType.GetFields(BindingFlags.Instance Or BindingFlags.NonPublic)
+            Dim d As [Delegate] = TryCast(fi.GetValue(o), [Delegate])
+            If d Is Nothing Then Continue For
+            For Each h As [Delegate] In d.GetInvocationList()
+                If h.Target Is f Then d = [Delegate].Remove(d, h)
+            Next
+            fi.SetValue(o, d)
+        Next
+    End Sub
 
     ''' <summary>
     ''' A control, field or property of the form by name.
