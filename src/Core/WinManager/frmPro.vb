@@ -92,7 +92,11 @@ Namespace Core.WinManager
                 Else
                     Dim txt As New TextBox
                     txt.Text = drRiga(c).ToString
-                    If c.ColumnName = "DS" Then
+                    If c.ColumnName = "Password" Then
+                        ' la password si scrive nuova; vuota resta quella memorizzata (un'impronta)
+                        txt.UseSystemPasswordChar = True
+                        txt.Text = String.Empty
+                    ElseIf c.ColumnName = "DS" Then
                         txt.Multiline = True
                         txt.ScrollBars = ScrollBars.Vertical
                         txt.Height = 60
@@ -145,6 +149,8 @@ Namespace Core.WinManager
                         With CType(kv.Value, DateTimePicker)
                             drRiga(c) = If(.Checked, CObj(.Value), DBNull.Value)
                         End With
+                    ElseIf c.ColumnName = "Password" Then
+                        If kv.Value.Text <> String.Empty Then drRiga(c) = Framework.Users.clUtente.HashPassword(kv.Value.Text)
                     ElseIf kv.Value.Text = String.Empty AndAlso c.DataType IsNot GetType(String) Then
                         drRiga(c) = DBNull.Value
                     ElseIf kv.Value.Text <> drRiga(c).ToString Then
