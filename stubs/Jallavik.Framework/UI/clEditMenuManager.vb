@@ -52,22 +52,21 @@ Namespace Jallavik.Framework.UI
         End Sub
 
         ''' <summary>
-        ''' Il controllo che ha il fuoco: si scende dal form attivo (o da quello dei menu) e dal suo figlio MDI attivo
-        ''' lungo gli ActiveControl.
+        ''' Il controllo che ha il fuoco nel form attivo (o in quello dei menu): anche in un pannello ancorato o nella
+        ''' casella di una barra, non solo nel figlio MDI attivo.
         ''' </summary>
         Private Function ControlloAttivo() As Control
-            Dim ctl As Control = If(Form.ActiveForm, If(mBarra Is Nothing, Nothing, mBarra.FindForm()))
-            Do While ctl IsNot Nothing
-                Dim frm As Form = TryCast(ctl, Form)
-                If frm IsNot Nothing AndAlso frm.IsMdiContainer AndAlso frm.ActiveMdiChild IsNot Nothing Then
-                    ctl = frm.ActiveMdiChild
-                ElseIf TypeOf ctl Is ContainerControl AndAlso DirectCast(ctl, ContainerControl).ActiveControl IsNot Nothing Then
-                    ctl = DirectCast(ctl, ContainerControl).ActiveControl
-                Else
-                    Exit Do
-                End If
-            Loop
-            Return ctl
+            Dim frm As Form = If(Form.ActiveForm, If(mBarra Is Nothing, Nothing, mBarra.FindForm()))
+            Return If(frm Is Nothing, Nothing, ConFuoco(frm))
+        End Function
+
+        Private Shared Function ConFuoco(ByVal ctl As Control) As Control
+            If ctl.Focused Then Return ctl
+            For Each c As Control In ctl.Controls
+                Dim f As Control = ConFuoco(c)
+                If f IsNot Nothing Then Return f
+            Next
+            Return Nothing
         End Function
 
         Private Shared Function Possibile(ByVal ctl As Control, ByVal cmd As enComando) As Boolean

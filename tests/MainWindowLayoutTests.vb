@@ -1,0 +1,221 @@
+Imports System.IO
+Imports Jallavik.Framework.App
+Imports Jallavik.Framework.UI.Docking
+Imports Jallavik.Framework.Users
+Imports Jallavik.Macchine
+Imports Jallavik.Macchine.Core.WinManager
+
+''' <summary>
+''' The main window's View, Window, File, Edit and Tools menus: panels and bars, the layout of the last
+''' session, the forms opened through WinMan, saving, the tool dialogs and the user settings.
+''' </summary>
+Public Class MainWindowLayoutTests
+
+    Private Shared Function Voce(ByVal f As mdiMain, ByVal sNome As String) As ToolStripMenuItem
+        Return CType(MainWindow.Item(f, sNome), ToolStripMenuItem)
+    End Function
+
+    ' The modal form the click opens, answered with Cancel.
+    Private Shared Function Modale(ByVal f As mdiMain, ByVal sNome As String) As Form
+        Dim frmAperto As Form = Nothing
+        MainWindow.Answering(Sub(frm)
+                                 frmAperto = frm
+                                 frm.DialogResult = DialogResult.Cancel
+                             End Sub, Sub() MainWindow.Click(f, sNome))
+        Return frmAperto
+    End Function
+
+    <Fact>
+    Public Sub ViewTogglesPanelsAndBars()
+        Using f As mdiMain = MainWindow.Open()
+            Voce(f, "mnuView").ShowDropDown()
+            Voce(f, "mnuView").HideDropDown()
+            Assert.True(Voce(f, "mnuViewArchivio").Checked)
+            For Each sPan As String In {"Archivio", "Normativa", "CheckList", "FileSharing"}
+                Dim pan As DockContent = CType(MainWindow.Item(f, "pan" & sPan), DockContent)
+                Voce(f, "mnuView" & sPan).Checked = pan.Visible
+                MainWindow.Click(f, "mnuView" & sPan)
+                Assert.NotEqual(Voce(f, "mnuView" & sPan).Checked, pan.IsHidden)
+                If pan.IsHidden Then MainWindow.Click(f, "mnuView" & sPan)
+                Assert.True(pan.Visible AndAlso pan.DockState = DockState.DockLeft, sPan)
+            Next
+            MainWindow.Click(f, "mnuViewToolBar")
+            MainWindow.Click(f, "mnuViewStatusBar")
+            Assert.False(CType(MainWindow.Item(f, "barMain"), ToolStrip).Visible)
+            Assert.False(CType(MainWindow.Item(f, "barStatus"), StatusStrip).Visible)
+            f.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub WindowCloseAllClosesTheDocuments()
+        Using f As mdiMain = MainWindow.Open()
+            MainWindow.Click(f, "mnuToolManPericoli")
+            MainWindow.Click(f, "mnuWindowCloseAll")
+            Assert.Empty(f.MdiChildren)
+            f.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LastSessionBringsBackTheLayoutSavedOnClose()
+        Using f As mdiMain = MainWindow.Open()
+            MainWindow.Click(f, "mnuToolManCartelli")
+            f.Close()
+        End Using
+        Assert.True(File.Exists(Path.Combine(Application.StartupPath, "DockPanel.config")))
+        Using f As mdiMain = MainWindow.Open()
+            MainWindow.Click(f, "mnuWindowCloseAll")
+            MainWindow.Click(f, "mnuWindowLastSession")
+            Assert.Contains(f.MdiChildren, Function(c) TypeOf c Is frmDoc AndAlso CType(c, frmDoc).Oggetto = "norCartello")
+            Assert.Contains(f.MdiChildren, Function(c) TypeOf c Is frmHome)
+            For Each sPan As String In {"panArchivio", "panNormativa", "panCheckList"}
+                Dim pan As DockContent = CType(MainWindow.Item(f, sPan), DockContent)
+                Assert.True(pan.DockState = DockState.DockLeft AndAlso TypeOf pan.Parent Is TabPage AndAlso pan.Parent.Parent IsNot Nothing, sPan)
+            Next
+            f.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NewOpensThePropertiesOfANewObject()
+        Using f As mdiMain = MainWindow.Open()
+            For Each sOggetto As String In {"Macchina", "Progetto", "Azienda", "Norma"}
+                Dim frm As frmPro = CType(Modale(f, "mnuNew" & sOggetto), frmPro)
+                Assert.Equal(sOggetto, frm.Oggetto)
+            Next
+            Dim frmCkl As frmPro = CType(Modale(f, "mnuNewCheckList"), frmPro)
+            Assert.Equal("Norma", frmCkl.Oggetto)
+            Assert.Equal("CKL", frmCkl.Riga("Tipo"))
+            f.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ManageAndToolsOpenTheirForms()
+        Using f As mdiMain = MainWindow.Open()
+            For Each sMan As String() In {({"buManage", "Azienda", ""}), ({"mnuFileManage", "Azienda", ""}),
+                                          ({"mnuToolManNorme", "Norma", " Tipo <> 'CKL' "}),
+                                          ({"mnuToolManCheckList", "Norma", " Tipo = 'CKL' "}), ({"mnuToolManUtenti", "Utente", ""})}
+                MainWindow.Click(f, sMan(0))
+                Dim frm As frmMan = CType(f.ActiveMdiChild, frmMan)
+                Assert.Equal(sMan(1), frm.Args.ObjectListed)
+                Assert.Equal(sMan(2), If(frm.Args.Filter, ""))
+            Next
+            For Each sDoc As String() In {({"mnuToolManPericoli", "norPericolo"}), ({"mnuToolManCartelli", "norCartello"}), ({"mnuToolManSezioni", "FascicoloTecnico"})}
+                MainWindow.Click(f, sDoc(0))
+                Assert.Equal(sDoc(1), CType(f.ActiveMdiChild, frmDoc).Oggetto)
+            Next
+            Dim frmSoc As frmPro = CType(Modale(f, "mnuToolProSocieta"), frmPro)
+            Assert.Equal("Societa", frmSoc.Oggetto)
+            Assert.Equal(BaseApp.Current.GlobalGUID("Societa"), frmSoc.Riga("GUID"))
+            f.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SaveAllSavesTheModifiedDocuments()
+        Using f As mdiMain = MainWindow.Open()
+            MainWindow.Click(f, "mnuToolManPericoli")
+            Dim doc As frmDoc = CType(f.ActiveMdiChild, frmDoc)
+            Dim dr As DataRow = doc.Righe.NewRow()
+            dr("CI") = "SAVEALL"
+            doc.Righe.Rows.Add(dr)
+            Assert.True(doc.isModi)
+            MainWindow.Click(f, "mnuFileSaveAll")
+            Assert.False(doc.isModi)
+            Assert.Equal(1, CInt(MainWindow.Scalar("SELECT COUNT(*) FROM norPericolo WHERE CI = 'SAVEALL'")))
+            MainWindow.Sql("DELETE FROM norPericolo WHERE CI = 'SAVEALL'")
+            f.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EditMenuActsOnTheFocusedControl()
+        Using f As mdiMain = MainWindow.Open()
+            Dim txt As TextBox = CType(MainWindow.Item(f, "txtSearch"), ToolStripTextBox).TextBox
+            txt.Text = "pressa"
+            txt.Focus()
+            Application.DoEvents()
+            Voce(f, "mnuEdit").ShowDropDown()
+            Voce(f, "mnuEdit").HideDropDown()
+            Assert.True(Voce(f, "mnuSelectAll").Enabled)
+            MainWindow.Click(f, "mnuSelectAll")
+            MainWindow.Click(f, "mnuDel")
+            Assert.Equal("", txt.Text)
+            f.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PrintSetupOpensTheDialog()
+        Using f As mdiMain = MainWindow.Open()
+            Dim frm As Form = Modale(f, "mnuFilePrintSetup")
+            Assert.NotNull(frm)
+            Assert.NotNull(CType(MainWindow.Item(f, "diaSetup"), PageSetupDialog).PageSettings)
+            f.Close()
+        End Using
+    End Sub
+
+    ' Tools > Text models: azione on the models' table, then OK.
+    Private Shared Sub Modelli(ByVal f As mdiMain, ByVal azione As Action(Of DataTable))
+        MainWindow.Answering(Sub(frm)
+                                 If frm.Tag IsNot Nothing Then Return
+                                 frm.Tag = True
+                                 azione(CType(MainWindow.Item(frm, "tabModelli"), DataTable))
+                                 CType(MainWindow.Item(frm, "buOk"), Button).PerformClick()
+                             End Sub, Sub() MainWindow.Click(f, "mnuToolManModelli"))
+    End Sub
+
+    <Fact>
+    Public Sub TextModelsAreAddedEditedAndDeletedInModelli()
+        Const sTesto As String = "SELECT Testo FROM Modelli WHERE Nome = 'PROVA'"
+        Using f As mdiMain = MainWindow.Open()
+            Modelli(f, Sub(t) t.Rows.Add(Guid.NewGuid, "PROVA", "uno"))
+            Assert.Equal("uno", MainWindow.Scalar(sTesto))
+            Modelli(f, Sub(t) t.Select("Nome = 'PROVA'")(0)("Testo") = "due")
+            Assert.Equal("due", MainWindow.Scalar(sTesto))
+            Modelli(f, Sub(t) t.Select("Nome = 'PROVA'")(0).Delete())
+            Assert.Null(MainWindow.Scalar(sTesto))
+            f.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UserSettingsAreSavedOnCloseAndReadBack()
+        Const sDato As String = "CEM447.ThemeManager.Custom.Theme"
+        Using f As mdiMain = MainWindow.Open()
+            clUtente.CurrentUser.Configurazione(sDato) = "Prova"
+            f.Close()
+        End Using
+        Assert.Equal("Prova", MainWindow.Scalar("SELECT Valore FROM UtenteConfigurazione WHERE Dato = @p0", sDato))
+        Dim dt As New DataTable
+        Using da As New SqlClient.SqlDataAdapter("SELECT * FROM Utente WHERE CI = 'admin'", BaseApp.Current.ConnectionMan.MyConnection("Tests"))
+            da.Fill(dt)
+        End Using
+        Assert.Equal("Prova", New clUtente(dt.Rows(0)).Configurazione(sDato))
+        clUtente.CurrentUser.Configurazione(sDato) = ""
+        MainWindow.Sql("DELETE FROM UtenteConfigurazione WHERE Dato = @p0", sDato)
+    End Sub
+
+    <Fact>
+    Public Sub FileSharingProfileIsSavedInTheSettings()
+        Using f As mdiMain = MainWindow.Open()
+            Dim sLette As New List(Of String)
+            For Each sNuova As String In {Path.GetTempPath, Nothing}
+                MainWindow.Answering(Sub(frm)
+                                         If frm.Tag IsNot Nothing Then Return
+                                         frm.Tag = True
+                                         Dim txt As TextBox = CType(MainWindow.Item(frm, "txtCartella"), TextBox)
+                                         sLette.Add(txt.Text)
+                                         txt.Text = If(sNuova, sLette(0))
+                                         CType(MainWindow.Item(frm, "buOk"), Button).PerformClick()
+                                     End Sub, Sub() MainWindow.Click(f, "mnuToolManFileSharing"))
+            Next
+            ' The second opening reads back the folder the first one saved (then the old one is put back).
+            Assert.Equal(Path.GetTempPath, sLette(1))
+            f.Close()
+        End Using
+    End Sub
+
+End Class
