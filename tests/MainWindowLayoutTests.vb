@@ -137,9 +137,9 @@ Public Class MainWindowLayoutTests
             txt.Text = "pressa"
             txt.Focus()
             Application.DoEvents()
+            ' Under Mono the menu bar takes the focus when one of its menus opens
             Voce(f, "mnuEdit").ShowDropDown()
-            Voce(f, "mnuEdit").HideDropDown()
-            Assert.True(Voce(f, "mnuSelectAll").Enabled)
+            CType(MainWindow.Item(f, "barMenu"), MenuStrip).Focus()
             MainWindow.Click(f, "mnuSelectAll")
             MainWindow.Click(f, "mnuDel")
             Assert.Equal("", txt.Text)

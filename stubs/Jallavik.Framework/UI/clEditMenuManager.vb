@@ -20,6 +20,7 @@ Namespace Jallavik.Framework.UI
         Private ReadOnly mVoci As New List(Of ToolStripItem)
         Private ReadOnly mMenu As New List(Of ToolStripMenuItem)
         Private mBarra As ToolStrip
+        Private mUltimo As Control
 
         Public Sub New()
             AddHandler Application.Idle, AddressOf Aggiorna
@@ -57,7 +58,11 @@ Namespace Jallavik.Framework.UI
         ''' </summary>
         Private Function ControlloAttivo() As Control
             Dim frm As Form = If(Form.ActiveForm, If(mBarra Is Nothing, Nothing, mBarra.FindForm()))
-            Return If(frm Is Nothing, Nothing, ConFuoco(frm))
+            Dim ctl As Control = If(frm Is Nothing, Nothing, ConFuoco(frm))
+            ' Sotto Mono il menu aperto prende il fuoco: vale l'ultimo controllo che lo aveva
+            If ctl IsNot Nothing AndAlso Not TypeOf ctl Is ToolStrip Then mUltimo = ctl
+            If mUltimo IsNot Nothing AndAlso mUltimo.IsDisposed Then mUltimo = Nothing
+            Return mUltimo
         End Function
 
         Private Shared Function ConFuoco(ByVal ctl As Control) As Control
