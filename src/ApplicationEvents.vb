@@ -29,6 +29,10 @@ Namespace My
             Loop
             clUtente.CurrentUser = oUtente
             My.Settings.UtenteDS = oUtente.Campi("CI")
+            ' il tema scelto dall'utente (altrimenti quello del framework) vale dall'avvio
+            Dim sTema As String = oUtente.Configurazione("CEM447.ThemeManager.Custom.Theme")
+            If String.IsNullOrEmpty(sTema) Then sTema = BaseApp.Current.ThemeMan.ThemeInSettings
+            If Not String.IsNullOrEmpty(sTema) Then BaseApp.Current.ThemeMan.LoadTheme(sTema)
 
             Global.Jallavik.Framework.UI.SplashScreen.ShowSplash(My.Resources.CEM4v4s256)
         End Sub

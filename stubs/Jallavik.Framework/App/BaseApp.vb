@@ -38,6 +38,9 @@ Namespace Jallavik.Framework.App
             mCurrent = Me
             mLocaleFolder = If(sLocaleFolder, Path.Combine(Application.StartupPath, "Resources", "Locale"))
             mLocaleDataSet = Nothing
+            ' la lingua scelta vale dall'avvio anche per i testi delle finestre (le loro risorse per cultura)
+            Globalization.CultureInfo.DefaultThreadCurrentUICulture = New Globalization.CultureInfo(If(String.IsNullOrEmpty(Localisation), "it", Localisation))
+            Threading.Thread.CurrentThread.CurrentUICulture = Globalization.CultureInfo.DefaultThreadCurrentUICulture
             mConnectionMan = New ConnectionMan()
             mEventMan = New clEvent()
             mThreadSafeCalls = New clThreadSafeCalls()

@@ -92,7 +92,7 @@ Namespace Jallavik.Framework.App
         ''' Conserva le impostazioni di collegamento nel registro, da cui New le rilegge.
         ''' </summary>
         Public Sub SaveToRegistry()
-            Using k As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\" & Application.CompanyName & "\" & Application.ProductName & "\Connection")
+            Using k As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(REG_KEY)
                 k.SetValue("Server", Server)
                 k.SetValue("Port", Port)
                 k.SetValue("Database", Database)
