@@ -157,6 +157,7 @@ Public Class PanelTests
         Assert.DoesNotContain("schema.dwg", righe())
 
         Dim item As ListViewItem = grid.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "manuale.pdf")
+        traffic.Selected = Nothing
         item.Selected = True
         Dim riga As DataRow = traffic.Selected
         Assert.Equal("manuale.pdf", riga("File"))
