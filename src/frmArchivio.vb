@@ -313,7 +313,7 @@ Public Class frmArchivio
         Catch ex As Exception
 
         Finally
-            RemoveHandler walker.ProcessNode, oUpdateEventHandler
+            If Not walker Is Nothing Then RemoveHandler walker.ProcessNode, oUpdateEventHandler
             oUpdateEventHandler = Nothing
         End Try
     End Sub
