@@ -171,8 +171,13 @@ Public Class MainWindowLayoutTests
     Public Sub TextModelsAreAddedEditedAndDeletedInModelli()
         Const sTesto As String = "SELECT Testo FROM Modelli WHERE Nome = 'PROVA'"
         Using f As mdiMain = MainWindow.Open()
-            Modelli(f, Sub(t) t.Rows.Add(Guid.NewGuid, "PROVA", "uno"))
+            ' the grid under Mono leaves an empty new row where it was clicked: it is no model
+            Modelli(f, Sub(t)
+                           t.Rows.Add(Guid.NewGuid, "PROVA", "uno")
+                           t.Rows.Add(Guid.NewGuid)
+                       End Sub)
             Assert.Equal("uno", MainWindow.Scalar(sTesto))
+            Assert.Equal(0, CInt(MainWindow.Scalar("SELECT COUNT(*) FROM Modelli WHERE Nome IS NULL")))
             Modelli(f, Sub(t) t.Select("Nome = 'PROVA'")(0)("Testo") = "due")
             Assert.Equal("due", MainWindow.Scalar(sTesto))
             Modelli(f, Sub(t) t.Select("Nome = 'PROVA'")(0).Delete())
