@@ -1,6 +1,6 @@
 ' Stand-in for the framework's ucCustomPaintTextBox: laid over a TextBox, it shows the grey cue text ShadowText
 ' while the box is empty and without focus, and tells which keys are down (GetAsyncKeyState) from the keys the box
-' has seen pressed, since user32 is not to be had here.
+' has seen pressed (from PreviewKeyDown, so the key being pressed counts too), since user32 is not to be had here.
 Namespace Jallavik.Framework.UI
 
     Public Class ucCustomPaintTextBox
@@ -20,7 +20,7 @@ Namespace Jallavik.Framework.UI
             AddHandler tb.TextChanged, AddressOf Aggiorna
             AddHandler tb.GotFocus, AddressOf Aggiorna
             AddHandler tb.LostFocus, AddressOf Aggiorna
-            AddHandler tb.KeyDown, Sub(s As Object, e As KeyEventArgs) mTasti.Add(e.KeyCode)
+            AddHandler tb.PreviewKeyDown, Sub(s As Object, e As PreviewKeyDownEventArgs) mTasti.Add(e.KeyCode)
             AddHandler tb.KeyUp, Sub(s As Object, e As KeyEventArgs) mTasti.Remove(e.KeyCode)
             Aggiorna(Me, EventArgs.Empty)
         End Sub

@@ -151,7 +151,6 @@ Namespace Jallavik.Framework.Users
         ''' Accesso con la password: la confronta con l'impronta letta ora dal database e carica le autorizzazioni.
         ''' </summary>
         Public Function Login(ByVal sPassword As String) As Boolean
-            mIsLogged = False
             If mRow Is Nothing Then Return False
             Dim dt As DataTable = Leggi("SELECT * FROM Utente WHERE GUID = @p0", UserGUID)
             If dt.Rows.Count = 0 Then Return False
@@ -162,6 +161,8 @@ Namespace Jallavik.Framework.Users
             ElseIf Not String.Equals(sHash, HashPassword(sPassword), StringComparison.OrdinalIgnoreCase) Then
                 Return False
             End If
+            ' un utente già entrato conferma soltanto la password: restano le concessioni avute fino all'uscita
+            If mIsLogged Then Return True
             ' ogni voce della libreria vale per l'utente il suo valore predefinito, salvo le concessioni dell'utente
             mAutorizzazioni.Clear()
             LibreriaAutorizzazioni(0)
