@@ -92,7 +92,11 @@ Namespace Core.WinManager
                 Else
                     Dim txt As New TextBox
                     txt.Text = drRiga(c).ToString
-                    If c.ColumnName = "DS" Then
+                    If c.ColumnName = "Password" Then
+                        ' la password si scrive nuova; vuota resta quella memorizzata (un'impronta)
+                        txt.UseSystemPasswordChar = True
+                        txt.Text = String.Empty
+                    ElseIf c.ColumnName = "DS" Then
                         txt.Multiline = True
                         txt.ScrollBars = ScrollBars.Vertical
                         txt.Height = 60
@@ -105,11 +109,16 @@ Namespace Core.WinManager
                 lab.Text = BaseApp.GetString(c.ColumnName)
                 lab.TextAlign = ContentAlignment.MiddleLeft
                 lab.Dock = DockStyle.Fill
+                tlpCampi.RowStyles.Add(New RowStyle(SizeType.AutoSize))
                 tlpCampi.Controls.Add(lab)
                 tlpCampi.Controls.Add(ctl)
                 dicCampi.Add(c.ColumnName, ctl)
                 Me.ClientSize = New Size(460, Math.Min(600, Me.ClientSize.Height + ctl.Height + 6))
             Next
+
+            ' l'ultima riga, vuota, prende lo spazio che resta
+            tlpCampi.RowStyles.Add(New RowStyle(SizeType.Percent, 100))
+            tlpCampi.RowCount = tlpCampi.RowStyles.Count
 
             Dim panBottoni As New FlowLayoutPanel
             panBottoni.FlowDirection = FlowDirection.RightToLeft
@@ -140,6 +149,8 @@ Namespace Core.WinManager
                         With CType(kv.Value, DateTimePicker)
                             drRiga(c) = If(.Checked, CObj(.Value), DBNull.Value)
                         End With
+                    ElseIf c.ColumnName = "Password" Then
+                        If kv.Value.Text <> String.Empty Then drRiga(c) = Framework.Users.clUtente.HashPassword(kv.Value.Text)
                     ElseIf kv.Value.Text = String.Empty AndAlso c.DataType IsNot GetType(String) Then
                         drRiga(c) = DBNull.Value
                     ElseIf kv.Value.Text <> drRiga(c).ToString Then
