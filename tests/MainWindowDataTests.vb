@@ -35,8 +35,13 @@ Public Class MainWindowDataTests
         If u IsNot Nothing Then clUtente.CurrentUser = u
         Try
             Using f As mdiMain = MainWindow.Open()
-                azione(f)
-                f.Close()
+                Try
+                    azione(f)
+                Finally
+                    ' a search still running asks (207) before its window closes
+                    BaseApp.Current.EventMan.AutoReply = clEvent.MsgBoxResult.Yes
+                    f.Close()
+                End Try
             End Using
         Finally
             BaseApp.Current.EventMan.AutoReply = clEvent.MsgBoxResult.Ok
@@ -73,15 +78,23 @@ Public Class MainWindowDataTests
                          Dim g As Guid = Guid.NewGuid
                          MainWindow.Sql("INSERT INTO Modelli (GUID, Nome, Testo) VALUES (@p0, 'dopo', 'dopo')", g)
                          f.GoHome()
-                         MainWindow.Answering(Sub(frm)
-                                                  CType(MainWindow.Item(f, "comOpenDB"), OpenFileDialog).FileName = sFile
-                                                  frm.DialogResult = DialogResult.OK
-                                              End Sub, Sub() MainWindow.Click(f, "mnuFileRestoreDB"))
+                         MainWindow.Answering(Sub(frm) Scegli(frm, sFile), Sub() MainWindow.Click(f, "mnuFileRestoreDB"))
                          Assert.Empty(f.MdiChildren)
                          Assert.Equal(151, BaseApp.Current.EventMan.LastID)
                          Assert.Equal(0, CInt(MainWindow.Scalar("SELECT COUNT(*) FROM Modelli WHERE GUID = @p0", g)))
                      End Sub)
         File.Delete(sFile)
+    End Sub
+
+    ' ----- Types the file name in a file dialog and confirms it -----
+    Private Shared Sub Scegli(ByVal frm As Form, ByVal sFile As String)
+        Dim lis As New List(Of Control)({frm})
+        For i As Integer = 0 To Integer.MaxValue
+            If i >= lis.Count Then Exit For
+            lis.AddRange(lis(i).Controls.Cast(Of Control))
+        Next
+        lis.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = sFile
+        CType(frm.AcceptButton, Button).PerformClick()
     End Sub
 
     ''' <summary>
