@@ -384,12 +384,13 @@ Public Class MainWindowDataTests
     <Fact>
     Public Sub PigAnimationOnTheKeyChord()
         Con(Nothing, Sub(f)
+                         Dim prima As List(Of frmAnimatedForm) = Application.OpenForms.OfType(Of frmAnimatedForm).ToList
                          Dim txt As ToolStripTextBox = CType(MainWindow.Item(f, "txtSearch"), ToolStripTextBox)
                          txt.Text = "PIG"
                          MainWindow.Invoke(f, "txtSearch_KeyDown", txt, New KeyEventArgs(Keys.U Or Keys.Control Or Keys.Alt Or Keys.Shift))
-                         Assert.Empty(Application.OpenForms.OfType(Of frmAnimatedForm))
+                         Assert.Equal(prima.Count, Application.OpenForms.OfType(Of frmAnimatedForm).Count)
                          f.GoPig()
-                         Dim pig As frmAnimatedForm = Application.OpenForms.OfType(Of frmAnimatedForm).Single
+                         Dim pig As frmAnimatedForm = Application.OpenForms.OfType(Of frmAnimatedForm).Except(prima).Single
                          Assert.True(pig.Visible)
                          pig.Close()
                      End Sub)
