@@ -8,7 +8,7 @@ Namespace Jallavik.Framework.UI.EasyRender
         Inherits Form
 
         Private ReadOnly comTema As New ComboBox With {.Dock = DockStyle.Top}
-        Private ReadOnly tabColori As New TableLayoutPanel With {.Dock = DockStyle.Fill, .ColumnCount = 2, .AutoScroll = True}
+        Private ReadOnly tabColori As New TableLayoutPanel With {.Dock = DockStyle.Top, .AutoSize = True, .ColumnCount = 2}
         Private ReadOnly mColori As New Dictionary(Of String, Color)
         Private ReadOnly mBottoni As New Dictionary(Of String, Button)
 
