@@ -2,6 +2,7 @@ Imports System.Data.SqlClient
 Imports Jallavik.Framework.App
 Imports Jallavik.Framework.UI.Docking
 Imports Jallavik.Framework.Users
+Imports Jallavik.Macchine
 Imports Jallavik.Macchine.Core.WinManager
 
 ''' <summary>
@@ -21,7 +22,11 @@ Public Class WinManTests
     ''' </summary>
     Private Shared Sub Avvia()
         TestApp.Start()
-        If frmHost IsNot Nothing Then Return
+        ' a main window opened by another test may have had WinMan meanwhile
+        If frmHost IsNot Nothing Then
+            WinMan.Current.Init(dpHost)
+            Return
+        End If
         frmHost = New Form With {.IsMdiContainer = True, .Size = New Size(900, 600)}
         dpHost = New DockPanel
         frmHost.Controls.Add(dpHost)
@@ -128,35 +133,38 @@ Public Class WinManTests
     End Sub
 
     ''' <summary>
-    ''' The hazards document (Tools ▸ Hazards: "norPericolo"): an edited hazard and one typed into the grid's
-    ''' new row make it modified; UpdateItem saves both (the new one with its GUID and Statistiche row, not the
-    ''' empty new row after it) and leaves it unmodified.
+    ''' The hazards document from the main window (Strumenti ▸ Pericoli): an edited hazard and one typed into
+    ''' the grid's new row make it modified; File ▸ Save all (UpdateItem) saves both, the new one with its GUID
+    ''' and Statistiche row and not the empty new row after it, and leaves it unmodified.
     ''' </summary>
     <Fact>
     Public Sub DocFormEditsHazardsAndUpdateItemSavesThem()
-        Avvia()
         Dim gPericolo As Guid = Guid.NewGuid
-        Sql("INSERT INTO norPericolo (GUID, CI, DS) VALUES (@p0, 'PER', 'prima')", gPericolo)
+        Using f As mdiMain = MainWindow.Open()
+          Try
+            Sql("INSERT INTO norPericolo (GUID, CI, DS) VALUES (@p0, 'PER', 'prima')", gPericolo)
+            MainWindow.Click(f, "mnuToolManPericoli")
+            Dim frm As frmDoc = f.MdiChildren.OfType(Of frmDoc)().Single(Function(d) d.Oggetto = "norPericolo")
+            Assert.False(frm.isModi)
+            frm.Righe.Rows.Find(gPericolo)("DS") = "dopo"
+            ' a row typed into the grid's new row, and the next new row left empty
+            Dim cm As CurrencyManager = CType(frm.BindingContext(frm.Righe), CurrencyManager)
+            cm.AddNew()
+            Dim gNuovo As Guid = CType(CType(cm.Current, DataRowView)("GUID"), Guid)
+            CType(cm.Current, DataRowView)("CI") = "NUOVO"
+            cm.AddNew()
+            Assert.True(frm.isModi)
 
-        WinMan.Current.OpenDOC(New OpenDocFormEventArgs("norPericolo"))
-        Dim frm As frmDoc = frmHost.MdiChildren.OfType(Of frmDoc)().Single(Function(f) f.Oggetto = "norPericolo")
-        Assert.False(frm.isModi)
-        frm.Righe.Rows.Find(gPericolo)("DS") = "dopo"
-        ' a row typed into the grid's new row, and the next new row left empty
-        Dim cm As CurrencyManager = CType(frm.BindingContext(frm.Righe), CurrencyManager)
-        cm.AddNew()
-        Dim gNuovo As Guid = CType(CType(cm.Current, DataRowView)("GUID"), Guid)
-        CType(cm.Current, DataRowView)("CI") = "NUOVO"
-        cm.AddNew()
-        Assert.True(frm.isModi)
-
-        Assert.True(frm.UpdateItem())
-        Assert.False(frm.isModi)
-        Assert.Equal("dopo", Sql("SELECT DS FROM norPericolo WHERE GUID = @p0", gPericolo))
-        Assert.Equal("NUOVO", Sql("SELECT CI FROM norPericolo WHERE GUID = @p0", gNuovo))
-        Assert.Equal(0, CInt(Sql("SELECT COUNT(*) FROM norPericolo WHERE CI IS NULL")))
-        Assert.Equal("norPericolo", Sql("SELECT Tabella FROM Statistiche WHERE GUID = @p0", gNuovo))
-        frm.Close()
+            MainWindow.Click(f, "mnuFileSaveAll")
+            Assert.False(frm.isModi)
+            Assert.Equal("dopo", Sql("SELECT DS FROM norPericolo WHERE GUID = @p0", gPericolo))
+            Assert.Equal("NUOVO", Sql("SELECT CI FROM norPericolo WHERE GUID = @p0", gNuovo))
+            Assert.Equal(0, CInt(Sql("SELECT COUNT(*) FROM norPericolo WHERE CI IS NULL")))
+            Assert.Equal("norPericolo", Sql("SELECT Tabella FROM Statistiche WHERE GUID = @p0", gNuovo))
+          Finally
+            f.Close()
+          End Try
+        End Using
     End Sub
 
     ''' <summary>

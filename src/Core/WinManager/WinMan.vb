@@ -199,7 +199,8 @@ Namespace Core.WinManager
 
         Private Sub priRegistra(ByVal frm As Form)
             lstFinestre.Add(frm)
-            AddHandler frm.FormClosed, Sub(s As Object, ea As FormClosedEventArgs) lstFinestre.Remove(CType(s, Form))
+            ' chiusa (o eliminata con la finestra principale) esce dall'elenco
+            AddHandler frm.Disposed, Sub(s As Object, ea As EventArgs) lstFinestre.Remove(CType(s, Form))
         End Sub
 
         Private Function priProprietario() As Form
