@@ -1,59 +1,17 @@
 Imports System.Data.SqlClient
 Imports Jallavik.Framework.App
-Imports Jallavik.Framework.UI.Docking
 Imports Jallavik.Framework.Users
 Imports Jallavik.Macchine
 Imports Jallavik.Macchine.Core.WinManager
 
 ''' <summary>
-''' The window manager's PRO, MAN and DOC forms, opened with the requests the program's callers build,
-''' against the SQL Server stand-in.
+''' The window manager's PRO, MAN and DOC forms, opened from the main window and its panels as the program
+''' opens them, against the SQL Server stand-in.
 ''' </summary>
 Public Class WinManTests
 
-    Private Shared frmHost As Form
-    Private Shared dpHost As DockPanel
-    Private Shared panArchivio As frmArchivio
-    Private Shared panNormativa As frmNormativa
-
-    ''' <summary>
-    ''' The application, and a main window as mdiMain sets it up: the archive and standards panels docked
-    ''' by eInitDockPanel, their requests handed to WinMan.Open.
-    ''' </summary>
-    Private Shared Sub Avvia()
-        TestApp.Start()
-        ' a main window opened by another test may have had WinMan meanwhile
-        If frmHost IsNot Nothing Then
-            WinMan.Current.Init(dpHost)
-            Return
-        End If
-        frmHost = New Form With {.IsMdiContainer = True, .Size = New Size(900, 600)}
-        dpHost = New DockPanel
-        frmHost.Controls.Add(dpHost)
-        frmHost.Show()
-        panArchivio = New frmArchivio
-        panNormativa = New frmNormativa
-        AddHandler panArchivio.eOpenForm, Sub(s, e) WinMan.Current.Open(e)
-        AddHandler panNormativa.eOpenForm, Sub(s, e) WinMan.Current.Open(e)
-        Dim hInit As WinMan.eInitDockPanelEventHandler = Sub(ByRef dp As DockPanel)
-                                                             panArchivio.Show(dp, DockState.DockLeft)
-                                                             panNormativa.Show(dp, DockState.DockLeft)
-                                                         End Sub
-        AddHandler WinMan.Current.eInitDockPanel, hInit
-        WinMan.Current.Init(dpHost)
-        RemoveHandler WinMan.Current.eInitDockPanel, hInit
-    End Sub
-
     Private Shared Function Sql(ByVal sSQL As String, ByVal ParamArray args() As Object) As Object
-        Using cn As SqlConnection = BaseApp.Current.ConnectionMan.MyConnection("Tests")
-            Using cmd As New SqlCommand(sSQL, cn)
-                For i As Integer = 0 To args.Length - 1
-                    cmd.Parameters.AddWithValue("@p" & i, args(i))
-                Next
-                cn.Open()
-                Return cmd.ExecuteScalar()
-            End Using
-        End Using
+        Return MainWindow.Scalar(sSQL, args)
     End Function
 
     ''' <summary>
@@ -66,9 +24,9 @@ Public Class WinManTests
         Return g
     End Function
 
-    Private Shared Function NuovoProgetto(ByVal gAzienda As Guid, ByVal sCI As String, ByVal flLinea As Boolean) As Guid
+    Private Shared Function NuovoProgetto(ByVal gAzienda As Guid, ByVal sCI As String) As Guid
         Dim g As Guid = Guid.NewGuid
-        Sql("INSERT INTO Progetto (GUID, GUIDP_Azienda, CI, flLinea) VALUES (@p0, @p1, @p2, @p3)", g, gAzienda, sCI, flLinea)
+        Sql("INSERT INTO Progetto (GUID, GUIDP_Azienda, CI, flLinea) VALUES (@p0, @p1, @p2, 0)", g, gAzienda, sCI)
         Sql("INSERT INTO Statistiche (GUID, Tabella) VALUES (@p0, 'Progetto')", g)
         Return g
     End Function
@@ -90,27 +48,33 @@ Public Class WinManTests
     End Function
 
     ''' <summary>
-    ''' New machine from the archive (frmArchivio.Nuovo("Macchina") with the project as GUIDP, as on a selected
-    ''' project): Cancel saves nothing, OK saves the row under the project with its Statistiche row.
+    ''' New machine from the archive panel (frmArchivio.Nuovo("Macchina") with the project as GUIDP, as on a
+    ''' selected project): Cancel saves nothing, OK saves the row under the project with its Statistiche row.
     ''' </summary>
     <Fact>
     Public Sub ProFormSavesANewMacchinaWithItsStatisticheRowAndCancelSavesNothing()
-        Avvia()
-        Dim gProgetto As Guid = NuovoProgetto(NuovaAzienda(), "PRJ", False)
-        Dim sCI As String = "MAC " & Guid.NewGuid.ToString
-        Dim iStatistiche As Integer = CInt(Sql("SELECT COUNT(*) FROM Statistiche"))
-        Dim dicPara As New Dictionary(Of String, Object) From {{"GUIDP", gProgetto}}
+        Using f As mdiMain = MainWindow.Open()
+            Try
+                Dim panArchivio As frmArchivio = CType(MainWindow.Item(f, "panArchivio"), frmArchivio)
+                Dim gProgetto As Guid = NuovoProgetto(NuovaAzienda(), "PRJ")
+                Dim dicPara As New Dictionary(Of String, Object) From {{"GUIDP", gProgetto}}
+                Dim sCI As String = "MAC " & Guid.NewGuid.ToString
+                Dim iStatistiche As Integer = CInt(Sql("SELECT COUNT(*) FROM Statistiche"))
 
-        Compila("CI", sCI, False)
-        panArchivio.Nuovo("Macchina", dicPara)
-        Assert.Equal(0, CInt(Sql("SELECT COUNT(*) FROM Macchina WHERE GUIDP_Progetto = @p0", gProgetto)))
-        Assert.Equal(iStatistiche, CInt(Sql("SELECT COUNT(*) FROM Statistiche")))
+                Compila("CI", sCI, False)
+                panArchivio.Nuovo("Macchina", dicPara)
+                Assert.Equal(0, CInt(Sql("SELECT COUNT(*) FROM Macchina WHERE GUIDP_Progetto = @p0", gProgetto)))
+                Assert.Equal(iStatistiche, CInt(Sql("SELECT COUNT(*) FROM Statistiche")))
 
-        Compila("CI", sCI, True)
-        panArchivio.Nuovo("Macchina", dicPara)
-        Dim gMacchina As Guid = CType(Sql("SELECT GUID FROM Macchina WHERE GUIDP_Progetto = @p0 AND CI = @p1", gProgetto, sCI), Guid)
-        Assert.Equal("Macchina", Sql("SELECT Tabella FROM Statistiche WHERE GUID = @p0", gMacchina))
-        Assert.Equal("admin", Sql("SELECT UtenteCreazioneCI FROM Statistiche WHERE GUID = @p0", gMacchina))
+                Compila("CI", sCI, True)
+                panArchivio.Nuovo("Macchina", dicPara)
+                Dim gMacchina As Guid = CType(Sql("SELECT GUID FROM Macchina WHERE GUIDP_Progetto = @p0 AND CI = @p1", gProgetto, sCI), Guid)
+                Assert.Equal("Macchina", Sql("SELECT Tabella FROM Statistiche WHERE GUID = @p0", gMacchina))
+                Assert.Equal("admin", Sql("SELECT UtenteCreazioneCI FROM Statistiche WHERE GUID = @p0", gMacchina))
+            Finally
+                f.Close()
+            End Try
+        End Using
     End Sub
 
     ''' <summary>
@@ -119,17 +83,21 @@ Public Class WinManTests
     ''' </summary>
     <Fact>
     Public Sub ManFormListsTheCompanysProjectsFilteredAndOrdered()
-        Avvia()
-        Dim gAzienda As Guid = NuovaAzienda()
-        NuovoProgetto(gAzienda, "B", False)
-        NuovoProgetto(gAzienda, "A", False)
-        NuovoProgetto(NuovaAzienda(), "C", False)
+        Using f As mdiMain = MainWindow.Open()
+            Try
+                Dim gAzienda As Guid = NuovaAzienda()
+                NuovoProgetto(gAzienda, "B")
+                NuovoProgetto(gAzienda, "A")
+                NuovoProgetto(NuovaAzienda(), "C")
 
-        WinMan.Current.EnsureVisibleInTree("Azienda", gAzienda, True, False)
-        Dim frm As frmMan = frmHost.MdiChildren.OfType(Of frmMan)().Single(Function(f) gAzienda.Equals(f.Args.Parameters("GUIDP")))
-        Assert.Equal("Progetto", frm.Args.ObjectListed)
-        Assert.Equal(New String() {"A", "B"}, (From r As DataRowView In frm.Righe Select CStr(r("CI"))).ToArray)
-        frm.Close()
+                WinMan.Current.EnsureVisibleInTree("Azienda", gAzienda, True, False)
+                Dim frm As frmMan = f.MdiChildren.OfType(Of frmMan)().Single
+                Assert.Equal("Progetto", frm.Args.ObjectListed)
+                Assert.Equal(New String() {"A", "B"}, (From r As DataRowView In frm.Righe Select CStr(r("CI"))).ToArray)
+            Finally
+                f.Close()
+            End Try
+        End Using
     End Sub
 
     ''' <summary>
@@ -141,29 +109,29 @@ Public Class WinManTests
     Public Sub DocFormEditsHazardsAndUpdateItemSavesThem()
         Dim gPericolo As Guid = Guid.NewGuid
         Using f As mdiMain = MainWindow.Open()
-          Try
-            Sql("INSERT INTO norPericolo (GUID, CI, DS) VALUES (@p0, 'PER', 'prima')", gPericolo)
-            MainWindow.Click(f, "mnuToolManPericoli")
-            Dim frm As frmDoc = f.MdiChildren.OfType(Of frmDoc)().Single(Function(d) d.Oggetto = "norPericolo")
-            Assert.False(frm.isModi)
-            frm.Righe.Rows.Find(gPericolo)("DS") = "dopo"
-            ' a row typed into the grid's new row, and the next new row left empty
-            Dim cm As CurrencyManager = CType(frm.BindingContext(frm.Righe), CurrencyManager)
-            cm.AddNew()
-            Dim gNuovo As Guid = CType(CType(cm.Current, DataRowView)("GUID"), Guid)
-            CType(cm.Current, DataRowView)("CI") = "NUOVO"
-            cm.AddNew()
-            Assert.True(frm.isModi)
+            Try
+                Sql("INSERT INTO norPericolo (GUID, CI, DS) VALUES (@p0, 'PER', 'prima')", gPericolo)
+                MainWindow.Click(f, "mnuToolManPericoli")
+                Dim frm As frmDoc = f.MdiChildren.OfType(Of frmDoc)().Single(Function(d) d.Oggetto = "norPericolo")
+                Assert.False(frm.isModi)
+                frm.Righe.Rows.Find(gPericolo)("DS") = "dopo"
+                ' a row typed into the grid's new row, and the next new row left empty
+                Dim cm As CurrencyManager = CType(frm.BindingContext(frm.Righe), CurrencyManager)
+                cm.AddNew()
+                Dim gNuovo As Guid = CType(CType(cm.Current, DataRowView)("GUID"), Guid)
+                CType(cm.Current, DataRowView)("CI") = "NUOVO"
+                cm.AddNew()
+                Assert.True(frm.isModi)
 
-            MainWindow.Click(f, "mnuFileSaveAll")
-            Assert.False(frm.isModi)
-            Assert.Equal("dopo", Sql("SELECT DS FROM norPericolo WHERE GUID = @p0", gPericolo))
-            Assert.Equal("NUOVO", Sql("SELECT CI FROM norPericolo WHERE GUID = @p0", gNuovo))
-            Assert.Equal(0, CInt(Sql("SELECT COUNT(*) FROM norPericolo WHERE CI IS NULL")))
-            Assert.Equal("norPericolo", Sql("SELECT Tabella FROM Statistiche WHERE GUID = @p0", gNuovo))
-          Finally
-            f.Close()
-          End Try
+                MainWindow.Click(f, "mnuFileSaveAll")
+                Assert.False(frm.isModi)
+                Assert.Equal("dopo", Sql("SELECT DS FROM norPericolo WHERE GUID = @p0", gPericolo))
+                Assert.Equal("NUOVO", Sql("SELECT CI FROM norPericolo WHERE GUID = @p0", gNuovo))
+                Assert.Equal(0, CInt(Sql("SELECT COUNT(*) FROM norPericolo WHERE CI IS NULL")))
+                Assert.Equal("norPericolo", Sql("SELECT Tabella FROM Statistiche WHERE GUID = @p0", gNuovo))
+            Finally
+                f.Close()
+            End Try
         End Using
     End Sub
 
@@ -172,8 +140,8 @@ Public Class WinManTests
     ''' </summary>
     <Fact>
     Public Sub CheckAuthorizationRefusesAGuestAProjectNotGranted()
-        Avvia()
-        Dim gProgetto As Guid = NuovoProgetto(NuovaAzienda(), "PRJ", False)
+        TestApp.Start()
+        Dim gProgetto As Guid = NuovoProgetto(NuovaAzienda(), "PRJ")
         Dim gOspite As Guid = Guid.NewGuid
         Sql("INSERT INTO Utente (GUID, CI, Password, Ruolo) VALUES (@p0, @p1, @p2, 1)", gOspite, "guest" & gOspite.ToString, clUtente.HashPassword("guest"))
         Dim dt As New DataTable
@@ -199,19 +167,26 @@ Public Class WinManTests
     End Sub
 
     ''' <summary>
-    ''' Tree requests reach the panels docked by eInitDockPanel: a standard added afterwards is found by
-    ''' EnsureVisibleInTree only once ReloadTree has reloaded the standards panel.
+    ''' Tree requests reach the panels the main window docks at WinMan.Init: a standard added afterwards is
+    ''' found by EnsureVisibleInTree only once ReloadTree has reloaded the (shown) standards panel.
     ''' </summary>
     <Fact>
     Public Sub TreeRequestsReachThePanelsDockedAtInit()
-        Avvia()
-        Dim gNorma As Guid = Guid.NewGuid
-        Sql("INSERT INTO Norma (GUID, CI, Tipo) VALUES (@p0, 'EN WinMan', 'ARM')", gNorma)
-        Sql("INSERT INTO Statistiche (GUID, Tabella) VALUES (@p0, 'Norma')", gNorma)
+        Using f As mdiMain = MainWindow.Open()
+            Try
+                ' the standards panel reloads only when shown
+                CType(MainWindow.Item(f, "panNormativa"), frmNormativa).Activate()
+                Dim gNorma As Guid = Guid.NewGuid
+                Sql("INSERT INTO Norma (GUID, CI, Tipo) VALUES (@p0, 'EN WinMan', 'ARM')", gNorma)
+                Sql("INSERT INTO Statistiche (GUID, Tabella) VALUES (@p0, 'Norma')", gNorma)
 
-        Assert.False(WinMan.Current.EnsureVisibleInTree("Norma", gNorma, True, False))
-        WinMan.Current.ReloadTree()
-        Assert.True(WinMan.Current.EnsureVisibleInTree("Norma", gNorma, True, False))
+                Assert.False(WinMan.Current.EnsureVisibleInTree("Norma", gNorma, True, False))
+                WinMan.Current.ReloadTree()
+                Assert.True(WinMan.Current.EnsureVisibleInTree("Norma", gNorma, True, False))
+            Finally
+                f.Close()
+            End Try
+        End Using
     End Sub
 
 End Class
