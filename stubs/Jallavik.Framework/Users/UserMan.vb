@@ -157,6 +157,8 @@ Namespace Jallavik.Framework.Users
             End Get
             Set(ByVal value As String)
                 mView.RowFilter = value
+                ' Mono leaves the box empty when the filter hides the chosen user: the first one left is shown
+                If comUtente.SelectedIndex < 0 AndAlso comUtente.Items.Count > 0 Then comUtente.SelectedIndex = 0
             End Set
         End Property
 
