@@ -14,6 +14,8 @@ Namespace Core.WinManager
         Private drRiga As DataRow
         Private boNuova As Boolean
         Private dicCampi As New Dictionary(Of String, Control)
+        ' Le colonne impostate dai Parameters
+        Private lstDate As New List(Of String)
         Private tlpCampi As New TableLayoutPanel
         Private WithEvents buOk As New Button
         Private WithEvents buCancel As New Button
@@ -56,6 +58,7 @@ Namespace Core.WinManager
                 ' DataColumnCollection cerca i nomi senza distinguere le maiuscole: TIPO imposta Tipo
                 If sColonna IsNot Nothing AndAlso dati.Righe.Columns.Contains(sColonna) AndAlso sColonna <> "GUID" Then
                     drRiga(sColonna) = If(kv.Value, DBNull.Value)
+                    lstDate.Add(dati.Righe.Columns(sColonna).ColumnName)
                 End If
             Next
         End Sub
@@ -77,10 +80,14 @@ Namespace Core.WinManager
             tlpCampi.Padding = New Padding(8)
 
             For Each c As DataColumn In dati.Righe.Columns
-                ' Le chiavi (GUID e GUIDP_) non si scrivono a mano: vengono dai Parameters
-                If c.DataType Is GetType(Guid) OrElse c.DataType Is GetType(Byte()) Then Continue For
+                ' Le chiavi (GUID e GUIDP_) non si scrivono a mano: vengono dai Parameters; il padre che non ne viene si
+                ' sceglie tra le righe della sua tabella
+                Dim sPadre As String = If(c.ColumnName.StartsWith("GUIDP_") AndAlso Not lstDate.Contains(c.ColumnName), c.ColumnName.Substring(6), String.Empty)
+                If (c.DataType Is GetType(Guid) AndAlso Not dati.ds.Tables.Contains(sPadre)) OrElse c.DataType Is GetType(Byte()) Then Continue For
                 Dim ctl As Control
-                If c.DataType Is GetType(Boolean) Then
+                If sPadre <> String.Empty Then
+                    ctl = priPadre(sPadre, drRiga(c))
+                ElseIf c.DataType Is GetType(Boolean) Then
                     Dim chk As New CheckBox
                     chk.Checked = Not drRiga.IsNull(c) AndAlso CBool(drRiga(c))
                     ctl = chk
@@ -106,7 +113,7 @@ Namespace Core.WinManager
                 ctl.Name = "txt" & c.ColumnName
                 ctl.Dock = DockStyle.Fill
                 Dim lab As New Label
-                lab.Text = BaseApp.GetString(c.ColumnName)
+                lab.Text = BaseApp.GetString(If(sPadre = String.Empty, c.ColumnName, sPadre))
                 lab.TextAlign = ContentAlignment.MiddleLeft
                 lab.Dock = DockStyle.Fill
                 tlpCampi.RowStyles.Add(New RowStyle(SizeType.AutoSize))
@@ -137,6 +144,25 @@ Namespace Core.WinManager
         End Sub
 
         ''' <summary>
+        ''' Le righe della tabella padre per ragione sociale o codice, dopo una voce vuota (nessun padre); scelta quella di gPadre.
+        ''' </summary>
+        Private Function priPadre(ByVal sPadre As String, ByVal gPadre As Object) As ComboBox
+            Dim padre As New clOggettoDati(sPadre)
+            padre.Carica(Nothing, Guid.Empty)
+            Dim cbo As New ComboBox
+            cbo.DropDownStyle = ComboBoxStyle.DropDownList
+            cbo.DisplayMember = If(padre.Righe.Columns.Contains("RagioneSociale"), "RagioneSociale", "CI")
+            padre.Righe.DefaultView.Sort = cbo.DisplayMember
+            cbo.Items.Add(String.Empty)
+            cbo.SelectedIndex = 0
+            For Each drv As DataRowView In padre.Righe.DefaultView
+                cbo.Items.Add(drv)
+                If drv("GUID").Equals(gPadre) Then cbo.SelectedItem = drv
+            Next
+            Return cbo
+        End Function
+
+        ''' <summary>
         ''' Riporta i campi nella riga; rende False se un valore non è del tipo della colonna.
         ''' </summary>
         Private Function priLeggiCampi() As Boolean
@@ -148,6 +174,10 @@ Namespace Core.WinManager
                     ElseIf TypeOf kv.Value Is DateTimePicker Then
                         With CType(kv.Value, DateTimePicker)
                             drRiga(c) = If(.Checked, CObj(.Value), DBNull.Value)
+                        End With
+                    ElseIf TypeOf kv.Value Is ComboBox Then
+                        With CType(kv.Value, ComboBox)
+                            drRiga(c) = If(TypeOf .SelectedItem Is DataRowView, CType(.SelectedItem, DataRowView)("GUID"), DBNull.Value)
                         End With
                     ElseIf c.ColumnName = "Password" Then
                         If kv.Value.Text <> String.Empty Then drRiga(c) = Framework.Users.clUtente.HashPassword(kv.Value.Text)

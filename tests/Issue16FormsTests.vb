@@ -1,0 +1,72 @@
+Imports Jallavik.Framework.App
+Imports Jallavik.Framework.Users
+Imports Jallavik.Macchine
+Imports Jallavik.Macchine.Core.WinManager
+
+''' <summary>
+''' Issue 16, items 6 to 9: new records placed under their parent, about:config rows, a user's own role and the
+''' document grids, tried from the main window as the program joins its forms.
+''' </summary>
+Public Class Issue16FormsTests
+
+    ' ----- A user with the role, logged in (password "pwd") -----
+    Private Shared Function Utente(ByVal iRuolo As enRuoliUtente) As clUtente
+        TestApp.Start()
+        Dim g As Guid = Guid.NewGuid
+        MainWindow.Sql("INSERT INTO Utente (GUID, CI, Password, Ruolo) VALUES (@p0, @p1, @p2, @p3)", g, "u" & g.ToString("N"), clUtente.HashPassword("pwd"), CInt(iRuolo))
+        Dim dt As New DataTable
+        dt.Columns.Add("GUID", GetType(Guid))
+        dt.Rows.Add(g)
+        Dim u As New clUtente(dt.Rows(0))
+        Assert.True(u.Login("pwd"))
+        Return u
+    End Function
+
+    ' ----- The main window opened with u as the current user; the administrator comes back after -----
+    Private Shared Sub Con(ByVal u As clUtente, ByVal azione As Action(Of mdiMain))
+        clUtente.CurrentUser = u
+        Try
+            Using f As mdiMain = MainWindow.Open()
+                Try
+                    azione(f)
+                Finally
+                    f.Close()
+                End Try
+            End Using
+        Finally
+            clUtente.CurrentUser = New clUtente(Nothing)
+            TestApp.Start()
+        End Try
+    End Sub
+
+    ' ----- The modal form that opens during azione gets risposta once -----
+    Private Shared Sub Rispondi(ByVal risposta As Action(Of Form), ByVal azione As Action)
+        MainWindow.Answering(Sub(frm)
+                                 If frm.Tag IsNot Nothing Then Return
+                                 frm.Tag = True
+                                 risposta(frm)
+                             End Sub, azione)
+    End Sub
+
+    ''' <summary>
+    ''' File ▸ New ▸ Macchina gives no parent: the machine's project is picked in the form, and the machine is saved
+    ''' under it and shown in the archive tree.
+    ''' </summary>
+    <Fact>
+    Public Sub NewMachineFromTheMainMenuIsPlacedUnderThePickedProject()
+        Dim gAzienda As Guid = Guid.NewGuid, gProgetto As Guid = Guid.NewGuid
+        Dim sCI As String = "MAC " & gProgetto.ToString
+        Con(Utente(enRuoliUtente.Administrator), Sub(f)
+                                                     MainWindow.Sql("INSERT INTO Azienda (GUID, RagioneSociale) VALUES (@p0, 'Az'); INSERT INTO Statistiche (GUID, Tabella) VALUES (@p0, 'Azienda')", gAzienda)
+                                                     MainWindow.Sql("INSERT INTO Progetto (GUID, GUIDP_Azienda, CI, flLinea) VALUES (@p0, @p1, @p2, 0); INSERT INTO Statistiche (GUID, Tabella) VALUES (@p0, 'Progetto')", gProgetto, gAzienda, "PRJ " & gProgetto.ToString)
+                                                     Rispondi(Sub(frm)
+                                                                  Dim cbo As ComboBox = CType(frm.Controls.Find("txtGUIDP_Progetto", True).Single, ComboBox)
+                                                                  cbo.SelectedItem = cbo.Items.OfType(Of DataRowView).Single(Function(r) r("GUID").Equals(gProgetto))
+                                                                  frm.Controls.Find("txtCI", True)(0).Text = sCI
+                                                                  CType(frm.AcceptButton, Button).PerformClick()
+                                                              End Sub, Sub() MainWindow.Click(f, "mnuNewMacchina"))
+                                                     Assert.Equal(1, CInt(MainWindow.Scalar("SELECT COUNT(*) FROM Macchina WHERE CI = @p0 AND GUIDP_Progetto = @p1", sCI, gProgetto)))
+                                                 End Sub)
+    End Sub
+
+End Class
