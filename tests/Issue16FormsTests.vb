@@ -69,4 +69,21 @@ Public Class Issue16FormsTests
                                                  End Sub)
     End Sub
 
+    ''' <summary>
+    ''' An operator (the users list refuses him) opens his own properties from the status bar: his role is not his
+    ''' to change.
+    ''' </summary>
+    <Fact>
+    Public Sub OperatorCannotChangeHisOwnRole()
+        Dim u As clUtente = Utente(enRuoliUtente.Operator)
+        Con(u, Sub(f)
+                   Rispondi(Sub(frm)
+                                Dim txt As Control = frm.Controls.Find("txtRuolo", True).Single
+                                If txt.Enabled Then txt.Text = "5"
+                                CType(frm.AcceptButton, Button).PerformClick()
+                            End Sub, Sub() MainWindow.Click(f, "mnuUserProperties"))
+               End Sub)
+        Assert.Equal(CInt(enRuoliUtente.Operator), CInt(MainWindow.Scalar("SELECT Ruolo FROM Utente WHERE GUID = @p0", u.UserGUID)))
+    End Sub
+
 End Class

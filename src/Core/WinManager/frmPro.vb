@@ -112,6 +112,8 @@ Namespace Core.WinManager
                 End If
                 ctl.Name = "txt" & c.ColumnName
                 ctl.Dock = DockStyle.Fill
+                ' il proprio ruolo lo cambia soltanto chi gestisce gli utenti (la lista Utenti rifiuta gli altri)
+                If dati.Tabella = "Utente" AndAlso c.ColumnName = "Ruolo" Then ctl.Enabled = Framework.Users.clUtente.CurrentUser.Ruolo >= Framework.Users.enRuoliUtente.Administrator
                 Dim lab As New Label
                 lab.Text = BaseApp.GetString(If(sPadre = String.Empty, c.ColumnName, sPadre))
                 lab.TextAlign = ContentAlignment.MiddleLeft
