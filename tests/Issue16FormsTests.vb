@@ -70,6 +70,30 @@ Public Class Issue16FormsTests
     End Sub
 
     ''' <summary>
+    ''' A setting added in about:config (typed by a Root user) is his: CEM464.ExpImp.System.Config = ALL shows
+    ''' File ▸ Test import at his next start.
+    ''' </summary>
+    <Fact>
+    Public Sub AboutConfigSettingIsTheUsersOwnAndShowsTestImportAtTheNextStart()
+        Dim u As clUtente = Utente(enRuoliUtente.Root)
+        Con(u, Sub(f)
+                   f.Search("about:config")
+                   Dim frm As frmDoc = f.MdiChildren.OfType(Of frmDoc)().Single(Function(d) d.Oggetto = "UtenteConfigurazione")
+                   Dim dr As DataRow = frm.Righe.NewRow
+                   dr("Dato") = "CEM464.ExpImp.System.Config"
+                   dr("Valore") = "ALL"
+                   frm.Righe.Rows.Add(dr)
+                   MainWindow.Click(f, "mnuFileSaveAll")
+               End Sub)
+        Dim dt As New DataTable
+        dt.Columns.Add("GUID", GetType(Guid))
+        dt.Rows.Add(u.UserGUID)
+        Dim ancora As New clUtente(dt.Rows(0))
+        Assert.True(ancora.Login("pwd"))
+        Con(ancora, Sub(f) Assert.True(CType(MainWindow.Item(f, "mnuFileTestImport"), ToolStripItem).Available))
+    End Sub
+
+    ''' <summary>
     ''' An operator (the users list refuses him) opens his own properties from the status bar: his role is not his
     ''' to change.
     ''' </summary>

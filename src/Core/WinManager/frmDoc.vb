@@ -113,10 +113,12 @@ Namespace Core.WinManager
             Return "frmDoc," & sOggetto & "," & gGUID.ToString
         End Function
 
-        ' Le righe nuove ricevono il loro GUID e la chiave del documento
+        ' Le righe nuove ricevono il loro GUID e la chiave del documento; la configurazione senza chiave (about:config) è
+        ' dell'utente corrente
         Private Sub priNuovaRiga(ByVal sender As Object, ByVal e As DataTableNewRowEventArgs)
             e.Row("GUID") = Guid.NewGuid
             If sColonnaChiave IsNot Nothing AndAlso sColonnaChiave <> "GUID" Then e.Row(sColonnaChiave) = gGUID
+            If sColonnaChiave Is Nothing AndAlso dati.Tabella = "UtenteConfigurazione" Then e.Row("GUIDP_Utente") = Framework.Users.clUtente.CurrentUser.UserGUID
         End Sub
 
         Private Sub tbrSave_Click(ByVal sender As Object, ByVal e As EventArgs) Handles tbrSave.Click
