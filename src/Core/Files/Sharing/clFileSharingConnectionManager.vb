@@ -150,6 +150,8 @@ Namespace Core.Files.Sharing
                     If n = 0 OrElse lFatti >= CLng(r("Dimensione")) Then
                         r("Progresso") = 100
                         r("State") = CByte(enStatoTrasferimento.Completato)
+                        ' la copia prende l'ora di modifica dell'originale, o la prossima sincronizzazione la rimanda indietro
+                        File.SetLastWriteTimeUtc(CStr(r("Destinazione")), File.GetLastWriteTimeUtc(CStr(r("Origine"))))
                     Else
                         r("Progresso") = CInt(lFatti * 100 \ CLng(r("Dimensione")))
                         boAttivi = True

@@ -1,0 +1,31 @@
+Imports System.IO
+Imports Aga.Controls.Tree
+Imports Jallavik.Framework.App
+Imports Jallavik.Macchine.Core.Files.Sharing
+Imports Jallavik.Macchine.Core.UI.Tree
+
+''' <summary>
+''' Issue 17, items 5 to 9: file-sharing copies, trial days, a company's [+], a document brought
+''' forward, the PDF manual.
+''' </summary>
+Public Class Issue17bTests
+
+    <Fact>
+    Public Sub ACompletedCopyIsNotCopiedBackAtTheNextSynchronisation()
+        TestApp.Start()
+        Dim sLoc As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N")), sCond As String = sLoc & "c"
+        Directory.CreateDirectory(sCond)
+        Directory.CreateDirectory(sLoc)
+        File.WriteAllText(Path.Combine(sLoc, "scheda.txt"), "x")
+        File.SetLastWriteTimeUtc(Path.Combine(sLoc, "scheda.txt"), Date.UtcNow.AddDays(-3))
+        Dim traffic As clFileSharingTraffic = clFileSharingConnectionManager.Traffic
+        Dim righe = Function() traffic.DataSource.Tables("Traffic").Select("Origine LIKE '" & sLoc & "%'").Length
+        traffic.Sincronizza(sLoc, sCond)
+        traffic.Avanza()
+        Assert.Equal(1, righe())
+        Assert.Equal(File.GetLastWriteTimeUtc(Path.Combine(sLoc, "scheda.txt")), File.GetLastWriteTimeUtc(Path.Combine(sCond, "scheda.txt")))
+        traffic.Sincronizza(sLoc, sCond)
+        Assert.Equal(1, righe())
+    End Sub
+
+End Class
