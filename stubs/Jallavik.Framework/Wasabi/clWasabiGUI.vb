@@ -46,11 +46,11 @@ Namespace Jallavik.Framework.App
         End Function
 
         ''' <summary>
-        ''' I giorni di prova rimasti, contati dal primo avvio (mai meno di zero).
+        ''' I giorni di prova rimasti, contati dal primo avvio (mai meno di zero né più della prova, qualunque data sia registrata).
         ''' </summary>
         Public ReadOnly Property GracePeriodDays() As Integer
             Get
-                Return Math.Max(0, GIORNI_PROVA - CInt((Date.Today - InizioProva().Date).TotalDays))
+                Return Math.Min(GIORNI_PROVA, Math.Max(0, GIORNI_PROVA - CInt((Date.Today - InizioProva().Date).TotalDays)))
             End Get
         End Property
 
