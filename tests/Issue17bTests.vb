@@ -46,4 +46,20 @@ Public Class Issue17bTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ACompanyShowsItsPlusAfterItsFirstProject()
+        PanelTests.Seed()
+        Dim gAz As Guid = Guid.NewGuid
+        PanelTests.Riga("Azienda", "GUID, RagioneSociale", gAz, "!Issue17 Gamma")
+        Dim frm As New frmArchivio
+        frm.Show()
+        Dim tv As TreeViewAdv = CType(PanelTests.Ctl(frm, "tvStruttura"), TreeViewAdv)
+        Dim az As TreeNodeAdv = tv.Root.Children.First(Function(c) CType(c.Tag, BaseNode).GUID = gAz)
+        Assert.True(az.IsLeaf)
+        PanelTests.Riga("Progetto", "GUID, GUIDP_Azienda, CI, flLinea", Guid.NewGuid, gAz, "P-300", False)
+        frm.ReloadTree()
+        Assert.False(az.IsLeaf)
+        frm.Close()
+    End Sub
+
 End Class

@@ -290,7 +290,15 @@ Namespace Aga.Controls.Tree
             priRefresh()
         End Sub
 
+        ''' <summary>Asks the model again whether each changed node has children, then repaints.</summary>
         Private Sub priNodesChanged(ByVal sender As Object, ByVal e As TreeModelEventArgs)
+            Dim parent As TreeNodeAdv = priLoadedNode(e.Path)
+            If parent IsNot Nothing Then
+                For Each obj As Object In e.Children
+                    Dim n As TreeNodeAdv = parent.Nodes.Find(Function(c) c.Tag Is obj)
+                    If n IsNot Nothing Then n.IsLeaf = mModel.IsLeaf(New TreePath(e.Path, obj))
+                Next
+            End If
             Invalidate()
         End Sub
 
