@@ -62,4 +62,13 @@ Public Class Issue17bTests
         frm.Close()
     End Sub
 
+    <Fact>
+    Public Sub ThePdfManualIsAFileThatExists()
+        Using f As mdiMain = MainWindow.Open()
+            MainWindow.Click(f, "mnuHelpPDF")
+            f.Close()
+        End Using
+        Assert.DoesNotContain(New ComponentModel.Win32Exception(2).Message, BaseApp.Current.EventMan.LastText)
+    End Sub
+
 End Class
