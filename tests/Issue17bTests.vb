@@ -63,6 +63,26 @@ Public Class Issue17bTests
     End Sub
 
     <Fact>
+    Public Sub AMachineHomeBroughtForwardSelectsItsMachineInTheArchive()
+        PanelTests.Seed()
+        Using f As mdiMain = MainWindow.Open()
+            Try
+                f.GoHomeMacchina(PanelTests.gMac)
+                f.GoHome()
+                Dim tv As TreeViewAdv = CType(PanelTests.Ctl(MainWindow.Item(f, "panArchivio"), "tvStruttura"), TreeViewAdv)
+                tv.SelectedNode = Nothing
+                ' the machine's home brought forward from the Finestra menu
+                Dim home As Form = f.MdiChildren.OfType(Of frmHomeMacchina).First
+                CType(MainWindow.Item(f, "mnuWindow"), ToolStripMenuItem).DropDownItems.OfType(Of ToolStripMenuItem).Last(Function(v) v.Text.EndsWith(home.Text)).PerformClick()
+                Assert.Same(home, f.ActiveMdiChild)
+                Assert.Equal(PanelTests.gMac, CType(tv.SelectedNode.Tag, BaseNode).GUID)
+            Finally
+                f.Close()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ThePdfManualIsAFileThatExists()
         Using f As mdiMain = MainWindow.Open()
             MainWindow.Click(f, "mnuHelpPDF")

@@ -119,6 +119,21 @@ Namespace Jallavik.Framework.UI.Docking
         End Sub
 
         ''' <summary>
+        ''' Activated una volta a ogni passaggio davanti: quello che Mono alza dopo il DockPanel (o mai) non si ripete.
+        ''' </summary>
+        Protected Overrides Sub OnActivated(ByVal e As EventArgs)
+            If mDockPanel IsNot Nothing Then
+                If mDockPanel.Attivato Is Me Then Return
+                mDockPanel.Attivato = Me
+            End If
+            MyBase.OnActivated(e)
+        End Sub
+
+        Friend Sub Attiva()
+            OnActivated(EventArgs.Empty)
+        End Sub
+
+        ''' <summary>
         ''' La stringa con cui SaveAsXml ricorda il contenuto: il nome del tipo, se la finestra non ne dà un'altra.
         ''' </summary>
         Protected Overridable Function GetPersistString() As String

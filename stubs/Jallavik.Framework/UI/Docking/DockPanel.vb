@@ -14,6 +14,8 @@ Namespace Jallavik.Framework.UI.Docking
         Private mPagine As New Dictionary(Of DockContent, TabPage)
         Private mBordi As New Dictionary(Of DockContent, FormBorderStyle)
         Private mFinestre As New Dictionary(Of DockContent, Form)
+        ''' <summary>Il documento di cui è stato alzato Activated l'ultima volta.</summary>
+        Friend Attivato As DockContent
 
         Public Property ActiveAutoHideContent As IDockContent
         Public Property DockBackColor As Color = SystemColors.Control
@@ -104,6 +106,9 @@ Namespace Jallavik.Framework.UI.Docking
                     c.ContextMenuStrip = c.TabPageContextMenuStrip
                     TrattieniMenu(c)
                     c.MdiParent = frmMain
+                    Dim mdi As MdiClient = frmMain.Controls.OfType(Of MdiClient)().First()
+                    RemoveHandler mdi.Layout, AddressOf DocumentoDavanti
+                    AddHandler mdi.Layout, AddressOf DocumentoDavanti
                     c.WindowState = FormWindowState.Maximized
                     If Not c.IsHidden Then c.Visible = True
                 Case Else
@@ -118,6 +123,17 @@ Namespace Jallavik.Framework.UI.Docking
             AggiornaAree()
             Return True
         End Function
+
+        ''' <summary>
+        ''' Mono non alza Activated del documento portato davanti (menu Finestra, Activate) se non ha visto disattivarsi
+        ''' l'altro: lo alza il DockPanel quando il client MDI, riordinando i figli, ne ha uno nuovo davanti.
+        ''' </summary>
+        Private Sub DocumentoDavanti(ByVal sender As Object, ByVal e As LayoutEventArgs)
+            Dim frm As Form = TryCast(CType(sender, Control).Controls.Cast(Of Control)().FirstOrDefault(), Form)
+            If frm Is Nothing OrElse Not frm.Visible OrElse frm Is Attivato Then Return
+            Attivato = Nothing
+            If TypeOf frm Is DockContent Then CType(frm, DockContent).Attiva()
+        End Sub
 
         Private Sub Ospita(ByVal c As DockContent, ByVal ctlContenitore As Control)
             c.TopLevel = False
