@@ -1,0 +1,69 @@
+Imports Aga.Controls.Tree
+Imports Jallavik.Macchine
+Imports Jallavik.Macchine.Core.UI.Tree
+Imports Jallavik.Macchine.Core.WinManager
+
+''' <summary>
+''' Issue 16, items 1-5: the management lists (frmMan) opened from the main window and its archive panel,
+''' their Nuovo/Proprietà, and the new sections of a technical file.
+''' </summary>
+Public Class Issue16ListsTests
+
+    ''' <summary>
+    ''' A row with a new GUID and its Statistiche row; valori follow sColonne.
+    ''' </summary>
+    Private Shared Function Riga(ByVal sTabella As String, ByVal sColonne As String, ByVal ParamArray valori() As Object) As Guid
+        Dim g As Guid = Guid.NewGuid
+        MainWindow.Sql("INSERT INTO " & sTabella & " (GUID, " & sColonne & ") VALUES (@p0" & String.Concat(Enumerable.Range(1, valori.Length).Select(Function(i) ", @p" & i)) & ")", {CObj(g)}.Concat(valori).ToArray)
+        MainWindow.Sql("INSERT INTO Statistiche (GUID, Tabella) VALUES (@p0, @p1)", g, sTabella)
+        Return g
+    End Function
+
+    ''' <summary>
+    ''' Once the modal PRO form shows: hands its field txt&lt;sCampo&gt; to azione, then presses OK (or Cancel).
+    ''' </summary>
+    Private Shared Function Compila(ByVal sCampo As String, ByVal azione As Action(Of Control), ByVal boOk As Boolean) As Timer
+        Dim tim As New Timer With {.Interval = 100}
+        AddHandler tim.Tick, Sub()
+                                 Dim frm As frmPro = Application.OpenForms.OfType(Of frmPro)().FirstOrDefault
+                                 If frm Is Nothing OrElse Not frm.Visible Then Return
+                                 tim.Stop()
+                                 azione(frm.Controls.Find("txt" & sCampo, True)(0))
+                                 CType(If(boOk, frm.AcceptButton, frm.CancelButton), Button).PerformClick()
+                             End Sub
+        tim.Start()
+        Return tim
+    End Function
+
+    Private Shared Function Lista(ByVal f As mdiMain, ByVal sFiltro As String) As frmMan
+        Return f.MdiChildren.OfType(Of frmMan)().Single(Function(m) m.Args.Filter = sFiltro)
+    End Function
+
+    Private Shared Function Colonna(ByVal man As frmMan, ByVal sColonna As String) As String()
+        Return man.Righe.Cast(Of DataRowView).Select(Function(r) r(sColonna).ToString).ToArray
+    End Function
+
+    ''' <summary>
+    ''' Strumenti ▸ Norme lists the standards, and Proprietà on one reopens it in its property form.
+    ''' </summary>
+    <Fact>
+    Public Sub StandardsListListsAStandardAndReopensItsProperties()
+        Using f As mdiMain = MainWindow.Open()
+            Try
+                Dim g As Guid = Riga("Norma", "CI, Tipo", "EN 16-1", "ARM")
+                MainWindow.Click(f, "mnuToolManNorme")
+                Dim man As frmMan = Lista(f, " Tipo <> 'CKL' ")
+                Assert.Contains("EN 16-1", Colonna(man, "CI"))
+                MainWindow.Invoke(man, "priSeleziona", g)
+                Dim sCI As String = Nothing
+                Using Compila("CI", Sub(c) sCI = c.Text, False)
+                    MainWindow.Click(man, "tbrProp")
+                End Using
+                Assert.Equal("EN 16-1", sCI)
+            Finally
+                f.Close()
+            End Try
+        End Using
+    End Sub
+
+End Class
