@@ -66,4 +66,24 @@ Public Class Issue16ListsTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Nuovo in Strumenti ▸ Check list makes a check list, listed there.
+    ''' </summary>
+    <Fact>
+    Public Sub CheckListListsNuovoMakesACheckList()
+        Using f As mdiMain = MainWindow.Open()
+            Try
+                MainWindow.Click(f, "mnuToolManCheckList")
+                Dim man As frmMan = Lista(f, " Tipo = 'CKL' ")
+                Using Compila("CI", Sub(c) c.Text = "CKL 16-2", True)
+                    MainWindow.Click(man, "tbrNew")
+                End Using
+                Assert.Equal("CKL", MainWindow.Scalar("SELECT Tipo FROM Norma WHERE CI = 'CKL 16-2'").ToString)
+                Assert.Contains("CKL 16-2", Colonna(man, "CI"))
+            Finally
+                f.Close()
+            End Try
+        End Using
+    End Sub
+
 End Class

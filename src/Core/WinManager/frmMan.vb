@@ -135,6 +135,10 @@ Namespace Core.WinManager
         Private Sub tbrNew_Click(ByVal sender As Object, ByVal e As EventArgs) Handles tbrNew.Click
             Dim ea As New OpenProFormEventArgs(dati.Oggetto)
             If sColonnaPadre IsNot Nothing Then ea.Parameters.Add(sColonnaPadre, gPadre)
+            ' l'elenco di un solo Tipo (" Tipo = 'CKL' ") crea righe di quel Tipo
+            With System.Text.RegularExpressions.Regex.Match(eArgs.Filter, "^\s*Tipo = '(\w+)'\s*$")
+                If .Success Then ea.Parameters("Tipo") = .Groups(1).Value
+            End With
             For Each sTipo As String In New String() {"Tipo", "TIPO"}
                 If eArgs.Parametro(sTipo) IsNot Nothing Then ea.Parameters(sTipo) = eArgs.Parametro(sTipo)
             Next
