@@ -97,6 +97,8 @@ Namespace Jallavik.DataObjects.Library
                 Next
             End Using
             cmd.ReturnValue = n
+            ' chi chiama rilegge dal comando anche la chiave con cui e' girato: Guid vuoto se non ne aveva
+            If cmd.KeyValue Is Nothing Then cmd.KeyValue = Guid.Empty
         End Sub
 
         Public Sub Update(ByVal ds As DataSet, ByVal cmd As DataObjectCommand) Implements IDataObject(Of DataSet).Update

@@ -28,7 +28,7 @@ Namespace Jallavik.DataObjects.Library
         End Property
 
         ''' <summary>
-        ''' La chiave su cui il comando lavora (parametro @KeyValue); Nothing per tutte le righe.
+        ''' La chiave su cui il comando lavora (parametro @KeyValue); Nothing per tutte le righe (Fill la rende Guid.Empty).
         ''' </summary>
         Public Property KeyValue() As Object
 
