@@ -134,11 +134,55 @@ Public Class Form1Tests
                 Dim sFT As String = File.ReadAllText(Path.Combine(sC, "FascicoloTecnico.en.xml"))
                 Assert.True(sFT.Contains(gEN.ToString) AndAlso Not sFT.Contains(gIT.ToString))
 
-                ' the other handlers run
-                For Each s As String In {"Button12", "Button10", "Button6", "Button30", "buShowTooltip", "buINIT", "Button9", "Button22", "Button19", "Button20", "Button20", "Button26", "Button29", "Button21", "buIconeGenera"}
-                    Premi(f, s)
-                Next
+                ' the statistics counted without a key (shown with the empty key) and with one
+                Premi(f, "Button3")
+                Dim nStat As Integer = CInt(MainWindow.Scalar("SELECT COUNT(*) FROM Statistiche"))
+                Assert.Contains(mTesti, Function(s) s.Split("|"c).Contains(Guid.Empty.ToString & " " & nStat))
+                Assert.Contains(mTesti, Function(s) s.Split("|"c).Contains("50d4e23e-3b79-4c56-96ec-33473fef996b 0"))
+
+                ' the check grid: the columns of its layout, bound to the locale table, with the check column
+                Premi(f, "Button12")
+                Dim grd As Jallavik.Framework.UI.ucDataListView = CType(Campo(f, "grdCheck"), Jallavik.Framework.UI.ucDataListView)
+                Assert.Equal({"Codice", "Domanda"}, grd.Columns.Cast(Of ColumnHeader).Select(Function(c) c.Text))
+                Assert.True(grd.CheckBoxes)
+
+                ' the parent projects' column drawn as radio buttons; a new RTF grid on its page
+                Premi(f, "Button10")
+                Assert.IsType(Of Form1.RadioButtonCellRenderer)(CType(Campo(f, "grdProgettoPadre"), BrightIdeasSoftware.DataListView).AllColumns(0).Renderer)
+                Premi(f, "Button6")
+                Assert.IsType(Of Jallavik.Framework.UI.RTF.rtfDataGridView)(CType(Campo(f, "TabPage5"), TabPage).Controls.Cast(Of Control).Last)
+
+                ' the pig walking on the screen
+                Premi(f, "Button30")
+                Dim fa As Form = Application.OpenForms.OfType(Of Jallavik.Framework.UI.frmAnimatedForm).Single
+                Assert.NotNull(fa.BackgroundImage)
+                fa.Close()
+
+                ' the property panes listed in the tool bar's box
+                Premi(f, "buINIT")
+                Assert.Equal(3, CType(Campo(f, "comSelPro"), ToolStripComboBox).Items.Count)
+
+                ' the locale data set shown in a window, then in a modal one
+                Premi(f, "Button9")
+                Dim fds As Form = Application.OpenForms.Cast(Of Form).Single(Function(x) x.Text = BaseApp.Current.LocaleDataSet.DataSetName)
+                Assert.True(fds.Controls.OfType(Of DataGridView).Single.Rows.Count > 0)
+                fds.Close()
+                Premi(f, "Button22")
+                Assert.Contains(mTesti, Function(s) s.StartsWith(BaseApp.Current.LocaleDataSet.DataSetName & "|"))
+
+                ' the stopwatch: the time since the start, then its caption back
+                Dim bu As Button = CType(Campo(f, "Button20"), Button)
+                Premi(f, "Button20")
+                HomeTests.Attendi(Function() bu.Text = BaseApp.GetString("adesso"))
+                Premi(f, "Button20")
+                Assert.Equal("Start / Stop", bu.Text)
+
+                ' the test string through the locale data
+                Premi(f, "Button26")
+                Assert.Contains(mTesti, Function(s) s.Contains("Stringa di prova"))
+
                 ' the authorizations editor lists the library for the chosen user
+                Premi(f, "Button19")
                 Dim fea As Form = Application.OpenForms.OfType(Of Jallavik.Framework.Users.frmEditorAutorizzazioni).Single
                 Assert.True(fea.Controls.OfType(Of DataGridView).Single.Rows.Count >= 8)
                 fea.Close()
