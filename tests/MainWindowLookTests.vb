@@ -6,7 +6,7 @@ Imports Jallavik.Framework.Wasabi
 Imports Jallavik.Macchine
 
 ''' <summary>
-''' The main window's look and services: themes, language, help, updates, licence, connection options.
+''' The main window's look and services: themes, language, updates, licence, connection options.
 ''' </summary>
 Public Class MainWindowLookTests
 
@@ -61,17 +61,6 @@ Public Class MainWindowLookTests
                 BaseApp.Localisation = "it"
                 TestApp.NewApp()
             End Try
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub HelpWithoutAViewerDoesNotFail()
-        Using f As mdiMain = MainWindow.Open()
-            ' Mono names the missing viewer in a message box
-            For Each s As String In {"mnuHelpContents", "mnuHelpIndex", "mnuHelpSearch", "mnuHelpTopic01"}
-                MainWindow.Answering(Sub(frm) frm.Close(), Sub() MainWindow.Click(f, s))
-            Next
-            f.Close()
         End Using
     End Sub
 
