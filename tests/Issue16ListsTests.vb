@@ -20,6 +20,14 @@ Public Class Issue16ListsTests
     End Function
 
     ''' <summary>
+    ''' A machine of a new project with its S10 group; renders the group's GUID.
+    ''' </summary>
+    Private Shared Function GruppoS10() As Guid
+        Dim gPr As Guid = Riga("Progetto", "GUIDP_Azienda, CI, flLinea", Riga("Azienda", "RagioneSociale", "Az 16"), "P 16", False)
+        Return Riga("FascicoloTecnico", "GUIDP_Macchina, Tipo, CI, NodoSX, NodoDX", Riga("Macchina", "GUIDP_Progetto, CI, flLinea", gPr, "M 16", False), "S10", "Valutazioni", 1, 2)
+    End Function
+
+    ''' <summary>
     ''' Once the modal PRO form shows: hands its field txt&lt;sCampo&gt; to azione, then presses OK (or Cancel).
     ''' </summary>
     Private Shared Function Compila(ByVal sCampo As String, ByVal azione As Action(Of Control), ByVal boOk As Boolean) As Timer
@@ -80,6 +88,27 @@ Public Class Issue16ListsTests
                 End Using
                 Assert.Equal("CKL", MainWindow.Scalar("SELECT Tipo FROM Norma WHERE CI = 'CKL 16-2'").ToString)
                 Assert.Contains("CKL 16-2", Colonna(man, "CI"))
+            Finally
+                f.Close()
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A section made by the list of an S10 group (selected in the archive) is listed there; a hidden one is not.
+    ''' </summary>
+    <Fact>
+    Public Sub SectionListListsTheSectionsMadeThereButNotHiddenOnes()
+        Using f As mdiMain = MainWindow.Open()
+            Try
+                Dim gS10 As Guid = GruppoS10()
+                Riga("FascicoloTecnico", "GUIDP_Macchina, Tipo, CI, Stato", MainWindow.Scalar("SELECT GUIDP_Macchina FROM FascicoloTecnico WHERE GUID = @p0", gS10), "AS2", "Nascosta", "HID")
+                WinMan.Current.EnsureVisibleInTree("FascicoloTecnico", gS10, True, False)
+                Dim man As frmMan = f.MdiChildren.OfType(Of frmMan)().Single(Function(m) m.Args.ObjectListed = "FascicoloTecnico")
+                Using Compila("CI", Sub(c) c.Text = "Sezione 16-3", True)
+                    MainWindow.Click(man, "tbrNew")
+                End Using
+                Assert.Equal({"Sezione 16-3"}, Colonna(man, "CI"))
             Finally
                 f.Close()
             End Try
