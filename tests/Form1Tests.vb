@@ -64,9 +64,9 @@ Public Class Form1Tests
         ' C:\ is, under Mono, the folder "C:" of the current folder
         If Directory.Exists(sC) Then Directory.Delete(sC, True)
         Directory.CreateDirectory(sC)
-        Dim gNorma As Guid = Guid.NewGuid, gAz As Guid = Guid.NewGuid, gPr As Guid = Guid.NewGuid
+        ' the schema seeds the global GUID of 98/37/CE
+        Dim gNorma As Guid = BaseApp.Current.GlobalGUID("98/37/CE"), gAz As Guid = Guid.NewGuid, gPr As Guid = Guid.NewGuid
         Esegui("INSERT INTO Norma (GUID, CI, Tipo) VALUES (@p0, @p1, 'DIR')", gNorma, "98/37/CE")
-        Esegui("INSERT INTO fraGlobalGUID (CI, GUID) VALUES (@p0, @p1)", "98/37/CE", gNorma)
         Esegui("INSERT INTO Azienda (GUID, RagioneSociale) VALUES (@p0, @p1)", gAz, "Alfa")
         Using tmr As New Timer With {.Interval = 200}
             AddHandler tmr.Tick, AddressOf Chiudi
@@ -189,7 +189,6 @@ Public Class Form1Tests
 
                 ' the standard 98/37/CE exported to C:\CEM-<date>.XML
                 Premi(f, "buEsporta")
-                Esegui("DELETE FROM fraGlobalGUID WHERE CI = @p0", "98/37/CE")
             End Using
             Dim sFile As String = Directory.GetFiles(sC, "CEM-*.XML").Single
             Assert.Contains(gNorma.ToString, File.ReadAllText(sFile))

@@ -115,4 +115,22 @@ Public Class Issue16ListsTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The archive panel's Nuovo on an S10 group makes a section with the current directive's code AS2.
+    ''' </summary>
+    <Fact>
+    Public Sub ArchiveNuovoOnAGroupUsesTheCurrentDirectivesCode()
+        Using f As mdiMain = MainWindow.Open()
+            Try
+                WinMan.Current.EnsureVisibleInTree("FascicoloTecnico", GruppoS10(), False, False)
+                Using Compila("CI", Sub(c) c.Text = "Sezione 16-4", True)
+                    CType(MainWindow.Item(f, "panArchivio"), frmArchivio).Nuovo()
+                End Using
+                Assert.Equal("AS2", MainWindow.Scalar("SELECT Tipo FROM FascicoloTecnico WHERE CI = 'Sezione 16-4'"))
+            Finally
+                f.Close()
+            End Try
+        End Using
+    End Sub
+
 End Class

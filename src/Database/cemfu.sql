@@ -362,6 +362,9 @@ VALUES ('6f0a3c52-1d4e-4b7a-9c21-5e8d7b2a4f10', N'admin', N'Amministratore',
 INSERT INTO Societa (GUID, RagioneSociale) VALUES ('3b9e1f74-8a25-4c6d-b0e3-2f7a91c4d856', N'');
 INSERT INTO fraGlobalGUID (CI, GUID) VALUES (N'Admin', '6f0a3c52-1d4e-4b7a-9c21-5e8d7b2a4f10');
 INSERT INTO fraGlobalGUID (CI, GUID) VALUES (N'Societa', '3b9e1f74-8a25-4c6d-b0e3-2f7a91c4d856');
+-- la direttiva in vigore (Direttiva) e la precedente 98/37/CE: diverse, le sezioni nuove hanno i codici "2"
+INSERT INTO fraGlobalGUID (CI, GUID) VALUES (N'Direttiva', 'd2f4a9c1-6b3e-4f70-8a15-c9e2b7d04a61');
+INSERT INTO fraGlobalGUID (CI, GUID) VALUES (N'98/37/CE', '5a8c3e17-0d92-4b6f-a4e1-7f3b9c26d850');
 INSERT INTO Statistiche (GUID, Tabella, dtCreazione, dtModifica, UtenteCreazioneCI, UtenteModificaCI, ContatoreModifiche, ContatoreImportazioni, ContatoreEsportazioni)
 VALUES ('00000000-0000-0000-0000-000000000001', N'Utente', GETDATE(), GETDATE(), N'SYSTEM', N'SYSTEM', 0, 0, 0);
 INSERT INTO Statistiche (GUID, Tabella, dtCreazione, dtModifica, UtenteCreazioneCI, UtenteModificaCI, ContatoreModifiche, ContatoreImportazioni, ContatoreEsportazioni)
