@@ -58,26 +58,12 @@ Namespace Jallavik.Framework.App
         ''' Mostra la finestra delle impostazioni di collegamento (server, porta, database).
         ''' </summary>
         Public Function LoadFromWindow() As DialogResult
-            Using frm As New Form With {.Text = BaseApp.GetString("Impostazioni di collegamento"), .FormBorderStyle = FormBorderStyle.FixedDialog,
-                                        .MaximizeBox = False, .MinimizeBox = False, .StartPosition = FormStartPosition.CenterParent,
-                                        .AutoSize = True, .AutoSizeMode = AutoSizeMode.GrowAndShrink}
+            Using frm As New Form
                 Dim txtServer As New TextBox With {.Width = 220, .Text = Server}
                 Dim numPort As New NumericUpDown With {.Minimum = 1, .Maximum = 65535, .Width = 80, .Value = Math.Max(1, Port)}
                 Dim txtDatabase As New TextBox With {.Width = 220, .Text = Database}
-                Dim tbl As New TableLayoutPanel With {.AutoSize = True, .ColumnCount = 2, .Padding = New Padding(8)}
-                tbl.Controls.Add(New Label With {.Text = BaseApp.GetString("Server"), .AutoSize = True}, 0, 0)
-                tbl.Controls.Add(txtServer, 1, 0)
-                tbl.Controls.Add(New Label With {.Text = BaseApp.GetString("Porta"), .AutoSize = True}, 0, 1)
-                tbl.Controls.Add(numPort, 1, 1)
-                tbl.Controls.Add(New Label With {.Text = BaseApp.GetString("Database"), .AutoSize = True}, 0, 2)
-                tbl.Controls.Add(txtDatabase, 1, 2)
-                Dim buOk As New Button With {.Text = BaseApp.GetString("OK"), .DialogResult = DialogResult.OK}
-                Dim buCancel As New Button With {.Text = BaseApp.GetString("Annulla"), .DialogResult = DialogResult.Cancel}
-                tbl.Controls.Add(buOk, 0, 3)
-                tbl.Controls.Add(buCancel, 1, 3)
-                frm.Controls.Add(tbl)
-                frm.AcceptButton = buOk
-                frm.CancelButton = buCancel
+                UI.frmGenericCredentials.Componi(frm, BaseApp.GetString("Impostazioni di collegamento"), FormStartPosition.CenterParent,
+                                                 "Server", txtServer, "Porta", numPort, "Database", txtDatabase)
                 Dim r As DialogResult = frm.ShowDialog()
                 If r = DialogResult.OK Then
                     Server = txtServer.Text.Trim

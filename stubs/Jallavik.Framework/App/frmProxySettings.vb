@@ -43,29 +43,8 @@ Namespace Jallavik.Framework.App
         Private txtPassword As New TextBox With {.Width = 220, .UseSystemPasswordChar = True}
 
         Public Sub New()
-            Text = BaseApp.GetString("Impostazioni proxy")
-            FormBorderStyle = FormBorderStyle.FixedDialog
-            MaximizeBox = False
-            MinimizeBox = False
-            StartPosition = FormStartPosition.CenterParent
-            AutoSize = True
-            AutoSizeMode = AutoSizeMode.GrowAndShrink
-            Dim tbl As New TableLayoutPanel With {.AutoSize = True, .ColumnCount = 2, .Padding = New Padding(8)}
-            tbl.Controls.Add(New Label With {.Text = BaseApp.GetString("Indirizzo"), .AutoSize = True}, 0, 0)
-            tbl.Controls.Add(txtAddress, 1, 0)
-            tbl.Controls.Add(New Label With {.Text = BaseApp.GetString("Porta"), .AutoSize = True}, 0, 1)
-            tbl.Controls.Add(numPort, 1, 1)
-            tbl.Controls.Add(New Label With {.Text = BaseApp.GetString("Utente"), .AutoSize = True}, 0, 2)
-            tbl.Controls.Add(txtUser, 1, 2)
-            tbl.Controls.Add(New Label With {.Text = BaseApp.GetString("Password"), .AutoSize = True}, 0, 3)
-            tbl.Controls.Add(txtPassword, 1, 3)
-            Dim buOk As New Button With {.Text = BaseApp.GetString("OK"), .DialogResult = DialogResult.OK}
-            Dim buCancel As New Button With {.Text = BaseApp.GetString("Annulla"), .DialogResult = DialogResult.Cancel}
-            tbl.Controls.Add(buOk, 0, 4)
-            tbl.Controls.Add(buCancel, 1, 4)
-            Controls.Add(tbl)
-            AcceptButton = buOk
-            CancelButton = buCancel
+            UI.frmGenericCredentials.Componi(Me, BaseApp.GetString("Impostazioni proxy"), FormStartPosition.CenterParent,
+                                             "Indirizzo", txtAddress, "Porta", numPort, "Utente", txtUser, "Password", txtPassword)
             With FrameworkSettings.Default
                 txtAddress.Text = .ProxyAddress
                 numPort.Value = Math.Max(1, .ProxyPort)

@@ -1,5 +1,5 @@
 ' Stand-in for the maker's framework (Jallavik.Framework.UI.frmGenericCredentials): asks a user name and a
-' password under a prompt.
+' password under a prompt. Its Componi lays out the framework's other credentials and settings dialogs alike.
 Imports Jallavik.Framework.App
 
 Namespace Jallavik.Framework.UI
@@ -12,27 +12,38 @@ Namespace Jallavik.Framework.UI
         Private txtPassword As New TextBox With {.UseSystemPasswordChar = True, .Width = 220}
 
         Public Sub New()
-            Text = Application.ProductName
-            FormBorderStyle = FormBorderStyle.FixedDialog
-            MaximizeBox = False
-            MinimizeBox = False
-            StartPosition = FormStartPosition.CenterScreen
-            AutoSize = True
-            AutoSizeMode = AutoSizeMode.GrowAndShrink
+            Componi(Me, Application.ProductName, FormStartPosition.CenterScreen, Nothing, labPrompt, "Utente", txtUserName, "Password", txtPassword)
+        End Sub
+
+        ''' <summary>
+        ''' Compone le finestre di credenziali e impostazioni del framework: il titolo, una riga per ogni
+        ''' etichetta (tradotta) e il suo campo (etichetta Nothing: il campo su tutta la riga), poi OK e Annulla.
+        ''' </summary>
+        Friend Shared Sub Componi(ByVal frm As Form, ByVal sTitolo As String, ByVal posizione As FormStartPosition, ByVal ParamArray arrCampi() As Object)
+            frm.Text = sTitolo
+            frm.FormBorderStyle = FormBorderStyle.FixedDialog
+            frm.MaximizeBox = False
+            frm.MinimizeBox = False
+            frm.StartPosition = posizione
+            frm.AutoSize = True
+            frm.AutoSizeMode = AutoSizeMode.GrowAndShrink
             Dim tbl As New TableLayoutPanel With {.AutoSize = True, .ColumnCount = 2, .Padding = New Padding(8)}
-            tbl.Controls.Add(labPrompt, 0, 0)
-            tbl.SetColumnSpan(labPrompt, 2)
-            tbl.Controls.Add(New Label With {.Text = BaseApp.GetString("Utente"), .AutoSize = True}, 0, 1)
-            tbl.Controls.Add(txtUserName, 1, 1)
-            tbl.Controls.Add(New Label With {.Text = BaseApp.GetString("Password"), .AutoSize = True}, 0, 2)
-            tbl.Controls.Add(txtPassword, 1, 2)
+            For i As Integer = 0 To arrCampi.Length - 1 Step 2
+                If arrCampi(i) Is Nothing Then
+                    tbl.Controls.Add(arrCampi(i + 1), 0, i \ 2)
+                    tbl.SetColumnSpan(arrCampi(i + 1), 2)
+                Else
+                    tbl.Controls.Add(New Label With {.Text = BaseApp.GetString(arrCampi(i)), .AutoSize = True}, 0, i \ 2)
+                    tbl.Controls.Add(arrCampi(i + 1), 1, i \ 2)
+                End If
+            Next
             Dim buOk As New Button With {.Text = BaseApp.GetString("OK"), .DialogResult = DialogResult.OK}
             Dim buCancel As New Button With {.Text = BaseApp.GetString("Annulla"), .DialogResult = DialogResult.Cancel}
-            tbl.Controls.Add(buOk, 0, 3)
-            tbl.Controls.Add(buCancel, 1, 3)
-            Controls.Add(tbl)
-            AcceptButton = buOk
-            CancelButton = buCancel
+            tbl.Controls.Add(buOk, 0, arrCampi.Length \ 2)
+            tbl.Controls.Add(buCancel, 1, arrCampi.Length \ 2)
+            frm.Controls.Add(tbl)
+            frm.AcceptButton = buOk
+            frm.CancelButton = buCancel
         End Sub
 
         Public Property Prompt() As String

@@ -113,25 +113,7 @@ Namespace Jallavik.Framework.Users
 
         Public Sub New(ByVal dtUtenti As DataTable)
             mView = New DataView(dtUtenti)
-            Text = BaseApp.GetString("Accesso")
-            FormBorderStyle = FormBorderStyle.FixedDialog
-            MaximizeBox = False
-            MinimizeBox = False
-            StartPosition = FormStartPosition.CenterScreen
-            AutoSize = True
-            AutoSizeMode = AutoSizeMode.GrowAndShrink
-            Dim tbl As New TableLayoutPanel With {.AutoSize = True, .ColumnCount = 2, .Padding = New Padding(8)}
-            tbl.Controls.Add(New Label With {.Text = BaseApp.GetString("Utente"), .AutoSize = True}, 0, 0)
-            tbl.Controls.Add(comUtente, 1, 0)
-            tbl.Controls.Add(New Label With {.Text = BaseApp.GetString("Password"), .AutoSize = True}, 0, 1)
-            tbl.Controls.Add(txtPassword, 1, 1)
-            Dim buOk As New Button With {.Text = BaseApp.GetString("OK"), .DialogResult = DialogResult.OK}
-            Dim buCancel As New Button With {.Text = BaseApp.GetString("Annulla"), .DialogResult = DialogResult.Cancel}
-            tbl.Controls.Add(buOk, 0, 2)
-            tbl.Controls.Add(buCancel, 1, 2)
-            Controls.Add(tbl)
-            AcceptButton = buOk
-            CancelButton = buCancel
+            UI.frmGenericCredentials.Componi(Me, BaseApp.GetString("Accesso"), FormStartPosition.CenterScreen, "Utente", comUtente, "Password", txtPassword)
             comUtente.DisplayMember = "CI"
             comUtente.DataSource = mView
         End Sub
