@@ -51,18 +51,18 @@ Public Class HomeTests
         Return New Uri(System.Net.WebUtility.HtmlDecode(m.Groups(1).Value))
     End Function
 
-    ' the browser engine version the forms read (0 under Mono: the Classic generator); "9.0" makes
-    ' them use the modern generator
-    Friend Shared Sub VersioneIE(ByVal sVersione As String)
+    ' the browser engine version the forms read (none under Mono: the Classic generator); "9.0" makes
+    ' them use the modern generator. It returns the machine's version, which the test puts back.
+    Friend Shared Function VersioneIE(ByVal sVersione As String) As String
         Const KEY As String = "Software\Microsoft\Internet Explorer"
-        If sVersione Is Nothing Then
-            Microsoft.Win32.Registry.LocalMachine.DeleteSubKeyTree(KEY, False)
-        Else
-            Using k As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(KEY)
-                k.SetValue("Version", sVersione)
-            End Using
-        End If
-    End Sub
+        Dim boVuota As Boolean
+        Using k As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(KEY)
+            VersioneIE = CStr(k.GetValue("Version"))
+            If sVersione Is Nothing Then k.DeleteValue("Version", False) Else k.SetValue("Version", sVersione)
+            boVuota = k.ValueCount + k.SubKeyCount = 0
+        End Using
+        If boVuota Then Microsoft.Win32.Registry.LocalMachine.DeleteSubKey(KEY)
+    End Function
 
     ' pumps the window messages until bFatto or 20 seconds
     Friend Shared Sub Attendi(ByVal bFatto As Func(Of Boolean))
@@ -87,7 +87,7 @@ Public Class HomeTests
         Macchina("Finita " & sId, "TER")
         Macchina("Aperta " & sId, "LAV")
         Norma("EN " & sId, "Norma " & sId)
-        VersioneIE(sIE)
+        Dim sIEMacchina As String = VersioneIE(sIE)
         Try
             Using f As New frmHome
                 f.Show()
@@ -113,7 +113,7 @@ Public Class HomeTests
                 Assert.Contains("EN " & sId, File.ReadAllText(g.TempFile))
             End Using
         Finally
-            VersioneIE(Nothing)
+            VersioneIE(sIEMacchina)
         End Try
     End Sub
 
@@ -150,7 +150,7 @@ Public Class HomeTests
         Dim sId As String = Guid.NewGuid.ToString("N").Substring(0, 8)
         Dim gM As Guid = MacchinaConFascicolo(sId)
         Norma("EN " & sId, "Norma " & sId)
-        VersioneIE("9.0")
+        Dim sIEMacchina As String = VersioneIE("9.0")
         Try
             Using f As New frmHomeMacchina
                 f.GUID = gM
@@ -190,7 +190,7 @@ Public Class HomeTests
                 Assert.DoesNotContain("Nascosta " & sId, s)
             End Using
         Finally
-            VersioneIE(Nothing)
+            VersioneIE(sIEMacchina)
         End Try
     End Sub
 
@@ -249,7 +249,7 @@ Public Class HomeTests
         Dim sId As String = Guid.NewGuid.ToString("N").Substring(0, 8)
         Macchina("Pressa " & sId, "LAV")
         Norma("EN 1", "Norma " & sId)
-        VersioneIE("9.0")
+        Dim sIEMacchina As String = VersioneIE("9.0")
         Try
             Using f As New frmHomeSearch
                 f.SearchedText = sId
@@ -281,7 +281,7 @@ Public Class HomeTests
                 f.Close()
             End Using
         Finally
-            VersioneIE(Nothing)
+            VersioneIE(sIEMacchina)
         End Try
     End Sub
 

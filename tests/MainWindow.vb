@@ -18,12 +18,17 @@ Public Module MainWindow
     ''' </summary>
     Public Function Open() As mdiMain
         TestApp.Start()
+        ' A failed test leaves its window disposed without closing it: each new one starts from a new WinMan,
+        ' and the handlers of disposed windows come off the objects that outlive them.
+        GetType(WinMan).GetField("mCurrent", BindingFlags.Static Or BindingFlags.NonPublic).SetValue(Nothing, Nothing)
         Dim f As New mdiMain
-        AddHandler f.FormClosed, Sub()
-                                     For Each o As Object In {WinMan.Current, BaseApp.Current, clUtente.CurrentUser, BaseApp.Current.TasteSpicy, BaseApp.Current.TasteSpicy.AutoUpdater}
-                                         priStacca(o, f)
-                                     Next
-                                 End Sub
+        Dim stacca As Action = Sub()
+                                   For Each o As Object In {WinMan.Current, BaseApp.Current, clUtente.CurrentUser, BaseApp.Current.TasteSpicy, BaseApp.Current.TasteSpicy.AutoUpdater}
+                                       priStacca(o, f)
+                                   Next
+                               End Sub
+        stacca()
+        AddHandler f.FormClosed, Sub() stacca()
         f.Show()
         Application.DoEvents()
         Return f
@@ -31,14 +36,14 @@ Public Module MainWindow
 
     ''' <summary>
     ''' The program has one main window, the tests several: a closed one takes off the handlers it left
-    ''' on the objects that outlive it.
+    ''' on the objects that outlive it (as do the disposed ones).
     ''' </summary>
     Private Sub priStacca(ByVal o As Object, ByVal f As mdiMain)
         For Each fi As FieldInfo In o.GetType.GetFields(BindingFlags.Instance Or BindingFlags.NonPublic)
             Dim d As [Delegate] = TryCast(fi.GetValue(o), [Delegate])
             If d Is Nothing Then Continue For
             For Each h As [Delegate] In d.GetInvocationList()
-                If h.Target Is f Then d = [Delegate].Remove(d, h)
+                If h.Target Is f OrElse (TypeOf h.Target Is Form AndAlso DirectCast(h.Target, Form).IsDisposed) Then d = [Delegate].Remove(d, h)
             Next
             fi.SetValue(o, d)
         Next
