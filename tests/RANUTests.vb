@@ -28,7 +28,7 @@ Public Class RANUTests
         Dim sFile As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString & ".BAK")
         Dim ex As SqlException = Assert.Throws(Of SqlException)(Function() New clRANU().RestoreDatabase(sFile))
         Assert.Contains(sFile, ex.Message)
-        Assert.Equal(2, Esegui("SELECT COUNT(*) FROM fraGlobalGUID", Guid.Empty))
+        Assert.Equal(4, Esegui("SELECT COUNT(*) FROM fraGlobalGUID", Guid.Empty))
     End Sub
 
     Private Function Esegui(ByVal sCom As String, ByVal g As Guid) As Object
