@@ -55,7 +55,7 @@ Partial Class Form1
     Friend WithEvents txtSearch As System.Windows.Forms.TextBox
     Friend WithEvents buSearch As System.Windows.Forms.Button
     Friend WithEvents labStatus As System.Windows.Forms.Label
-    Friend WithEvents webSearch As System.Windows.Forms.WebBrowser
+    Friend WithEvents webSearch As PlainBrowser.WebBrowser
     Friend WithEvents Button21 As System.Windows.Forms.Button
     Friend WithEvents Button22 As System.Windows.Forms.Button
     Friend WithEvents diaOpen As System.Windows.Forms.OpenFileDialog

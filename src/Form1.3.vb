@@ -321,7 +321,7 @@ Partial Public Class Form1
         Application.DoEvents()
     End Sub
     Private Sub eAppendResult(ByVal rowResult As DataRow)
-        Dim el As HtmlElement, sb As New StringBuilder
+        Dim el As PlainBrowser.HtmlElement, sb As New StringBuilder
 
         el = webSearch.Document.Body.All("content")
 

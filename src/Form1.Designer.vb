@@ -78,7 +78,7 @@ Partial Class Form1
         Me.txtJSONText = New System.Windows.Forms.TextBox
         Me.TabPage6 = New System.Windows.Forms.TabPage
         Me.Button21 = New System.Windows.Forms.Button
-        Me.webSearch = New System.Windows.Forms.WebBrowser
+        Me.webSearch = New PlainBrowser.WebBrowser
         Me.labStatus = New System.Windows.Forms.Label
         Me.txtSearch = New System.Windows.Forms.TextBox
         Me.buSearch = New System.Windows.Forms.Button

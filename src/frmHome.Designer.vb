@@ -20,7 +20,7 @@ Partial Class frmHome
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmHome))
-        Me.webHome = New System.Windows.Forms.WebBrowser()
+        Me.webHome = New PlainBrowser.WebBrowser()
         Me.barMain = New System.Windows.Forms.ToolStrip()
         Me.sepMain001 = New System.Windows.Forms.ToolStripSeparator()
         Me.tbrHomeSettings = New System.Windows.Forms.ToolStripButton()
@@ -151,7 +151,7 @@ Partial Class frmHome
         Me.PerformLayout()
 
     End Sub
-    Friend WithEvents webHome As System.Windows.Forms.WebBrowser
+    Friend WithEvents webHome As PlainBrowser.WebBrowser
     Protected WithEvents barMain As System.Windows.Forms.ToolStrip
     Protected WithEvents sepMain001 As System.Windows.Forms.ToolStripSeparator
     Protected WithEvents tbrPrintPreview As System.Windows.Forms.ToolStripButton

@@ -40,7 +40,7 @@ Partial Class frmHomeSearch
         Me.mnuFilePrintPreview = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuStrumenti = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuStrumentiHomeSettings = New System.Windows.Forms.ToolStripMenuItem
-        Me.webHome = New System.Windows.Forms.WebBrowser
+        Me.webHome = New PlainBrowser.WebBrowser
         Me.timRefresh = New System.Windows.Forms.Timer(Me.components)
         Me.hlpProv = New System.Windows.Forms.HelpProvider
         Me.barMain.SuspendLayout()
@@ -196,7 +196,7 @@ Partial Class frmHomeSearch
     Protected WithEvents mnuFilePrintPreview As ToolStripMenuItem
     Friend WithEvents mnuStrumenti As ToolStripMenuItem
     Friend WithEvents mnuStrumentiHomeSettings As ToolStripMenuItem
-    Friend WithEvents webHome As WebBrowser
+    Friend WithEvents webHome As PlainBrowser.WebBrowser
     Friend WithEvents timRefresh As Timer
     Public WithEvents hlpProv As HelpProvider
 End Class

@@ -73,8 +73,13 @@ Namespace Datasets.cemfuDataSetTableAdapters
             Return proFill(dataTable, SELECT_FT & "GUIDProgetto = @GUID ORDER BY GUIDMacchina, NodoSX", proGUID(gGUID))
         End Function
 
+        ''' <summary>
+        ''' Le righe del fascicolo tecnico della macchina, con linea, progetto e azienda; una macchina ancora
+        ''' senza fascicolo rende una riga con la parte del fascicolo vuota.
+        ''' </summary>
         Public Function FillByMacchinaGUID(ByVal dataTable As cemfuDataSet.FTRelazioniViewDataTable, ByVal gGUID As Guid) As Integer
-            Return proFill(dataTable, SELECT_FT & "GUIDMacchina = @GUID ORDER BY NodoSX", proGUID(gGUID))
+            Return proFill(dataTable, "SELECT FascicoloTecnico.GUID, NodoSX, NodoDX, Macchina.GUID AS GUIDMacchina, Macchina.GUIDP_Macchina AS GUIDLinea, Progetto.GUID AS GUIDProgetto, Progetto.GUIDP_Azienda AS GUIDAzienda " & _
+                "FROM Macchina LEFT JOIN FascicoloTecnico ON FascicoloTecnico.GUIDP_Macchina = Macchina.GUID LEFT JOIN Progetto ON Macchina.GUIDP_Progetto = Progetto.GUID WHERE Macchina.GUID = @GUID ORDER BY NodoSX", proGUID(gGUID))
         End Function
 
         Public Function FillByDocGUID(ByVal dataTable As cemfuDataSet.FTRelazioniViewDataTable, ByVal gGUID As Guid) As Integer
