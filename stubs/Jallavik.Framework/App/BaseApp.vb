@@ -250,7 +250,13 @@ Namespace Jallavik.Framework.App
         ''' </summary>
         Public Shared Sub OpenURL(ByVal sTarget As String)
             Try
-                Process.Start(sTarget)
+                ' Mono 6 refuses to start a file that is not a program (Access denied): on Unix the
+                ' target is handed to xdg-open, the desktop's program for its type.
+                If Environment.OSVersion.Platform = PlatformID.Unix Then
+                    Process.Start("xdg-open", """" & sTarget.Replace("\", "/") & """")
+                Else
+                    Process.Start(sTarget)
+                End If
             Catch ex As Exception
                 Current.EventMan.Generate(ex)
                 Current.EventMan.Display()
