@@ -136,7 +136,6 @@ Partial Class frmImportMacchina
         'buOk
         '
         resources.ApplyResources(Me.buOk, "buOk")
-        Me.buOk.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.buOk.Name = "buOk"
         Me.hlpProv.SetShowHelp(Me.buOk, CType(resources.GetObject("buOk.ShowHelp"), Boolean))
         Me.buOk.UseVisualStyleBackColor = True

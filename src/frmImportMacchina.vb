@@ -473,14 +473,15 @@ Public Class frmImportMacchina
     End Sub
 
     ''' <summary>
-    ''' buOk has DialogResult OK, so when the form is shown as a dialog it closes after this handler
-    ''' runs.
+    ''' The form's DialogResult OK is set here, after the import, so when the form is shown as a dialog
+    ''' it closes after this handler runs (under Mono a button's own DialogResult closes it before).
     ''' </summary>
     Private Sub buOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles buOk.Click
         priImporta()
         If InternalCommand.OperationState <> enImpExpOperationState.Failed Then
             If BaseApp.Current.EventMan.Generate(2701) Then BaseApp.Current.EventMan.Display()
         End If
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
     End Sub
 
     Private Sub buCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles buCancel.Click

@@ -53,7 +53,6 @@ Partial Class frmImportNorma
         'buOk
         '
         resources.ApplyResources(Me.buOk, "buOk")
-        Me.buOk.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.buOk.Name = "buOk"
         Me.hlpProv.SetShowHelp(Me.buOk, CType(resources.GetObject("buOk.ShowHelp"), Boolean))
         Me.buOk.UseVisualStyleBackColor = True

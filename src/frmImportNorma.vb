@@ -379,7 +379,8 @@ Public Class frmImportNorma
     End Sub
 
     ''' <summary>
-    ''' buOk has DialogResult OK, so a modal dialog closes once this handler returns.
+    ''' The form's DialogResult OK is set here, after the import, so a modal dialog closes once this
+    ''' handler returns (under Mono a button's own DialogResult closes it before).
     ''' </summary>
     Private Sub buOk_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles buOk.Click
 
@@ -387,6 +388,7 @@ Public Class frmImportNorma
         If Not InternalCommand.OperationState = enImpExpOperationState.ImportStopped Then
             If BaseApp.Current.EventMan.Generate(2701) Then BaseApp.Current.EventMan.Display()
         End If
+        Me.DialogResult = Windows.Forms.DialogResult.OK
     End Sub
 
     ''' <summary>

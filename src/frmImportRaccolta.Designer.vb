@@ -76,7 +76,6 @@ Partial Class frmImportRaccolta
         'buOk
         '
         resources.ApplyResources(Me.buOk, "buOk")
-        Me.buOk.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.buOk.Name = "buOk"
         Me.buOk.UseVisualStyleBackColor = True
         '

@@ -92,6 +92,7 @@ Public Class frmImportRaccolta
         If InternalCommand.OperationState <> enImpExpOperationState.Failed AndAlso BaseApp.Current.EventMan.Generate(2701) Then
             BaseApp.Current.EventMan.Display()
         End If
+        Me.DialogResult = Windows.Forms.DialogResult.OK
     End Sub
 
     Private Sub frmImportRaccolta_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
