@@ -133,4 +133,31 @@ Public Class Issue16ListsTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The company list, given again, shows a company made by File ▸ New ▸ Azienda; one made by its own Nuovo
+    ''' shows in the archive tree.
+    ''' </summary>
+    <Fact>
+    Public Sub CompanyListReloadsWhenGivenAgainAndItsNuovoReloadsTheTree()
+        Using f As mdiMain = MainWindow.Open()
+            Try
+                MainWindow.Click(f, "mnuFileManage")
+                Dim man As frmMan = Lista(f, String.Empty)
+                Using Compila("RagioneSociale", Sub(c) c.Text = "Az 16-5a", True)
+                    MainWindow.Click(f, "mnuNewAzienda")
+                End Using
+                MainWindow.Click(f, "mnuFileManage")
+                Assert.Contains("Az 16-5a", Colonna(man, "RagioneSociale"))
+
+                Using Compila("RagioneSociale", Sub(c) c.Text = "Az 16-5b", True)
+                    MainWindow.Click(man, "tbrNew")
+                End Using
+                Dim tv As TreeViewAdv = CType(MainWindow.Item(MainWindow.Item(f, "panArchivio"), "tvStruttura"), TreeViewAdv)
+                Assert.Contains("Az 16-5b", tv.Root.Children.Select(Function(n) CType(n.Tag, BaseNode).Text))
+            Finally
+                f.Close()
+            End Try
+        End Using
+    End Sub
+
 End Class

@@ -102,12 +102,13 @@ Namespace Core.WinManager
         End Function
 
         ''' <summary>
-        ''' Apre la finestra gestione, o porta avanti quella già aperta con la stessa richiesta.
+        ''' Apre la finestra gestione, o porta avanti, riletta, quella già aperta con la stessa richiesta.
         ''' </summary>
         Public Sub OpenMAN(ByVal e As OpenManFormEventArgs)
             For Each frm As frmMan In lstFinestre.OfType(Of frmMan)()
                 With frm.Args
                     If .Object = e.Object AndAlso .ObjectParent = e.ObjectParent AndAlso .Filter = e.Filter AndAlso Object.Equals(.Parametro("GUIDP"), e.Parametro("GUIDP")) Then
+                        frm.Ricarica()
                         frm.Activate()
                         Return
                     End If

@@ -129,6 +129,8 @@ Namespace Core.WinManager
             If WinMan.Current.OpenPRO(e) AndAlso e.FormResult = DialogResult.OK Then
                 Ricarica()
                 priSeleziona(e.GUID)
+                ' come un salvataggio dal menu principale, anche gli alberi dei pannelli
+                WinMan.Current.ReloadTree()
             End If
         End Sub
 
