@@ -110,4 +110,34 @@ Public Class Issue16FormsTests
         Assert.Equal(CInt(enRuoliUtente.Operator), CInt(MainWindow.Scalar("SELECT Ruolo FROM Utente WHERE GUID = @p0", u.UserGUID)))
     End Sub
 
+    ''' <summary>
+    ''' Strumenti ▸ Pericoli, with a hazard already there: twice a hazard is typed into the grid's new row (click, F2,
+    ''' text, Tab) and saved with File ▸ Save all; both are saved, and no empty row.
+    ''' </summary>
+    <Fact>
+    Public Sub HazardsTypedIntoTheGridsNewRowAreSavedOneAfterTheOther()
+        Dim sCI() As String = {"PA " & Guid.NewGuid.ToString, "PB " & Guid.NewGuid.ToString}
+        Con(Utente(enRuoliUtente.Administrator), Sub(f)
+                                                     MainWindow.Sql("INSERT INTO norPericolo (GUID, DS) VALUES (@p0, 'già presente')", Guid.NewGuid)
+                                                     MainWindow.Click(f, "mnuToolManPericoli")
+                                                     Dim frm As frmDoc = f.MdiChildren.OfType(Of frmDoc)().Single(Function(d) d.Oggetto = "norPericolo")
+                                                     For Each s As String In sCI
+                                                         Dim grd As DataGridView = CType(MainWindow.Item(frm, "grdRighe"), DataGridView)
+                                                         Dim r As Rectangle = grd.GetCellDisplayRectangle(grd.Columns("CI").Index, grd.NewRowIndex, False)
+                                                         MainWindow.Invoke(grd, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, r.X + 5, r.Y + 5, 0))
+                                                         MainWindow.Invoke(grd, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, r.X + 5, r.Y + 5, 0))
+                                                         Application.DoEvents()
+                                                         grd = CType(MainWindow.Item(frm, "grdRighe"), DataGridView)
+                                                         MainWindow.Invoke(grd, "ProcessDataGridViewKey", New KeyEventArgs(Keys.F2))
+                                                         grd.EditingControl.Text = s
+                                                         MainWindow.Invoke(grd, "ProcessDataGridViewKey", New KeyEventArgs(Keys.Tab))
+                                                         MainWindow.Click(f, "mnuFileSaveAll")
+                                                     Next
+                                                 End Sub)
+        For Each s As String In sCI
+            Assert.Equal(1, CInt(MainWindow.Scalar("SELECT COUNT(*) FROM norPericolo WHERE CI = @p0", s)))
+        Next
+        Assert.Equal(0, CInt(MainWindow.Scalar("SELECT COUNT(*) FROM norPericolo WHERE CI IS NULL AND DS IS NULL")))
+    End Sub
+
 End Class

@@ -87,7 +87,8 @@ Namespace Core.WinManager
         Public ReadOnly Property isModi() As Boolean
             Get
                 priConfermaModifica()
-                Return dati.ds.HasChanges
+                isModi = dati.ds.HasChanges
+                priCollega()
             End Get
         End Property
 
@@ -96,17 +97,34 @@ Namespace Core.WinManager
         ''' </summary>
         Public Function UpdateItem() As Boolean
             priConfermaModifica()
-            Return dati.Salva()
+            UpdateItem = dati.Salva()
+            priCollega()
         End Function
 
-        ' Porta nella tabella la cella e la riga in modifica nella griglia
+        ' Porta nella tabella la cella e la riga in modifica nella griglia, che resta staccata
         Private Sub priConfermaModifica()
             grdRighe.EndEdit()
             Me.BindingContext(dati.Righe).EndCurrentEdit()
-            ' le righe nuove lasciate vuote nella griglia non sono righe del documento
+            ' le righe nuove lasciate vuote nella griglia non sono righe del documento: si tolgono a griglia staccata (o quella di
+            ' Mono ne aggiunge altre); staccandosi apre ancora una riga, che si annulla
+            grdRighe.DataSource = Nothing
+            Me.BindingContext(dati.Righe).CancelCurrentEdit()
             For Each dr As DataRow In dati.Righe.Select(String.Empty, String.Empty, DataViewRowState.Added)
                 If dati.Righe.Columns.Cast(Of DataColumn).All(Function(c) c.DataType Is GetType(Guid) OrElse dr.IsNull(c)) Then dr.Delete()
             Next
+        End Sub
+
+        ' Le righe tornano in una griglia nuova: quella di Mono, dopo le righe in più che aggiunge, non mostra più la riga nuova
+        Private Sub priCollega()
+            grdRighe.DataSource = Nothing
+            Me.BindingContext(dati.Righe).CancelCurrentEdit()
+            Me.Controls.Remove(grdRighe)
+            grdRighe.Dispose()
+            grdRighe = New DataGridView
+            grdRighe.Dock = DockStyle.Fill
+            Me.Controls.Add(grdRighe)
+            grdRighe.BringToFront()
+            grdRighe.DataSource = dati.Righe
         End Sub
 
         Protected Overrides Function GetPersistString() As String
@@ -119,6 +137,18 @@ Namespace Core.WinManager
             e.Row("GUID") = Guid.NewGuid
             If sColonnaChiave IsNot Nothing AndAlso sColonnaChiave <> "GUID" Then e.Row(sColonnaChiave) = gGUID
             If sColonnaChiave Is Nothing AndAlso dati.Tabella = "UtenteConfigurazione" Then e.Row("GUIDP_Utente") = Framework.Users.clUtente.CurrentUser.UserGUID
+        End Sub
+
+        ' La riga aggiunta cliccando la riga nuova entra subito nella tabella, e la si scrive in una griglia nuova: quella di Mono,
+        ' chiudendo la modifica della sua riga nuova, ne aggiunge un'altra mentre la toglie e si ferma
+        Private Sub grdRighe_UserAddedRow(ByVal sender As Object, ByVal e As DataGridViewRowEventArgs) Handles grdRighe.UserAddedRow
+            Dim iColonna As Integer = grdRighe.CurrentCellAddress.X
+            Me.BeginInvoke(New MethodInvoker(Sub()
+                                                 Me.BindingContext(dati.Righe).EndCurrentEdit()
+                                                 priCollega()
+                                                 grdRighe.CurrentCell = grdRighe(iColonna, grdRighe.RowCount - 2)
+                                                 grdRighe.Focus()
+                                             End Sub))
         End Sub
 
         Private Sub tbrSave_Click(ByVal sender As Object, ByVal e As EventArgs) Handles tbrSave.Click
