@@ -1,7 +1,9 @@
+Imports System.Data.SqlClient
 Imports System.IO
 Imports Jallavik.Framework.App
 Imports Jallavik.DataObjects.Library
 Imports Jallavik.Macchine
+Imports Jallavik.Macchine.Data.Sql
 
 ''' <summary>
 ''' Issue 17, items 1-4: the import forms shown modally as File > Import shows them, the restore of a file
@@ -97,6 +99,24 @@ Public Class Issue17Tests
         For Each s As String In {sMacchina, sRaccolta, sNorma}
             File.Delete(s)
         Next
+    End Sub
+
+    ''' <summary>
+    ''' Item 2: restoring a file that is no backup fails with the server's error (shown by the program as message 150),
+    ''' and the database stays.
+    ''' </summary>
+    <Fact>
+    Public Sub RestoreOfAFileThatIsNoBackupFailsAndTheDatabaseStays()
+        TestApp.Start()
+        Dim sFile As String = Path.GetTempFileName
+        File.WriteAllText(sFile, "non sono un backup")
+        Dim iGUID As Integer = CInt(MainWindow.Scalar("SELECT COUNT(*) FROM fraGlobalGUID"))
+        Try
+            Assert.Throws(Of SqlException)(Function() New clRANU().RestoreDatabase(sFile))
+            Assert.Equal(iGUID, CInt(MainWindow.Scalar("SELECT COUNT(*) FROM fraGlobalGUID")))
+        Finally
+            File.Delete(sFile)
+        End Try
     End Sub
 
 End Class

@@ -130,6 +130,10 @@ Public Class clSqlite
                 File.Copy(sFile, sDisk, True)
             Else
                 If Not File.Exists(sDisk) Then Throw New FileNotFoundException("Cannot open backup device '" & sDisk & "'.")
+                ' a backup is a copy of a database file: one that does not start as SQLite's is refused
+                Using br As New BinaryReader(File.OpenRead(sDisk))
+                    If Encoding.ASCII.GetString(br.ReadBytes(16)) <> "SQLite format 3" & vbNullChar Then Throw New InvalidDataException("The media family on device '" & sDisk & "' is incorrectly formed. SQL Server cannot process this media family.")
+                End Using
                 ' the restore closes every connection to the database first
                 For Each o As clSqlite In priAperti
                     If String.Equals(o.Database, sDb, StringComparison.OrdinalIgnoreCase) Then o.priChiudi()
