@@ -119,4 +119,21 @@ Public Class Issue17Tests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Item 3: Print from a machine's home with no printer installed: the report manager reports the failure
+    ''' (message 1) and the program goes on.
+    ''' </summary>
+    <Fact>
+    Public Sub PrintWithNoPrinterIsReported()
+        PanelTests.Seed()
+        Using f As mdiMain = MainWindow.Open()
+            f.GoHomeMacchina(PanelTests.gMac)
+            Dim home As frmHomeMacchina = f.MdiChildren.OfType(Of frmHomeMacchina).Single
+            MainWindow.Answering(Sub(frm) frm.DialogResult = DialogResult.OK, Sub() MainWindow.Click(home, "tbrPrint"))
+            Assert.Equal(1, BaseApp.Current.EventMan.LastID)
+            Assert.False(home.IsDisposed)
+            f.Close()
+        End Using
+    End Sub
+
 End Class

@@ -209,7 +209,14 @@ Namespace Jallavik.Framework.UI.Reports
                 dlg.Document = priDocumento(lis)
                 dlg.UseEXDialog = True
                 If dlg.ShowDialog = DialogResult.OK Then
-                    dlg.Document.Print()
+                    ' no printer (Mono: "No printers are installed"): the failure is the program's message
+                    Try
+                        dlg.Document.Print()
+                    Catch ex As InvalidPrinterException
+                        BaseApp.Current.EventMan.Generate(ex)
+                        BaseApp.Current.EventMan.Display()
+                        Return False
+                    End Try
                     Return True
                 End If
             End Using
