@@ -8,12 +8,12 @@ Public Class Issue19Tests
 
     ' the lines the browser shows
     Private Shared Function Righe(ByVal wb As Control) As String()
-        Return wb.Controls.OfType(Of LinkLabel).Select(Function(r) r.Text).ToArray
+        Return wb.Controls(0).Controls.OfType(Of LinkLabel).Select(Function(r) r.Text).ToArray
     End Function
 
     ' clicks the link sLink of the shown line that holds sRiga
     Private Shared Sub Clicca(ByVal wb As Control, ByVal sLink As String, Optional ByVal sRiga As String = Nothing)
-        Dim r As LinkLabel = wb.Controls.OfType(Of LinkLabel).First(Function(c) c.Text.Contains(If(sRiga, sLink)))
+        Dim r As LinkLabel = wb.Controls(0).Controls.OfType(Of LinkLabel).First(Function(c) c.Text.Contains(If(sRiga, sLink)))
         Dim l As LinkLabel.Link = r.Links.Cast(Of LinkLabel.Link).First(Function(k) r.Text.Substring(k.Start, k.Length).Trim = sLink)
         MainWindow.Invoke(r, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(l))
         Application.DoEvents()

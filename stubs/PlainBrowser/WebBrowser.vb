@@ -12,7 +12,7 @@ Imports Jallavik.Framework.App
 Namespace PlainBrowser
 
     Public Class WebBrowser
-        Inherits FlowLayoutPanel
+        Inherits Panel
 
         Public Event Navigating As WebBrowserNavigatingEventHandler
         Public Event DocumentTitleChanged As EventHandler
@@ -31,18 +31,21 @@ Namespace PlainBrowser
 
         Private docPagina As HtmlAgilityPack.HtmlDocument = Nothing
         Private uUrl As Uri = Nothing
+        Private boAbilita As Boolean = False
+        ' the thread that made it: like a browser control, it is used from that thread only (Mono's
+        ' Invoke on a form already closed runs the call on the caller's thread)
+        Friend ReadOnly thrUI As Threading.Thread = Threading.Thread.CurrentThread
         Private sStato As String = String.Empty
         ' the line being written: its text, its links (start, length, anchor) and heading level
         Private sbRiga As New StringBuilder
         Private lisLink As New List(Of Tuple(Of Integer, Integer, HtmlNode))
         Private iLivello As Integer = 0
 
+        ' the page's lines
+        Private pnlRighe As New FlowLayoutPanel With {.Dock = DockStyle.Fill, .FlowDirection = FlowDirection.TopDown, .WrapContents = False, .AutoScroll = True, .BackColor = SystemColors.Window, .Padding = New Padding(6)}
+
         Public Sub New()
-            FlowDirection = FlowDirection.TopDown
-            WrapContents = False
-            AutoScroll = True
-            BackColor = SystemColors.Window
-            Padding = New Padding(6)
+            Controls.Add(pnlRighe)
         End Sub
 
         ''' <summary>
@@ -98,10 +101,18 @@ Namespace PlainBrowser
         End Sub
 
         ''' <summary>
-        ''' Loads the page's file again (or shows its text again).
+        ''' Loads the page's file again.
         ''' </summary>
         Public Overrides Sub Refresh()
-            If uUrl IsNot Nothing Then priCarica(IO.File.ReadAllText(uUrl.LocalPath)) Else Mostra()
+            If uUrl IsNot Nothing AndAlso Not boAbilita Then priCarica(IO.File.ReadAllText(uUrl.LocalPath))
+            MyBase.Refresh()
+        End Sub
+
+        ' Mono refreshes a control whose enabled state changes (as a modal window opens): only a repaint
+        Protected Overrides Sub OnEnabledChanged(ByVal e As EventArgs)
+            boAbilita = True
+            MyBase.OnEnabledChanged(e)
+            boAbilita = False
         End Sub
 
         Private Sub priCarica(ByVal sHTML As String)
@@ -113,13 +124,13 @@ Namespace PlainBrowser
 
         Friend Sub Mostra()
             If docPagina Is Nothing Then Return
-            SuspendLayout()
-            While Controls.Count > 0
-                Controls(0).Dispose()
+            pnlRighe.SuspendLayout()
+            While pnlRighe.Controls.Count > 0
+                pnlRighe.Controls(0).Dispose()
             End While
             priScrivi(docPagina.DocumentNode)
             priACapo()
-            ResumeLayout()
+            pnlRighe.ResumeLayout()
             priStato(String.Empty)
         End Sub
 
@@ -132,7 +143,8 @@ Namespace PlainBrowser
                 Case "img"
                     priTesto(n.GetAttributeValue("alt", String.Empty))
                 Case "td", "th"
-                    If sbRiga.Length > 0 Then priTesto(" | ")
+                    ' the cells apart, the empty ones left out
+                    If sbRiga.Length > 0 AndAlso Not sbRiga.ToString.EndsWith("| ") Then priTesto(" | ")
             End Select
             Dim boBlocco As Boolean = Regex.IsMatch(n.Name, "^(p|div|h\d|ul|ol|li|table|tr|blockquote|hr|br|dl|dt|dd|pre)$")
             If boBlocco Then priACapo()
@@ -159,12 +171,12 @@ Namespace PlainBrowser
                 r.AutoSize = True
                 r.MaximumSize = New Size(ClientSize.Width - SystemInformation.VerticalScrollBarWidth - 10, 0)
                 If iLivello > 0 Then r.Font = New Font(Font.FontFamily, Font.Size * (1.7F - iLivello / 10.0F), FontStyle.Bold)
-                r.Text = sbRiga.ToString
+                r.Text = Regex.Replace(sbRiga.ToString, "\| $", String.Empty)
                 r.Links.Clear()
                 For Each l As Tuple(Of Integer, Integer, HtmlNode) In lisLink
                     r.Links.Add(l.Item1, l.Item2, l.Item3)
                 Next
-                Controls.Add(r)
+                pnlRighe.Controls.Add(r)
             End If
             sbRiga.Length = 0
             lisLink.Clear()
@@ -173,7 +185,7 @@ Namespace PlainBrowser
 
         Protected Overrides Sub OnClientSizeChanged(ByVal e As EventArgs)
             MyBase.OnClientSizeChanged(e)
-            For Each c As Control In Controls
+            For Each c As Control In pnlRighe.Controls
                 c.MaximumSize = New Size(ClientSize.Width - SystemInformation.VerticalScrollBarWidth - 10, 0)
             Next
         End Sub
@@ -193,7 +205,7 @@ Namespace PlainBrowser
             Dim sHref As String = HtmlEntity.DeEntitize(a.GetAttributeValue("href", String.Empty))
             ' an anchor in the page: the pages have only the top one
             If sHref.StartsWith("#") Then
-                AutoScrollPosition = Point.Empty
+                pnlRighe.AutoScrollPosition = Point.Empty
             Else
                 Navigate(New Uri(If(uUrl, New Uri("about:blank")), sHref))
             End If
@@ -217,7 +229,11 @@ Namespace PlainBrowser
             Protected Overrides Sub OnMouseMove(ByVal e As MouseEventArgs)
                 MyBase.OnMouseMove(e)
                 Dim l As Link = PointInLink(e.X, e.Y)
-                wb.priStato(If(l Is Nothing, String.Empty, CType(l.LinkData, HtmlNode).GetAttributeValue("href", String.Empty)))
+                wb.priStato(If(l Is Nothing, String.Empty, HtmlEntity.DeEntitize(CType(l.LinkData, HtmlNode).GetAttributeValue("href", String.Empty))))
+            End Sub
+
+            ' a line takes no focus: Mono fails to focus a link not drawn yet
+            Protected Overrides Sub [Select](ByVal directed As Boolean, ByVal forward As Boolean)
             End Sub
 
             Protected Overrides Sub OnMouseLeave(ByVal e As EventArgs)
@@ -247,6 +263,7 @@ Namespace PlainBrowser
                 Return nodo.InnerHtml
             End Get
             Set(ByVal value As String)
+                If Threading.Thread.CurrentThread IsNot wb.thrUI Then Throw New InvalidOperationException("Cross-thread operation not valid")
                 nodo.InnerHtml = value
                 wb.Mostra()
             End Set
