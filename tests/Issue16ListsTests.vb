@@ -115,4 +115,49 @@ Public Class Issue16ListsTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The archive panel's Nuovo on an S10 group makes a section with the current directive's code AS2.
+    ''' </summary>
+    <Fact>
+    Public Sub ArchiveNuovoOnAGroupUsesTheCurrentDirectivesCode()
+        Using f As mdiMain = MainWindow.Open()
+            Try
+                WinMan.Current.EnsureVisibleInTree("FascicoloTecnico", GruppoS10(), False, False)
+                Using Compila("CI", Sub(c) c.Text = "Sezione 16-4", True)
+                    CType(MainWindow.Item(f, "panArchivio"), frmArchivio).Nuovo()
+                End Using
+                Assert.Equal("AS2", MainWindow.Scalar("SELECT Tipo FROM FascicoloTecnico WHERE CI = 'Sezione 16-4'"))
+            Finally
+                f.Close()
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The company list, given again, shows a company made by File ▸ New ▸ Azienda; one made by its own Nuovo
+    ''' shows in the archive tree.
+    ''' </summary>
+    <Fact>
+    Public Sub CompanyListReloadsWhenGivenAgainAndItsNuovoReloadsTheTree()
+        Using f As mdiMain = MainWindow.Open()
+            Try
+                MainWindow.Click(f, "mnuFileManage")
+                Dim man As frmMan = Lista(f, String.Empty)
+                Using Compila("RagioneSociale", Sub(c) c.Text = "Az 16-5a", True)
+                    MainWindow.Click(f, "mnuNewAzienda")
+                End Using
+                MainWindow.Click(f, "mnuFileManage")
+                Assert.Contains("Az 16-5a", Colonna(man, "RagioneSociale"))
+
+                Using Compila("RagioneSociale", Sub(c) c.Text = "Az 16-5b", True)
+                    MainWindow.Click(man, "tbrNew")
+                End Using
+                Dim tv As TreeViewAdv = CType(MainWindow.Item(MainWindow.Item(f, "panArchivio"), "tvStruttura"), TreeViewAdv)
+                Assert.Contains("Az 16-5b", tv.Root.Children.Select(Function(n) CType(n.Tag, BaseNode).Text))
+            Finally
+                f.Close()
+            End Try
+        End Using
+    End Sub
+
 End Class
