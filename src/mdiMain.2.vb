@@ -33,8 +33,9 @@ Partial Public Class mdiMain
         Try
             ' Both bars are reverted before merging. Without this, the items of the previously
             ' active child would stay merged next to the new child's items.
-            ToolStripManager.RevertMerge(Me.barMain)
-            ToolStripManager.RevertMerge(Me.barStatus)
+            ' Mono throws ArgumentNullException for a bar nothing was merged into yet.
+            Try : ToolStripManager.RevertMerge(Me.barMain) : Catch ex As ArgumentNullException : End Try
+            Try : ToolStripManager.RevertMerge(Me.barStatus) : Catch ex As ArgumentNullException : End Try
             If ActiveMdiChild IsNot Nothing Then
                 ' A child's strips are found by having the same Name as the main bars. A child
                 ' without such a control simply gets no merge for that bar.

@@ -367,6 +367,8 @@ Partial Public Class mdiMain
 
         SplashScreen.SetStatus(BaseApp.GetString("Caricamento finestra principale..."))
         AddHandler BaseApp.Current.MustCloseCall, AddressOf priMustCloseCall
+        ' Mono raises no MdiChildActivate when the last child closes: a child leaving the MDI client merges the bars again.
+        AddHandler Me.Controls.OfType(Of MdiClient)().First().ControlRemoved, Sub() reMerge()
 
         If BaseApp.Current.TasteSpicy IsNot Nothing Then
             If TypeOf BaseApp.Current.TasteSpicy Is clWasabiGUI Then

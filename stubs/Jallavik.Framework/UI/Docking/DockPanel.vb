@@ -133,6 +133,8 @@ Namespace Jallavik.Framework.UI.Docking
             If frm Is Nothing OrElse Not frm.Visible OrElse frm Is Attivato Then Return
             Attivato = Nothing
             If TypeOf frm Is DockContent Then CType(frm, DockContent).Attiva()
+            ' e MdiChildActivate della finestra principale (dal menu Finestra Mono non lo alza): Form.Activate lo alza
+            frm.Activate()
         End Sub
 
         Private Sub Ospita(ByVal c As DockContent, ByVal ctlContenitore As Control)
