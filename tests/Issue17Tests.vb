@@ -1,7 +1,9 @@
+Imports System.Data.SqlClient
 Imports System.IO
 Imports Jallavik.Framework.App
 Imports Jallavik.DataObjects.Library
 Imports Jallavik.Macchine
+Imports Jallavik.Macchine.Data.Sql
 
 ''' <summary>
 ''' Issue 17, items 1-4: the import forms shown modally as File > Import shows them, the restore of a file
@@ -97,6 +99,66 @@ Public Class Issue17Tests
         For Each s As String In {sMacchina, sRaccolta, sNorma}
             File.Delete(s)
         Next
+    End Sub
+
+    ''' <summary>
+    ''' Item 2: restoring a file that is no backup fails with the server's error (shown by the program as message 150),
+    ''' and the database stays.
+    ''' </summary>
+    <Fact>
+    Public Sub RestoreOfAFileThatIsNoBackupFailsAndTheDatabaseStays()
+        TestApp.Start()
+        Dim sFile As String = Path.GetTempFileName
+        File.WriteAllText(sFile, "non sono un backup")
+        Dim iGUID As Integer = CInt(MainWindow.Scalar("SELECT COUNT(*) FROM fraGlobalGUID"))
+        Try
+            Assert.Throws(Of SqlException)(Function() New clRANU().RestoreDatabase(sFile))
+            Assert.Equal(iGUID, CInt(MainWindow.Scalar("SELECT COUNT(*) FROM fraGlobalGUID")))
+        Finally
+            File.Delete(sFile)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Item 3: Print from a machine's home with no printer installed: the report manager reports the failure
+    ''' (message 1) and the program goes on.
+    ''' </summary>
+    <Fact>
+    Public Sub PrintWithNoPrinterIsReported()
+        PanelTests.Seed()
+        Using f As mdiMain = MainWindow.Open()
+            f.GoHomeMacchina(PanelTests.gMac)
+            Dim home As frmHomeMacchina = f.MdiChildren.OfType(Of frmHomeMacchina).Single
+            MainWindow.Answering(Sub(frm) frm.DialogResult = DialogResult.OK, Sub() MainWindow.Click(home, "tbrPrint"))
+            Assert.Equal(1, BaseApp.Current.EventMan.LastID)
+            Assert.False(home.IsDisposed)
+            f.Close()
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Item 4: the active document's barMain items are in the main bar, and leave it when another document
+    ''' is active (opened, or brought forward from the Finestra menu) or none is.
+    ''' </summary>
+    <Fact>
+    Public Sub ActiveChildToolbarIsMergedIntoTheMainBar()
+        PanelTests.Seed()
+        Using f As mdiMain = MainWindow.Open()
+            Dim bar As ToolStrip = CType(MainWindow.Item(f, "barMain"), ToolStrip)
+            Dim home As frmHome = f.MdiChildren.OfType(Of frmHome).Single
+            Dim tbr As ToolStripItem = CType(MainWindow.Item(home, "tbrPrint"), ToolStripItem)
+            Assert.Contains(tbr, bar.Items.Cast(Of ToolStripItem))
+            f.GoHomeMacchina(PanelTests.gMac)
+            Application.DoEvents()
+            Assert.DoesNotContain(tbr, bar.Items.Cast(Of ToolStripItem))
+            CType(MainWindow.Item(f, "mnuWindow"), ToolStripMenuItem).DropDownItems.OfType(Of ToolStripMenuItem).Last(Function(v) v.Text.EndsWith(home.Text)).PerformClick()
+            Application.DoEvents()
+            Assert.Contains(tbr, bar.Items.Cast(Of ToolStripItem))
+            f.MdiChildren.OfType(Of frmHomeMacchina).Single.Close()
+            home.Close()
+            Assert.DoesNotContain(tbr, bar.Items.Cast(Of ToolStripItem))
+            f.Close()
+        End Using
     End Sub
 
 End Class
