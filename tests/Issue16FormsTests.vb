@@ -118,7 +118,7 @@ Public Class Issue16FormsTests
     Public Sub HazardsTypedIntoTheGridsNewRowAreSavedOneAfterTheOther()
         Dim sCI() As String = {"PA " & Guid.NewGuid.ToString, "PB " & Guid.NewGuid.ToString}
         Con(Utente(enRuoliUtente.Administrator), Sub(f)
-                                                     MainWindow.Sql("INSERT INTO norPericolo (GUID, DS) VALUES (@p0, 'già presente')", Guid.NewGuid)
+                                                     MainWindow.Sql("INSERT INTO norPericolo (GUID, CI, DS) VALUES (@p0, 'P0', 'già presente')", Guid.NewGuid)
                                                      MainWindow.Click(f, "mnuToolManPericoli")
                                                      Dim frm As frmDoc = f.MdiChildren.OfType(Of frmDoc)().Single(Function(d) d.Oggetto = "norPericolo")
                                                      For Each s As String In sCI

@@ -116,6 +116,26 @@ Public Class Issue16ListsTests
     End Sub
 
     ''' <summary>
+    ''' A section chosen in the archive opens its machine's technical file (GUIDSEL) with that section's row current.
+    ''' </summary>
+    <Fact>
+    Public Sub SectionChosenIsTheCurrentRowOfItsTechnicalFile()
+        Using f As mdiMain = MainWindow.Open()
+            Try
+                Dim gMacchina As Guid = CType(MainWindow.Scalar("SELECT GUIDP_Macchina FROM FascicoloTecnico WHERE GUID = @p0", GruppoS10()), Guid)
+                Dim gSezione As Guid = Riga("FascicoloTecnico", "GUIDP_Macchina, Tipo, CI", gMacchina, "AS2", "Sezione 16-6")
+                Dim e As New OpenDocFormEventArgs("FascicoloTecnico", gMacchina) With {.Parameters = New Dictionary(Of String, Object) From {{"GUIDSEL", gSezione}}}
+                WinMan.Current.OpenDOC(e)
+                Dim doc As frmDoc = f.MdiChildren.OfType(Of frmDoc)().Single(Function(d) d.Oggetto = "FascicoloTecnico")
+                Dim grd As DataGridView = CType(MainWindow.Item(doc, "grdRighe"), DataGridView)
+                Assert.Equal(gSezione, CType(grd.CurrentRow.DataBoundItem, DataRowView)("GUID"))
+            Finally
+                f.Close()
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' The archive panel's Nuovo on an S10 group makes a section with the current directive's code AS2.
     ''' </summary>
     <Fact>

@@ -75,7 +75,7 @@ Namespace Core.WinManager
         Public Sub Seleziona(ByVal gSel As Guid)
             For Each r As DataGridViewRow In grdRighe.Rows
                 If r.DataBoundItem IsNot Nothing AndAlso CType(r.DataBoundItem, DataRowView)("GUID").Equals(gSel) Then
-                    grdRighe.CurrentCell = r.Cells(grdRighe.Columns.GetFirstColumn(DataGridViewElementStates.Visible).Index)
+                    grdRighe.CurrentCell = r.Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
                     Exit For
                 End If
             Next
