@@ -136,6 +136,27 @@ Public Class Issue16ListsTests
     End Sub
 
     ''' <summary>
+    ''' A machine made by Nuovo ▸ Macchina with no Tipo is listed on the start page's recent machines (Classic generator).
+    ''' </summary>
+    <Fact>
+    Public Sub MachineMadeWithoutATipoIsAmongTheRecentMachines()
+        Dim sIE As String = HomeTests.VersioneIE(Nothing)
+        Using f As mdiMain = MainWindow.Open()
+            Try
+                Using Compila("CI", Sub(c) c.Text = "Macchina 16-7", True)
+                    MainWindow.Click(f, "mnuNewMacchina")
+                End Using
+                Dim g As absHomeGenerator = HomeTests.Generatore(f.MdiChildren.OfType(Of frmHome)().Single)
+                Assert.True(g.Navigate(HomeTests.Link(g.TempFile, "Macchine recenti")))
+                Assert.Matches("(?s)Macchina 16-7</td>.*>Home</a>", IO.File.ReadAllText(g.TempFile))
+            Finally
+                f.Close()
+                HomeTests.VersioneIE(sIE)
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' The archive panel's Nuovo on an S10 group makes a section with the current directive's code AS2.
     ''' </summary>
     <Fact>
