@@ -58,7 +58,11 @@ Public Class Issue16ListsTests
     Public Sub StandardsListListsAStandardAndReopensItsProperties()
         Using f As mdiMain = MainWindow.Open()
             Try
-                Dim g As Guid = Riga("Norma", "CI, Tipo", "EN 16-1", "ARM")
+                ' made by Nuovo ▸ Norma, its Tipo left empty
+                Using Compila("CI", Sub(c) c.Text = "EN 16-1", True)
+                    MainWindow.Click(f, "mnuNewNorma")
+                End Using
+                Dim g As Guid = CType(MainWindow.Scalar("SELECT GUID FROM Norma WHERE CI = 'EN 16-1'"), Guid)
                 MainWindow.Click(f, "mnuToolManNorme")
                 Dim man As frmMan = Lista(f, " Tipo <> 'CKL' ")
                 Assert.Contains("EN 16-1", Colonna(man, "CI"))
