@@ -89,6 +89,8 @@ Public Class Issue17bTests
             f.Close()
         End Using
         Assert.DoesNotContain(New ComponentModel.Win32Exception(2).Message, BaseApp.Current.EventMan.LastText)
+        ' the file handed to the desktop's viewer
+        Assert.True(IO.File.Exists(Application.StartupPath & "/Resources/Help/" & BaseApp.GetString("Help.pdf")))
     End Sub
 
 End Class
