@@ -9,36 +9,6 @@ Imports Jallavik.Macchine.Core.WinManager
 ''' </summary>
 Public Class Issue16FormsTests
 
-    ' ----- A user with the role, logged in (password "pwd") -----
-    Private Shared Function Utente(ByVal iRuolo As enRuoliUtente) As clUtente
-        TestApp.Start()
-        Dim g As Guid = Guid.NewGuid
-        MainWindow.Sql("INSERT INTO Utente (GUID, CI, Password, Ruolo) VALUES (@p0, @p1, @p2, @p3)", g, "u" & g.ToString("N"), clUtente.HashPassword("pwd"), CInt(iRuolo))
-        Dim dt As New DataTable
-        dt.Columns.Add("GUID", GetType(Guid))
-        dt.Rows.Add(g)
-        Dim u As New clUtente(dt.Rows(0))
-        Assert.True(u.Login("pwd"))
-        Return u
-    End Function
-
-    ' ----- The main window opened with u as the current user; the administrator comes back after -----
-    Private Shared Sub Con(ByVal u As clUtente, ByVal azione As Action(Of mdiMain))
-        clUtente.CurrentUser = u
-        Try
-            Using f As mdiMain = MainWindow.Open()
-                Try
-                    azione(f)
-                Finally
-                    f.Close()
-                End Try
-            End Using
-        Finally
-            clUtente.CurrentUser = New clUtente(Nothing)
-            TestApp.Start()
-        End Try
-    End Sub
-
     ' ----- The modal form that opens during azione gets risposta once -----
     Private Shared Sub Rispondi(ByVal risposta As Action(Of Form), ByVal azione As Action)
         MainWindow.Answering(Sub(frm)

@@ -27,22 +27,6 @@ Public Class Issue16ListsTests
         Return Riga("FascicoloTecnico", "GUIDP_Macchina, Tipo, CI, NodoSX, NodoDX", Riga("Macchina", "GUIDP_Progetto, CI, flLinea", gPr, "M 16", False), "S10", "Valutazioni", 1, 2)
     End Function
 
-    ''' <summary>
-    ''' Once the modal PRO form shows: hands its field txt&lt;sCampo&gt; to azione, then presses OK (or Cancel).
-    ''' </summary>
-    Private Shared Function Compila(ByVal sCampo As String, ByVal azione As Action(Of Control), ByVal boOk As Boolean) As Timer
-        Dim tim As New Timer With {.Interval = 100}
-        AddHandler tim.Tick, Sub()
-                                 Dim frm As frmPro = Application.OpenForms.OfType(Of frmPro)().FirstOrDefault
-                                 If frm Is Nothing OrElse Not frm.Visible Then Return
-                                 tim.Stop()
-                                 azione(frm.Controls.Find("txt" & sCampo, True)(0))
-                                 CType(If(boOk, frm.AcceptButton, frm.CancelButton), Button).PerformClick()
-                             End Sub
-        tim.Start()
-        Return tim
-    End Function
-
     Private Shared Function Lista(ByVal f As mdiMain, ByVal sFiltro As String) As frmMan
         Return f.MdiChildren.OfType(Of frmMan)().Single(Function(m) m.Args.Filter = sFiltro)
     End Function

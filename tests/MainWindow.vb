@@ -115,4 +115,59 @@ Public Module MainWindow
         End Using
     End Function
 
+    ''' <summary>
+    ''' Once the modal PRO form shows: hands its field txt&lt;sCampo&gt; to azione, then presses OK (or Cancel).
+    ''' </summary>
+    Public Function Compila(ByVal sCampo As String, ByVal azione As Action(Of Control), ByVal boOk As Boolean) As Timer
+        Dim tim As New Timer With {.Interval = 100}
+        AddHandler tim.Tick, Sub()
+                                 Dim frm As frmPro = Application.OpenForms.OfType(Of frmPro)().FirstOrDefault
+                                 If frm Is Nothing OrElse Not frm.Visible Then Return
+                                 tim.Stop()
+                                 azione(frm.Controls.Find("txt" & sCampo, True)(0))
+                                 CType(If(boOk, frm.AcceptButton, frm.CancelButton), Button).PerformClick()
+                             End Sub
+        tim.Start()
+        Return tim
+    End Function
+
+    ' ----- A new user (password "pwd") with its grants (pairs ID, Valore), logged in -----
+    Public Function Utente(ByVal iRuolo As enRuoliUtente, ByVal ParamArray concessioni() As Integer) As clUtente
+        TestApp.Start()
+        Dim g As Guid = Guid.NewGuid
+        MainWindow.Sql("INSERT INTO Utente (GUID, CI, DS, Password, PasswordNULL, Ruolo, Email) VALUES (@p0, @p1, @p1, @p2, NULL, @p3, NULL)",
+                       g, "u" & g.ToString("N").Substring(0, 10), clUtente.HashPassword("pwd"), CInt(iRuolo))
+        For i As Integer = 0 To concessioni.Length - 1 Step 2
+            MainWindow.Sql("INSERT INTO UtenteAutorizzazione (GUID, GUIDP_Utente, ID, GUIDOggetto, Valore) VALUES (@p0, @p1, @p2, NULL, @p3)",
+                           Guid.NewGuid, g, concessioni(i), concessioni(i + 1))
+        Next
+        Dim dt As New DataTable
+        dt.Columns.Add("GUID", GetType(Guid))
+        dt.Rows.Add(g)
+        Dim u As New clUtente(dt.Rows(0))
+        Assert.True(u.Login("pwd"))
+        Return u
+    End Function
+
+    ' ----- The main window opened with u as the current user; the administrator comes back after -----
+    Public Sub Con(ByVal u As clUtente, ByVal azione As Action(Of mdiMain))
+        TestApp.Start()
+        If u IsNot Nothing Then clUtente.CurrentUser = u
+        Try
+            Using f As mdiMain = MainWindow.Open()
+                Try
+                    azione(f)
+                Finally
+                    ' a search still running asks (207) before its window closes
+                    BaseApp.Current.EventMan.AutoReply = clEvent.MsgBoxResult.Yes
+                    f.Close()
+                End Try
+            End Using
+        Finally
+            BaseApp.Current.EventMan.AutoReply = clEvent.MsgBoxResult.Ok
+            clUtente.CurrentUser = New clUtente(Nothing)
+            TestApp.Start()
+        End Try
+    End Sub
+
 End Module

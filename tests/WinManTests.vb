@@ -32,22 +32,6 @@ Public Class WinManTests
     End Function
 
     ''' <summary>
-    ''' Fills in the modal PRO form once it shows (field txt&lt;column&gt;), then presses OK or Cancel.
-    ''' </summary>
-    Private Shared Function Compila(ByVal sCampo As String, ByVal sValore As String, ByVal boOk As Boolean) As Timer
-        Dim tim As New Timer With {.Interval = 100}
-        AddHandler tim.Tick, Sub()
-                                 Dim frm As frmPro = Application.OpenForms.OfType(Of frmPro)().FirstOrDefault
-                                 If frm Is Nothing OrElse Not frm.Visible Then Return
-                                 tim.Stop()
-                                 frm.Controls.Find("txt" & sCampo, True)(0).Text = sValore
-                                 If boOk Then CType(frm.AcceptButton, Button).PerformClick() Else CType(frm.CancelButton, Button).PerformClick()
-                             End Sub
-        tim.Start()
-        Return tim
-    End Function
-
-    ''' <summary>
     ''' New machine from the archive panel (frmArchivio.Nuovo("Macchina") with the project as GUIDP, as on a
     ''' selected project): Cancel saves nothing, OK saves the row under the project with its Statistiche row.
     ''' </summary>
@@ -61,12 +45,12 @@ Public Class WinManTests
                 Dim sCI As String = "MAC " & Guid.NewGuid.ToString
                 Dim iStatistiche As Integer = CInt(Sql("SELECT COUNT(*) FROM Statistiche"))
 
-                Compila("CI", sCI, False)
+                Compila("CI", Sub(c) c.Text = sCI, False)
                 panArchivio.Nuovo("Macchina", dicPara)
                 Assert.Equal(0, CInt(Sql("SELECT COUNT(*) FROM Macchina WHERE GUIDP_Progetto = @p0", gProgetto)))
                 Assert.Equal(iStatistiche, CInt(Sql("SELECT COUNT(*) FROM Statistiche")))
 
-                Compila("CI", sCI, True)
+                Compila("CI", Sub(c) c.Text = sCI, True)
                 panArchivio.Nuovo("Macchina", dicPara)
                 Dim gMacchina As Guid = CType(Sql("SELECT GUID FROM Macchina WHERE GUIDP_Progetto = @p0 AND CI = @p1", gProgetto, sCI), Guid)
                 Assert.Equal("Macchina", Sql("SELECT Tabella FROM Statistiche WHERE GUID = @p0", gMacchina))
@@ -155,7 +139,7 @@ Public Class WinManTests
         Dim admin As clUtente = clUtente.CurrentUser
         clUtente.CurrentUser = ospite
         ' a form wrongly opened is cancelled, so the test fails instead of waiting
-        Dim tim As Timer = Compila("CI", "X", False)
+        Dim tim As Timer = Compila("CI", Sub(c) c.Text = "X", False)
         Try
             Dim e As New OpenProFormEventArgs("Progetto", gProgetto)
             Assert.False(WinMan.Current.OpenPRO(e))
