@@ -217,4 +217,40 @@ Public Class ArchivioTests
         frm.Close()
     End Sub
 
+    <Fact>
+    Public Sub ACompanyShowsItsPlusAfterItsFirstProject()
+        PanelTests.Seed()
+        Dim gAz As Guid = Guid.NewGuid
+        PanelTests.Riga("Azienda", "GUID, RagioneSociale", gAz, "!Issue17 Gamma")
+        Dim frm As New frmArchivio
+        frm.Show()
+        Dim tv As TreeViewAdv = CType(PanelTests.Ctl(frm, "tvStruttura"), TreeViewAdv)
+        Dim az As TreeNodeAdv = tv.Root.Children.First(Function(c) CType(c.Tag, BaseNode).GUID = gAz)
+        Assert.True(az.IsLeaf)
+        PanelTests.Riga("Progetto", "GUID, GUIDP_Azienda, CI, flLinea", Guid.NewGuid, gAz, "P-300", False)
+        frm.ReloadTree()
+        Assert.False(az.IsLeaf)
+        frm.Close()
+    End Sub
+
+    <Fact>
+    Public Sub AMachineHomeBroughtForwardSelectsItsMachineInTheArchive()
+        PanelTests.Seed()
+        Using f As mdiMain = MainWindow.Open()
+            Try
+                f.GoHomeMacchina(PanelTests.gMac)
+                f.GoHome()
+                Dim tv As TreeViewAdv = CType(PanelTests.Ctl(MainWindow.Item(f, "panArchivio"), "tvStruttura"), TreeViewAdv)
+                tv.SelectedNode = Nothing
+                ' the machine's home brought forward from the Finestra menu
+                Dim home As Form = f.MdiChildren.OfType(Of frmHomeMacchina).First
+                CType(MainWindow.Item(f, "mnuWindow"), ToolStripMenuItem).DropDownItems.OfType(Of ToolStripMenuItem).Last(Function(v) v.Text.EndsWith(home.Text)).PerformClick()
+                Assert.Same(home, f.ActiveMdiChild)
+                Assert.Equal(PanelTests.gMac, CType(tv.SelectedNode.Tag, BaseNode).GUID)
+            Finally
+                f.Close()
+            End Try
+        End Using
+    End Sub
+
 End Class

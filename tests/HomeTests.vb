@@ -378,4 +378,100 @@ Public Class HomeTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A machine made by Nuovo ▸ Macchina with no Tipo is listed on the start page's recent machines (Classic generator).
+    ''' </summary>
+    <Fact>
+    Public Sub MachineMadeWithoutATipoIsAmongTheRecentMachines()
+        Dim sIE As String = HomeTests.VersioneIE(Nothing)
+        Using f As mdiMain = MainWindow.Open()
+            Try
+                Using Compila("CI", Sub(c) c.Text = "Macchina 16-7", True)
+                    MainWindow.Click(f, "mnuNewMacchina")
+                End Using
+                Dim g As absHomeGenerator = HomeTests.Generatore(f.MdiChildren.OfType(Of frmHome)().Single)
+                Assert.True(g.Navigate(HomeTests.Link(g.TempFile, "Macchine recenti")))
+                Assert.Matches("(?s)Macchina 16-7</td>.*>Home</a>", IO.File.ReadAllText(g.TempFile))
+            Finally
+                f.Close()
+                HomeTests.VersioneIE(sIE)
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Item 3: Print from a machine's home with no printer installed: the report manager reports the failure
+    ''' (message 1) and the program goes on.
+    ''' </summary>
+    <Fact>
+    Public Sub PrintWithNoPrinterIsReported()
+        PanelTests.Seed()
+        Using f As mdiMain = MainWindow.Open()
+            f.GoHomeMacchina(PanelTests.gMac)
+            Dim home As frmHomeMacchina = f.MdiChildren.OfType(Of frmHomeMacchina).Single
+            MainWindow.Answering(Sub(frm) frm.DialogResult = DialogResult.OK, Sub() MainWindow.Click(home, "tbrPrint"))
+            Assert.Equal(1, BaseApp.Current.EventMan.LastID)
+            Assert.False(home.IsDisposed)
+            f.Close()
+        End Using
+    End Sub
+
+    ' the lines the browser shows
+    Private Shared Function Righe(ByVal wb As Control) As String()
+        Return wb.Controls(0).Controls.OfType(Of LinkLabel).Select(Function(r) r.Text).ToArray
+    End Function
+
+    ' clicks the link sLink of the shown line that holds sRiga
+    Private Shared Sub Clicca(ByVal wb As Control, ByVal sLink As String, Optional ByVal sRiga As String = Nothing)
+        Dim r As LinkLabel = wb.Controls(0).Controls.OfType(Of LinkLabel).First(Function(c) c.Text.Contains(If(sRiga, sLink)))
+        Dim l As LinkLabel.Link = r.Links.Cast(Of LinkLabel.Link).First(Function(k) r.Text.Substring(k.Start, k.Length).Trim = sLink)
+        MainWindow.Invoke(r, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(l))
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>
+    ''' The Home page's Normativa link shows the generator's page of the standards.
+    ''' </summary>
+    <Fact>
+    Public Sub HomePageLinkShowsTheStandardsPage()
+        Using f As mdiMain = MainWindow.Open()
+            Try
+                Dim sId As String = Guid.NewGuid.ToString("N").Substring(0, 8)
+                HomeTests.Norma("EN " & sId, "Norma " & sId)
+                Dim wb As Control = MainWindow.Item(f.MdiChildren.OfType(Of frmHome).Single, "webHome")
+                Clicca(wb, "Normativa")
+                Assert.Contains(Righe(wb), Function(s) s.StartsWith("EN " & sId) AndAlso s.EndsWith("Apri"))
+            Finally
+                f.Close()
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The Home link of a recent machine that has no technical file yet opens its home.
+    ''' </summary>
+    <Fact>
+    Public Sub HomeLinkOfAMachineWithoutTechnicalFileOpensItsHome()
+        TestApp.Start()
+        Dim sId As String = Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim gA As Guid = Guid.NewGuid, gP As Guid = Guid.NewGuid
+        MainWindow.Sql("INSERT INTO Azienda (GUID, RagioneSociale) VALUES (@p0, @p1)", gA, "Az " & sId)
+        MainWindow.Sql("INSERT INTO Progetto (GUID, GUIDP_Azienda, CI, flLinea) VALUES (@p0, @p1, @p2, 0)", gP, gA, "P " & sId)
+        MainWindow.Sql("INSERT INTO Statistiche (GUID, Tabella) VALUES (@p0, 'Azienda'), (@p1, 'Progetto')", gA, gP)
+        Dim gM As Guid = HomeTests.Macchina("Pressa " & sId, "LAV")
+        MainWindow.Sql("UPDATE Macchina SET GUIDP_Progetto = @p0 WHERE GUID = @p1", gP, gM)
+        Using f As mdiMain = MainWindow.Open()
+            Try
+                Dim wb As Control = MainWindow.Item(f.MdiChildren.OfType(Of frmHome).Single, "webHome")
+                Clicca(wb, "Macchine recenti")
+                Clicca(wb, "Home", "Pressa " & sId)
+                HomeTests.Attendi(Function() f.MdiChildren.OfType(Of frmHomeMacchina).Any(Function(m) m.GUID = gM))
+                Dim h As frmHomeMacchina = f.MdiChildren.OfType(Of frmHomeMacchina).Single(Function(m) m.GUID = gM)
+                Assert.Contains(Righe(MainWindow.Item(h, "webHome")), Function(s) s.Contains("Pressa " & sId))
+            Finally
+                f.Close()
+            End Try
+        End Using
+    End Sub
+
 End Class

@@ -387,4 +387,39 @@ Public Class MainWindowDataTests
                 End Sub)
     End Sub
 
+    ''' <summary>
+    ''' A setting added in about:config (typed by a Root user) is his: CEM464.ExpImp.System.Config = ALL shows
+    ''' File ▸ Test import at his next start.
+    ''' </summary>
+    <Fact>
+    Public Sub AboutConfigSettingIsTheUsersOwnAndShowsTestImportAtTheNextStart()
+        Dim u As clUtente = Utente(enRuoliUtente.Root)
+        Con(u, Sub(f)
+                   f.Search("about:config")
+                   Dim frm As frmDoc = f.MdiChildren.OfType(Of frmDoc)().Single(Function(d) d.Oggetto = "UtenteConfigurazione")
+                   Dim dr As DataRow = frm.Righe.NewRow
+                   dr("Dato") = "CEM464.ExpImp.System.Config"
+                   dr("Valore") = "ALL"
+                   frm.Righe.Rows.Add(dr)
+                   MainWindow.Click(f, "mnuFileSaveAll")
+               End Sub)
+        Dim dt As New DataTable
+        dt.Columns.Add("GUID", GetType(Guid))
+        dt.Rows.Add(u.UserGUID)
+        Dim ancora As New clUtente(dt.Rows(0))
+        Assert.True(ancora.Login("pwd"))
+        Con(ancora, Sub(f) Assert.True(CType(MainWindow.Item(f, "mnuFileTestImport"), ToolStripItem).Available))
+    End Sub
+
+    <Fact>
+    Public Sub ThePdfManualIsAFileThatExists()
+        Using f As mdiMain = MainWindow.Open()
+            MainWindow.Click(f, "mnuHelpPDF")
+            f.Close()
+        End Using
+        Assert.DoesNotContain(New ComponentModel.Win32Exception(2).Message, BaseApp.Current.EventMan.LastText)
+        ' the file handed to the desktop's viewer
+        Assert.True(IO.File.Exists(Application.StartupPath & "/Resources/Help/" & BaseApp.GetString("Help.pdf")))
+    End Sub
+
 End Class

@@ -223,4 +223,29 @@ Public Class MainWindowLayoutTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Item 4: the active document's barMain items are in the main bar, and leave it when another document
+    ''' is active (opened, or brought forward from the Finestra menu) or none is.
+    ''' </summary>
+    <Fact>
+    Public Sub ActiveChildToolbarIsMergedIntoTheMainBar()
+        PanelTests.Seed()
+        Using f As mdiMain = MainWindow.Open()
+            Dim bar As ToolStrip = CType(MainWindow.Item(f, "barMain"), ToolStrip)
+            Dim home As frmHome = f.MdiChildren.OfType(Of frmHome).Single
+            Dim tbr As ToolStripItem = CType(MainWindow.Item(home, "tbrPrint"), ToolStripItem)
+            Assert.Contains(tbr, bar.Items.Cast(Of ToolStripItem))
+            f.GoHomeMacchina(PanelTests.gMac)
+            Application.DoEvents()
+            Assert.DoesNotContain(tbr, bar.Items.Cast(Of ToolStripItem))
+            CType(MainWindow.Item(f, "mnuWindow"), ToolStripMenuItem).DropDownItems.OfType(Of ToolStripMenuItem).Last(Function(v) v.Text.EndsWith(home.Text)).PerformClick()
+            Application.DoEvents()
+            Assert.Contains(tbr, bar.Items.Cast(Of ToolStripItem))
+            f.MdiChildren.OfType(Of frmHomeMacchina).Single.Close()
+            home.Close()
+            Assert.DoesNotContain(tbr, bar.Items.Cast(Of ToolStripItem))
+            f.Close()
+        End Using
+    End Sub
+
 End Class

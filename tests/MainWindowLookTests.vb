@@ -186,4 +186,22 @@ Public Class MainWindowLookTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AStartDateInTheFutureDoesNotLengthenTheTrial()
+        Using f As mdiMain = MainWindow.Open()
+            Dim sInizio As String = FrameworkSettings.Default.DemoStartTimeStamp
+            Try
+                FrameworkSettings.Default.DemoStartTimeStamp = Date.Today.ToString("yyyy-MM-dd")
+                MainWindow.Click(f, "buBuy")
+                Dim sOggi As String = BaseApp.Current.EventMan.LastText
+                FrameworkSettings.Default.DemoStartTimeStamp = Date.Today.AddDays(200).ToString("yyyy-MM-dd")
+                MainWindow.Click(f, "buBuy")
+                Assert.Equal(sOggi, BaseApp.Current.EventMan.LastText)
+            Finally
+                FrameworkSettings.Default.DemoStartTimeStamp = sInizio
+                f.Close()
+            End Try
+        End Using
+    End Sub
+
 End Class

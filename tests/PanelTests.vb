@@ -6,6 +6,7 @@ Imports Jallavik.Framework.Users
 Imports Jallavik.Macchine.Core.UI.Tree
 Imports Jallavik.Macchine.Core.WinManager
 Imports Jallavik.Macchine.Core.Files.Sharing
+Imports System.IO
 
 ''' <summary>
 ''' The docked panels against the stand-in database: an archive (two companies, a project with a
@@ -180,6 +181,24 @@ Public Class PanelTests
         Assert.Equal(5, CInt(riga("State")))
         Assert.Equal(dati, IO.File.ReadAllBytes(IO.Path.Combine(sCond, "manuale.pdf")))
         frm.Close()
+    End Sub
+
+    <Fact>
+    Public Sub ACompletedCopyIsNotCopiedBackAtTheNextSynchronisation()
+        TestApp.Start()
+        Dim sLoc As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N")), sCond As String = sLoc & "c"
+        Directory.CreateDirectory(sCond)
+        Directory.CreateDirectory(sLoc)
+        File.WriteAllText(Path.Combine(sLoc, "scheda.txt"), "x")
+        File.SetLastWriteTimeUtc(Path.Combine(sLoc, "scheda.txt"), Date.UtcNow.AddDays(-3))
+        Dim traffic As clFileSharingTraffic = clFileSharingConnectionManager.Traffic
+        Dim righe = Function() traffic.DataSource.Tables("Traffic").Select("Origine LIKE '" & sLoc & "%'").Length
+        traffic.Sincronizza(sLoc, sCond)
+        traffic.Avanza()
+        Assert.Equal(1, righe())
+        Assert.Equal(File.GetLastWriteTimeUtc(Path.Combine(sLoc, "scheda.txt")), File.GetLastWriteTimeUtc(Path.Combine(sCond, "scheda.txt")))
+        traffic.Sincronizza(sLoc, sCond)
+        Assert.Equal(1, righe())
     End Sub
 
 End Class
