@@ -211,7 +211,7 @@ Public Class frmArchivio
 
 #Region " Update Node section "
     Private ds As New Jallavik.Macchine.Datasets.cemfuDataSet
-    Private dwAzienda As System.Data.DataView
+    Private dwAzienda As Data.DataView
     Private boInit As Boolean = False
     Private boSuspendUpdate As Boolean = False
     Private tree As BaseTreeModel
@@ -712,9 +712,9 @@ Public Class frmArchivio
         End If
 
         com.LoadParameters(System.String.Empty).ClearBeforeFill = False
-        com.LoadParameters(System.String.Empty).FillLoadOption = System.Data.LoadOption.Upsert
+        com.LoadParameters(System.String.Empty).FillLoadOption = Data.LoadOption.Upsert
         com.LoadParameters("Statistiche").ClearBeforeFill = True
-        com.LoadParameters("Statistiche").FillLoadOption = System.Data.LoadOption.Upsert
+        com.LoadParameters("Statistiche").FillLoadOption = Data.LoadOption.Upsert
 
         Return com
     End Function

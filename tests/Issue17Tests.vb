@@ -3,7 +3,7 @@ Imports System.IO
 Imports Jallavik.Framework.App
 Imports Jallavik.DataObjects.Library
 Imports Jallavik.Macchine
-Imports Jallavik.Macchine.Data.Sql
+Imports Jallavik.Macchine.Ciclone.Data.Sql
 
 ''' <summary>
 ''' Issue 17, items 1-4: the import forms shown modally as File > Import shows them, the restore of a file

@@ -1,7 +1,7 @@
 Imports System.Data.SqlClient
 Imports System.IO
 Imports Jallavik.Framework.App
-Imports Jallavik.Macchine.Data.Sql
+Imports Jallavik.Macchine.Ciclone.Data.Sql
 
 Public Class RANUTests
 

@@ -207,12 +207,6 @@ Namespace Aga.Controls.Tree
             End If
         End Sub
 
-        Public Sub ScrollTo(ByVal node As TreeNodeAdv)
-            EnsureVisible(node)
-            Dim idx As Integer = mRows.IndexOf(node)
-            If idx >= 0 Then mScroll.Value = Math.Max(0, Math.Min(idx, mScroll.Maximum - priPageRows() + 1))
-        End Sub
-
         Friend Sub SetExpanded(ByVal node As TreeNodeAdv, ByVal value As Boolean)
             If value Then
                 RaiseEvent Expanding(Me, New TreeViewAdvEventArgs(node))

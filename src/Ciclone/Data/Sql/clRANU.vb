@@ -1,7 +1,7 @@
 Imports System.Data.SqlClient
 Imports Jallavik.Framework.App
 
-Namespace Data.Sql
+Namespace Ciclone.Data.Sql
 
     ''' <summary>
     ''' Backup e ripristino del database del programma: BACKUP/RESTORE DATABASE sul server delle
