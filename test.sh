@@ -11,7 +11,10 @@ runner="$pkgs/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 data=$(mktemp -d); log=$(mktemp)
 mono stubs/SqlServer/bin/Debug/net48/SqlServer.exe 0 "$data" >"$log" 2>&1 &
 srv=$!
-trap 'kill $srv 2>/dev/null; rm -rf "$data" "$log"' EXIT
+# the tests' own machine-wide Mono registry (HKLM), so no test writes the machine's; removed at the end
+reg=$(mktemp -d)
+export MONO_REGISTRY_PATH=$reg
+trap 'kill $srv 2>/dev/null; rm -rf "$data" "$log" "$reg"' EXIT
 for i in $(seq 100); do port=$(grep -oP '127\.0\.0\.1:\K[0-9]+' "$log") && break; sleep 0.1; done
 export JALLAVIK_SQL_PORT=$port
 out=$(mktemp)
