@@ -348,13 +348,15 @@ Public Class HomeTests
     End Sub
 
     ''' <summary>
-    ''' Tools > Event log: the chosen EventLog report is previewed with the events of fraEventLog.
+    ''' Tools > Event log: the chosen EventLog report is previewed with the events of fraEventLog, newest first.
     ''' </summary>
     <Fact>
     Public Sub EventLogReportShowsTheLoggedEvents()
         TestApp.Start()
         Dim sId As String = Guid.NewGuid.ToString("N").Substring(0, 8)
-        BaseApp.Current.EventMan.Generate(99999, sId)
+        BaseApp.Current.EventMan.Generate(99999, sId & "a")
+        Threading.Thread.Sleep(20)
+        BaseApp.Current.EventMan.Generate(99999, sId & "b")
         Using f As New mdiMain
             Dim boAnteprima As Boolean = False
             Using t As New Timer With {.Interval = 50}
@@ -374,7 +376,9 @@ Public Class HomeTests
             End Using
             Assert.True(boAnteprima)
             Dim r As Framework.UI.Reports.absReportMan = CType(GetType(mdiMain).GetField("rptManager", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(f), Framework.UI.Reports.absReportMan)
-            Assert.Contains(r.Righe, Function(c) c.Any(Function(s) s.Contains(sId)))
+            ' newest first
+            Dim riga = Function(sDS As String) r.Righe.FindIndex(Function(c) c.Any(Function(s) s.Contains(sDS)))
+            Assert.InRange(riga(sId & "b"), 0, riga(sId & "a") - 1)
         End Using
     End Sub
 
@@ -400,7 +404,7 @@ Public Class HomeTests
     End Sub
 
     ''' <summary>
-    ''' Item 3: Print from a machine's home with no printer installed: the report manager reports the failure
+    ''' Print from a machine's home with no printer installed: the report manager reports the failure
     ''' (message 1) and the program goes on.
     ''' </summary>
     <Fact>

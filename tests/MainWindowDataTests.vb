@@ -26,11 +26,14 @@ Public Class MainWindowDataTests
 
     ''' <summary>
     ''' File > Backup DB writes the database through clRANU; File > Restore DB (after message 139, children
-    ''' closed) brings it back from the file chosen in comOpenDB.
+    ''' closed) brings it back from the file chosen in comOpenDB: a row added since is gone, a row changed since
+    ''' is as it was.
     ''' </summary>
     <Fact>
     Public Sub BackupAndRestoreTheDatabase()
         Dim sFile As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N") & ".BAK")
+        Dim gPrima As Guid = Guid.NewGuid
+        MainWindow.Sql("INSERT INTO Modelli (GUID, Nome, Testo) VALUES (@p0, 'prima', 'prima')", gPrima)
         Con(Nothing, Sub(f)
                          BaseApp.Current.EventMan.AutoReply = clEvent.MsgBoxResult.Yes
                          Assert.True(f.BackupDB(sFile))
@@ -38,12 +41,15 @@ Public Class MainWindowDataTests
                          Assert.Empty(f.MdiChildren)
                          Dim g As Guid = Guid.NewGuid
                          MainWindow.Sql("INSERT INTO Modelli (GUID, Nome, Testo) VALUES (@p0, 'dopo', 'dopo')", g)
+                         MainWindow.Sql("UPDATE Modelli SET Testo = 'dopo' WHERE GUID = @p0", gPrima)
                          f.GoHome()
                          MainWindow.Answering(Sub(frm) Scegli(frm, sFile), Sub() MainWindow.Click(f, "mnuFileRestoreDB"))
                          Assert.Empty(f.MdiChildren)
                          Assert.Equal(151, BaseApp.Current.EventMan.LastID)
                          Assert.Equal(0, CInt(MainWindow.Scalar("SELECT COUNT(*) FROM Modelli WHERE GUID = @p0", g)))
+                         Assert.Equal("prima", MainWindow.Scalar("SELECT Testo FROM Modelli WHERE GUID = @p0", gPrima))
                      End Sub)
+        MainWindow.Sql("DELETE FROM Modelli WHERE GUID = @p0", gPrima)
         File.Delete(sFile)
     End Sub
 
@@ -248,17 +254,20 @@ Public Class MainWindowDataTests
     End Sub
 
     ''' <summary>
-    ''' Tools > Reports shows the chooser with the program's reports.
+    ''' Tools > Reports shows the chooser with all the program's reports, of every kind, by their Italian titles.
     ''' </summary>
     <Fact>
-    Public Sub ReportsShowsTheChooser()
+    Public Sub ReportsShowsTheChooserWithAllTheReports()
         Con(Nothing, Sub(f)
-                         Dim iReport As Integer = 0
+                         Dim sTitoli() As String = Nothing
                          MainWindow.Answering(Sub(frm)
-                                                  iReport = frm.Controls.OfType(Of ListBox).Single.Items.Count
+                                                  sTitoli = frm.Controls.OfType(Of ListBox).Single.Items.Cast(Of DataRowView).Select(Function(r) r("Titolo").ToString).ToArray
                                                   frm.DialogResult = DialogResult.Cancel
                                               End Sub, Sub() MainWindow.Click(f, "mnuToolManReport"))
-                         Assert.True(iReport > 0)
+                         Assert.Equal(12, sTitoli.Length)
+                         For Each s As String In {"Scheda della macchina", "Norme applicate alla macchina", "Fascicolo tecnico", "Registro eventi"}
+                             Assert.Contains(s, sTitoli)
+                         Next
                      End Sub)
     End Sub
 
@@ -294,36 +303,47 @@ Public Class MainWindowDataTests
                      End Sub)
     End Sub
 
+    ' ----- A new folder with a program sNome that writes the argument it is handed to the folder's file "arg" -----
+    Private Shared Function Registratore(ByVal sNome As String) As String
+        Dim sCartella As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(sCartella)
+        File.WriteAllText(Path.Combine(sCartella, sNome), "#!/bin/sh" & vbLf & "echo ""$1"" > " & sCartella & "/arg" & vbLf)
+        Process.Start("chmod", "+x " & Path.Combine(sCartella, sNome)).WaitForExit()
+        Return sCartella
+    End Function
+
+    ' ----- What the program of Registratore was handed (waited for up to 5 seconds) -----
+    Private Shared Function Consegnato(ByVal sCartella As String) As String
+        Dim sFile As String = Path.Combine(sCartella, "arg")
+        For i As Integer = 1 To 50
+            If File.Exists(sFile) AndAlso New FileInfo(sFile).Length > 0 Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+        Return File.ReadAllText(sFile).Trim
+    End Function
+
     ''' <summary>
     ''' "help:topic" asks the help viewer for topic.htm of the help file, and opens no search.
     ''' </summary>
     <Fact>
     Public Sub SearchBoxHelpOpensTheTopic()
-        Dim sOut As String = Path.GetTempFileName
-        Dim sViewer As String = sOut & ".sh"
-        File.WriteAllText(sViewer, "#!/bin/sh" & vbLf & "echo ""$1"" > " & sOut & vbLf)
-        Process.Start("chmod", "+x " & sViewer).WaitForExit()
-        Environment.SetEnvironmentVariable("MONO_HELP_VIEWER", sViewer)
+        Dim sCartella As String = Registratore("viewer")
+        Environment.SetEnvironmentVariable("MONO_HELP_VIEWER", Path.Combine(sCartella, "viewer"))
         Try
             Con(Nothing, Sub(f)
                              Cerca(f, "help:cem4_Rapida")
                              Assert.Empty(f.MdiChildren.OfType(Of frmHomeSearch))
                          End Sub)
-            For i As Integer = 1 To 50
-                If New FileInfo(sOut).Length > 0 Then Exit For
-                Threading.Thread.Sleep(100)
-            Next
-            Assert.Equal(BaseApp.HelpFile.Replace("\", "/") & "::/cem4_Rapida.htm", File.ReadAllText(sOut).Trim)
+            Assert.Equal(BaseApp.HelpFile.Replace("\", "/") & "::/cem4_Rapida.htm", Consegnato(sCartella))
         Finally
             Environment.SetEnvironmentVariable("MONO_HELP_VIEWER", Nothing)
-            File.Delete(sOut)
-            File.Delete(sViewer)
+            Directory.Delete(sCartella, True)
         End Try
     End Sub
 
     ''' <summary>
     ''' "about:config" opens the live configuration only for the Root role after message 9701; for others it
-    ''' is searched as text.
+    ''' is searched as text. A setting added there is the Root user's own, read at his next login.
     ''' </summary>
     <Fact>
     Public Sub SearchBoxAboutConfigOnlyForRoot()
@@ -331,28 +351,54 @@ Public Class MainWindowDataTests
                          Cerca(f, "about:config")
                          Assert.Equal("about:config", f.MdiChildren.OfType(Of frmHomeSearch).Single.SearchedText)
                      End Sub)
-        Con(Utente(enRuoliUtente.Root), Sub(f)
-                                            Cerca(f, "about:config")
-                                            Assert.Equal(9701, BaseApp.Current.EventMan.LastID)
-                                            Assert.Empty(f.MdiChildren.OfType(Of frmHomeSearch))
-                                            Assert.Equal("UtenteConfigurazione", f.MdiChildren.OfType(Of frmDoc).Single.Oggetto)
-                                        End Sub)
+        Dim u As clUtente = Utente(enRuoliUtente.Root)
+        Con(u, Sub(f)
+                   Cerca(f, "about:config")
+                   Assert.Equal(9701, BaseApp.Current.EventMan.LastID)
+                   Assert.Empty(f.MdiChildren.OfType(Of frmHomeSearch))
+                   Dim frm As frmDoc = f.MdiChildren.OfType(Of frmDoc).Single
+                   Assert.Equal("UtenteConfigurazione", frm.Oggetto)
+                   Dim dr As DataRow = frm.Righe.NewRow
+                   dr("Dato") = "CEM464.ExpImp.System.Config"
+                   dr("Valore") = "ALL"
+                   frm.Righe.Rows.Add(dr)
+                   MainWindow.Click(f, "mnuFileSaveAll")
+               End Sub)
+        Dim dt As New DataTable
+        dt.Columns.Add("GUID", GetType(Guid))
+        dt.Rows.Add(u.UserGUID)
+        Dim ancora As New clUtente(dt.Rows(0))
+        Assert.True(ancora.Login("pwd"))
+        Assert.Equal("ALL", ancora.Configurazione("CEM464.ExpImp.System.Config"))
     End Sub
 
     ''' <summary>
-    ''' "PIG" typed in the search box with the key chord down starts the animation (frmAnimatedForm).
+    ''' "PIG" in the search box, with Ctrl, Alt, Shift, Delete and U held (the keyboard state as X reports it to
+    ''' Mono), starts the animation (frmAnimatedForm) and empties the box.
     ''' </summary>
     <Fact>
     Public Sub PigAnimationOnTheKeyChord()
+        Const NP As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static Or Reflection.BindingFlags.Instance
+        Dim drv As Object = GetType(Control).Assembly.GetType("System.Windows.Forms.XplatUI").GetField("driver", NP).GetValue(Nothing)
+        Dim kb As Object = drv.GetType.GetField("Keyboard", NP).GetValue(Nothing)
+        Dim tasti() As Byte = CType(kb.GetType.GetField("key_state_table", NP).GetValue(kb), Byte())
         Con(Nothing, Sub(f)
                          Dim prima As List(Of frmAnimatedForm) = Application.OpenForms.OfType(Of frmAnimatedForm).ToList
                          Dim txt As ToolStripTextBox = CType(MainWindow.Item(f, "txtSearch"), ToolStripTextBox)
                          txt.Text = "PIG"
-                         MainWindow.Invoke(f, "txtSearch_KeyDown", txt, New KeyEventArgs(Keys.U Or Keys.Control Or Keys.Alt Or Keys.Shift))
-                         Assert.Equal(prima.Count, Application.OpenForms.OfType(Of frmAnimatedForm).Count)
-                         f.GoPig()
+                         Try
+                             ' Shift, Control, Menu (Alt) down
+                             tasti(&H10) = &H80 : tasti(&H11) = &H80 : tasti(&H12) = &H80
+                             For Each k As Keys In {Keys.Delete, Keys.U}
+                                 MainWindow.Invoke(txt.TextBox, "OnPreviewKeyDown", New PreviewKeyDownEventArgs(k Or Keys.Control Or Keys.Alt Or Keys.Shift))
+                             Next
+                             MainWindow.Invoke(f, "txtSearch_KeyDown", txt, New KeyEventArgs(Keys.U Or Keys.Control Or Keys.Alt Or Keys.Shift))
+                         Finally
+                             tasti(&H10) = 0 : tasti(&H11) = 0 : tasti(&H12) = 0
+                         End Try
                          Dim pig As frmAnimatedForm = Application.OpenForms.OfType(Of frmAnimatedForm).Except(prima).Single
                          Assert.True(pig.Visible)
+                         Assert.Equal("", txt.Text)
                          pig.Close()
                      End Sub)
     End Sub
@@ -388,38 +434,23 @@ Public Class MainWindowDataTests
     End Sub
 
     ''' <summary>
-    ''' A setting added in about:config (typed by a Root user) is his: CEM464.ExpImp.System.Config = ALL shows
-    ''' File ▸ Test import at his next start.
+    ''' Help > Manuale PDF hands the manual, a file that is there, to the desktop's viewer (xdg-open: here a
+    ''' recording one, first on the PATH).
     ''' </summary>
     <Fact>
-    Public Sub AboutConfigSettingIsTheUsersOwnAndShowsTestImportAtTheNextStart()
-        Dim u As clUtente = Utente(enRuoliUtente.Root)
-        Con(u, Sub(f)
-                   f.Search("about:config")
-                   Dim frm As frmDoc = f.MdiChildren.OfType(Of frmDoc)().Single(Function(d) d.Oggetto = "UtenteConfigurazione")
-                   Dim dr As DataRow = frm.Righe.NewRow
-                   dr("Dato") = "CEM464.ExpImp.System.Config"
-                   dr("Valore") = "ALL"
-                   frm.Righe.Rows.Add(dr)
-                   MainWindow.Click(f, "mnuFileSaveAll")
-               End Sub)
-        Dim dt As New DataTable
-        dt.Columns.Add("GUID", GetType(Guid))
-        dt.Rows.Add(u.UserGUID)
-        Dim ancora As New clUtente(dt.Rows(0))
-        Assert.True(ancora.Login("pwd"))
-        Con(ancora, Sub(f) Assert.True(CType(MainWindow.Item(f, "mnuFileTestImport"), ToolStripItem).Available))
-    End Sub
-
-    <Fact>
-    Public Sub ThePdfManualIsAFileThatExists()
-        Using f As mdiMain = MainWindow.Open()
-            MainWindow.Click(f, "mnuHelpPDF")
-            f.Close()
-        End Using
-        Assert.DoesNotContain(New ComponentModel.Win32Exception(2).Message, BaseApp.Current.EventMan.LastText)
-        ' the file handed to the desktop's viewer
-        Assert.True(IO.File.Exists(Application.StartupPath & "/Resources/Help/" & BaseApp.GetString("Help.pdf")))
+    Public Sub PdfManualIsHandedToTheDesktopsViewer()
+        Dim sCartella As String = Registratore("xdg-open")
+        Dim sPath As String = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", sCartella & ":" & sPath)
+        Try
+            Con(Nothing, Sub(f) MainWindow.Click(f, "mnuHelpPDF"))
+            Dim sFile As String = Consegnato(sCartella)
+            Assert.Equal(Application.StartupPath & "/Resources/Help/" & BaseApp.GetString("Help.pdf"), sFile)
+            Assert.True(File.Exists(sFile))
+        Finally
+            Environment.SetEnvironmentVariable("PATH", sPath)
+            Directory.Delete(sCartella, True)
+        End Try
     End Sub
 
 End Class

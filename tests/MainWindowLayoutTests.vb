@@ -25,9 +25,13 @@ Public Class MainWindowLayoutTests
         Return frmAperto
     End Function
 
+    ''' <summary>
+    ''' The main window opens with Home and its panels docked left; View shows and hides each panel and the bars.
+    ''' </summary>
     <Fact>
     Public Sub ViewTogglesPanelsAndBars()
         Using f As mdiMain = MainWindow.Open()
+            Assert.Contains(f.MdiChildren, Function(c) TypeOf c Is frmHome)
             Voce(f, "mnuView").ShowDropDown()
             Voce(f, "mnuView").HideDropDown()
             Assert.True(Voce(f, "mnuViewArchivio").Checked)
@@ -57,22 +61,35 @@ Public Class MainWindowLayoutTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Window > Last session brings back the layout written when the main window closed: a panel made a tabbed
+    ''' document from its dock menu, the documents, the other panels docked left, the hidden one hidden.
+    ''' </summary>
     <Fact>
     Public Sub LastSessionBringsBackTheLayoutSavedOnClose()
+        File.Delete(Path.Combine(Application.StartupPath, "DockPanel.config"))
         Using f As mdiMain = MainWindow.Open()
             MainWindow.Click(f, "mnuToolManCartelli")
+            Dim panArchivio As DockContent = CType(MainWindow.Item(f, "panArchivio"), DockContent)
+            MainWindow.Click(panArchivio, "mnuTabbedDocument")
+            HomeTests.Attendi(Function() panArchivio.DockState = DockState.Document)
             f.Close()
         End Using
         Assert.True(File.Exists(Path.Combine(Application.StartupPath, "DockPanel.config")))
         Using f As mdiMain = MainWindow.Open()
+            Dim panArchivio As DockContent = CType(MainWindow.Item(f, "panArchivio"), DockContent)
+            Assert.Equal(DockState.DockLeft, panArchivio.DockState)
             MainWindow.Click(f, "mnuWindowCloseAll")
             MainWindow.Click(f, "mnuWindowLastSession")
+            HomeTests.Attendi(Function() panArchivio.DockState = DockState.Document)
+            Assert.Contains(panArchivio, f.MdiChildren)
             Assert.Contains(f.MdiChildren, Function(c) TypeOf c Is frmDoc AndAlso CType(c, frmDoc).Oggetto = "norCartello")
             Assert.Contains(f.MdiChildren, Function(c) TypeOf c Is frmHome)
-            For Each sPan As String In {"panArchivio", "panNormativa", "panCheckList"}
+            For Each sPan As String In {"panNormativa", "panCheckList"}
                 Dim pan As DockContent = CType(MainWindow.Item(f, sPan), DockContent)
                 Assert.True(pan.DockState = DockState.DockLeft AndAlso TypeOf pan.Parent Is TabPage AndAlso pan.Parent.Parent IsNot Nothing, sPan)
             Next
+            Assert.False(CType(MainWindow.Item(f, "panFileSharing"), DockContent).Visible)
             f.Close()
         End Using
     End Sub
@@ -147,12 +164,24 @@ Public Class MainWindowLayoutTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' File > Print setup shows the page setup (Mono, with no printer installed, says so in its place) on the
+    ''' default printer's settings and a page of that printer, made afresh at each opening.
+    ''' </summary>
     <Fact>
-    Public Sub PrintSetupOpensTheDialog()
+    Public Sub PrintSetupStartsFromTheDefaultPrinterEachTime()
         Using f As mdiMain = MainWindow.Open()
-            Dim frm As Form = Modale(f, "mnuFilePrintSetup")
-            Assert.NotNull(frm)
-            Assert.NotNull(CType(MainWindow.Item(f, "diaSetup"), PageSetupDialog).PageSettings)
+            Dim dia As PageSetupDialog = CType(MainWindow.Item(f, "diaSetup"), PageSetupDialog)
+            Dim lis As New List(Of Drawing.Printing.PrinterSettings)
+            For i As Integer = 1 To 2
+                MainWindow.Answering(Sub(frm)
+                                         If dia.PageSettings.PrinterSettings Is dia.PrinterSettings Then lis.Add(dia.PrinterSettings)
+                                         frm.DialogResult = DialogResult.Cancel
+                                     End Sub, Sub() MainWindow.Click(f, "mnuFilePrintSetup"))
+            Next
+            Assert.Equal(2, lis.Count)
+            Assert.NotSame(lis(0), lis(1))
+            Assert.True(lis(0).IsDefaultPrinter AndAlso lis(1).IsDefaultPrinter)
             f.Close()
         End Using
     End Sub
@@ -224,7 +253,7 @@ Public Class MainWindowLayoutTests
     End Sub
 
     ''' <summary>
-    ''' Item 4: the active document's barMain items are in the main bar, and leave it when another document
+    ''' The active document's barMain items are in the main bar, and leave it when another document
     ''' is active (opened, or brought forward from the Finestra menu) or none is.
     ''' </summary>
     <Fact>

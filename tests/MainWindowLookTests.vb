@@ -1,6 +1,7 @@
 Imports Jallavik.Framework.App
 Imports Jallavik.Framework.UI
 Imports Jallavik.Framework.UI.EasyRender
+Imports Jallavik.Framework.UI.Icons
 Imports Jallavik.Framework.Users
 Imports Jallavik.Framework.Wasabi
 Imports Jallavik.Macchine
@@ -19,6 +20,9 @@ Public Class MainWindowLookTests
             Try
                 MainWindow.Click(f, "mnuViewThemeDefault")
                 Assert.Equal("Redmond2007", clUtente.CurrentUser.Configurazione(TEMA))
+                ' the editor, while allowed, opens from the menu
+                MainWindow.Click(f, "mnuViewThemeEditor")
+                Application.OpenForms.OfType(Of frmEasyRenderEditor).Single.Close()
                 clUtente.SystemUser.Configurazione(EDITOR) = "NO"
                 MainWindow.Invoke(f, "mnuViewTheme_DropDownOpening", f, EventArgs.Empty)
                 Assert.True(CType(MainWindow.Item(f, "mnuViewThemeDefault"), ToolStripMenuItem).Checked)
@@ -29,16 +33,6 @@ Public Class MainWindowLookTests
                 BaseApp.Current.ThemeMan.DefaultTheme()
                 f.Close()
             End Try
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub ThemeEditorOpens()
-        Using f As mdiMain = MainWindow.Open()
-            MainWindow.Click(f, "mnuViewThemeEditor")
-            Dim frm As Form = Application.OpenForms.OfType(Of frmEasyRenderEditor).Single
-            frm.Close()
-            f.Close()
         End Using
     End Sub
 
@@ -64,15 +58,23 @@ Public Class MainWindowLookTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Help > About shows the about box over the main window with the program's two pictures (32 and 256 pixels)
+    ''' and the product's address.
+    ''' </summary>
     <Fact>
-    Public Sub AboutShowsTheProductsAddress()
+    Public Sub AboutShowsTheProductsPicturesAndAddress()
         Using f As mdiMain = MainWindow.Open()
-            Dim sURL As String = Nothing
+            Dim sURL As String = Nothing, owner As Form = Nothing, iLati() As Integer = Nothing
             MainWindow.Answering(Sub(frm)
                                      sURL = CType(frm, frmAbout).URL
+                                     owner = frm.Owner
+                                     iLati = {"picPiccola", "picGrande"}.Select(Function(s) CType(MainWindow.Item(frm, s), PictureBox).Image.Width).ToArray
                                      frm.Close()
                                  End Sub, Sub() MainWindow.Click(f, "mnuHelpAbout"))
             Assert.Equal("http://www.productsite.example", sURL)
+            Assert.Same(f, owner)
+            Assert.Equal({32, 256}, iLati)
             f.Close()
         End Using
     End Sub
@@ -156,6 +158,9 @@ Public Class MainWindowLookTests
 
     <Fact>
     Public Sub ConnectionOptionsSavedAreReadAtTheNextStart()
+        Const KEY As String = "Software\Jallavik\Connection"
+        Dim k0 As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(KEY)
+        Dim valori As Dictionary(Of String, Object) = If(k0 Is Nothing, Nothing, k0.GetValueNames.ToDictionary(Function(s) s, Function(s) k0.GetValue(s)))
         Using f As mdiMain = MainWindow.Open()
             Try
                 MainWindow.Answering(Sub(frm)
@@ -165,7 +170,15 @@ Public Class MainWindowLookTests
                                      End Sub, Sub() MainWindow.Click(f, "mnuToolCnnOption"))
                 Assert.Equal("LOCALHOST", New ConnectionMan().Server)
             Finally
-                Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Jallavik\Connection", False)
+                ' the settings that were there are put back
+                Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree(KEY, False)
+                If valori IsNot Nothing Then
+                    Using k As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(KEY)
+                        For Each v As KeyValuePair(Of String, Object) In valori
+                            k.SetValue(v.Key, v.Value)
+                        Next
+                    End Using
+                End If
                 f.Close()
             End Try
         End Using
@@ -175,15 +188,24 @@ Public Class MainWindowLookTests
         Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(Tutti(x)))
     End Function
 
+    ''' <summary>
+    ''' The user's name in the status bar shows his role's icon from the icon library (Up + the role in three
+    ''' digits + ZZZ; the library's icons are alike here, so the operator's is made red for the test).
+    ''' </summary>
     <Fact>
     Public Sub UserNameShowsTheRoleIcon()
-        Using f As mdiMain = MainWindow.Open()
-            Dim pan As ToolStripItem = CType(MainWindow.Item(f, "panUtente"), ToolStripItem)
-            pan.Image = Nothing
-            pan.Text = "admin*"
-            Assert.NotNull(pan.Image)
-            f.Close()
-        End Using
+        Dim u As clUtente = Utente(enRuoliUtente.Operator)
+        Dim il As ImageList = absIconManager.Current.Library(enIconSize.Small16x16)
+        Dim i As Integer = il.Images.IndexOfKey("Up002ZZZ")
+        Dim prima As Image = il.Images(i)
+        Dim bmp As New Bitmap(16, 16)
+        Graphics.FromImage(bmp).Clear(Color.Red)
+        il.Images(i) = bmp
+        Try
+            Con(u, Sub(f) Assert.True(Rosso(CType(CType(MainWindow.Item(f, "panUtente"), ToolStripItem).Image, Bitmap))))
+        Finally
+            il.Images(i) = prima
+        End Try
     End Sub
 
     <Fact>
