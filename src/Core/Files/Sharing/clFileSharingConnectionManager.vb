@@ -89,13 +89,21 @@ Namespace Core.Files.Sharing
             Directory.CreateDirectory(sLocale)
             For Each sFile As String In Directory.GetFiles(sLocale)
                 Dim sAltro As String = Path.Combine(sCondivisa, Path.GetFileName(sFile))
-                If Not File.Exists(sAltro) OrElse File.GetLastWriteTimeUtc(sFile) > File.GetLastWriteTimeUtc(sAltro) Then priAccoda(sFile, sAltro, True)
+                If Not File.Exists(sAltro) OrElse priPiuRecente(sFile, sAltro) Then priAccoda(sFile, sAltro, True)
             Next
             For Each sFile As String In Directory.GetFiles(sCondivisa)
                 Dim sAltro As String = Path.Combine(sLocale, Path.GetFileName(sFile))
-                If Not File.Exists(sAltro) OrElse File.GetLastWriteTimeUtc(sFile) > File.GetLastWriteTimeUtc(sAltro) Then priAccoda(sFile, sAltro, False)
+                If Not File.Exists(sAltro) OrElse priPiuRecente(sFile, sAltro) Then priAccoda(sFile, sAltro, False)
             Next
         End Sub
+
+        ''' <summary>
+        ''' True quando sFile e' stato modificato dopo sAltro: ore che differiscono meno di quanto il file
+        ''' system le tiene (2 secondi sulla FAT; Mono ne imposta solo i microsecondi) sono la stessa.
+        ''' </summary>
+        Private Shared Function priPiuRecente(ByVal sFile As String, ByVal sAltro As String) As Boolean
+            Return File.GetLastWriteTimeUtc(sFile) - File.GetLastWriteTimeUtc(sAltro) >= TimeSpan.FromSeconds(2)
+        End Function
 
         Private Sub priAccoda(ByVal sOrigine As String, ByVal sDestinazione As String, ByVal boUpload As Boolean)
             Dim tb As DataTable = ds.Tables("Traffic")
