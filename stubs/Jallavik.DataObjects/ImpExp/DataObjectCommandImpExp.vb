@@ -35,6 +35,8 @@ Namespace Jallavik.DataObjects.Library
         Private eRisposta As enUserFeedback
         Private bSempre As Boolean
         Private dicCopie As New Dictionary(Of Guid, Guid)
+        '-- le righe che questo import ha già scritto o deciso dal caricamento del file: un passo successivo non le richiede
+        Private hsFatte As New HashSet(Of Object)
 
         Public Sub New(ByVal sName As String)
             MyBase.New(sName)
@@ -148,6 +150,7 @@ Namespace Jallavik.DataObjects.Library
             dsFile = New DataSet
             dicImport.Clear()
             dicCopie.Clear()
+            hsFatte.Clear()
             bSempre = False
             Try
                 Using fs As Stream = File.OpenRead(FileName)
@@ -233,7 +236,7 @@ Namespace Jallavik.DataObjects.Library
             Dim tabDB As DataTable = priLeggi(cn, sTab, arrChiavi, dicValori)
             Dim bAggiorna As Boolean = False
             If tabDB.Rows.Count > 0 Then
-                If Not bGUID Then Return
+                If Not bGUID OrElse Not hsFatte.Add(dicValori("GUID")) Then Return
                 Dim eScelta As enUserFeedback = If(bCopia, enUserFeedback.eUserCreateCopy, priChiedi(r, tabDB.Rows(0)))
                 Select Case eScelta
                     Case enUserFeedback.eUserSkip
@@ -251,6 +254,7 @@ Namespace Jallavik.DataObjects.Library
             End If
             If IsSimulation Then Return
             priScrivi(cn, sTab, tabDB, arrChiavi, dicValori, bAggiorna)
+            If bGUID Then hsFatte.Add(dicValori("GUID"))
             '-- la riga di Statistiche dell'elemento
             If bGUID AndAlso sTab <> "Statistiche" AndAlso r.Table.DataSet.Tables.Contains("Statistiche") Then
                 For Each rs As DataRow In r.Table.DataSet.Tables("Statistiche").Select("GUID = '" & r("GUID").ToString & "'")
