@@ -189,14 +189,17 @@ Public Class PanelTests
         Dim sLoc As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N")), sCond As String = sLoc & "c"
         Directory.CreateDirectory(sCond)
         Directory.CreateDirectory(sLoc)
-        File.WriteAllText(Path.Combine(sLoc, "scheda.txt"), "x")
-        File.SetLastWriteTimeUtc(Path.Combine(sLoc, "scheda.txt"), Date.UtcNow.AddDays(-3))
+        ' written until its time holds a part finer than the microseconds Mono sets on the copy
+        Do
+            File.WriteAllText(Path.Combine(sLoc, "scheda.txt"), "x")
+        Loop While File.GetLastWriteTimeUtc(Path.Combine(sLoc, "scheda.txt")).Ticks Mod 10 = 0
         Dim traffic As clFileSharingTraffic = clFileSharingConnectionManager.Traffic
         Dim righe = Function() traffic.DataSource.Tables("Traffic").Select("Origine LIKE '" & sLoc & "%'").Length
         traffic.Sincronizza(sLoc, sCond)
         traffic.Avanza()
         Assert.Equal(1, righe())
-        Assert.Equal(File.GetLastWriteTimeUtc(Path.Combine(sLoc, "scheda.txt")), File.GetLastWriteTimeUtc(Path.Combine(sCond, "scheda.txt")))
+        ' the copy takes its origin's time, to the microsecond
+        Assert.Equal(File.GetLastWriteTimeUtc(Path.Combine(sLoc, "scheda.txt")).Ticks \ 10, File.GetLastWriteTimeUtc(Path.Combine(sCond, "scheda.txt")).Ticks \ 10)
         traffic.Sincronizza(sLoc, sCond)
         Assert.Equal(1, righe())
     End Sub
