@@ -36,7 +36,7 @@ Namespace Jallavik.DataObjects.Library
         Private bSempre As Boolean
         Private dicCopie As New Dictionary(Of Guid, Guid)
         '-- le righe che questo import ha già scritto o deciso dal caricamento del file: un passo successivo non le richiede
-        Private hsFatte As New HashSet(Of Object)
+        Private hsFatte As New HashSet(Of String)
 
         Public Sub New(ByVal sName As String)
             MyBase.New(sName)
@@ -236,7 +236,7 @@ Namespace Jallavik.DataObjects.Library
             Dim tabDB As DataTable = priLeggi(cn, sTab, arrChiavi, dicValori)
             Dim bAggiorna As Boolean = False
             If tabDB.Rows.Count > 0 Then
-                If Not bGUID OrElse Not hsFatte.Add(dicValori("GUID")) Then Return
+                If Not bGUID OrElse Not hsFatte.Add(sTab & dicValori("GUID").ToString) Then Return
                 Dim eScelta As enUserFeedback = If(bCopia, enUserFeedback.eUserCreateCopy, priChiedi(r, tabDB.Rows(0)))
                 Select Case eScelta
                     Case enUserFeedback.eUserSkip
@@ -254,7 +254,7 @@ Namespace Jallavik.DataObjects.Library
             End If
             If IsSimulation Then Return
             priScrivi(cn, sTab, tabDB, arrChiavi, dicValori, bAggiorna)
-            If bGUID Then hsFatte.Add(dicValori("GUID"))
+            If bGUID Then hsFatte.Add(sTab & dicValori("GUID").ToString)
             '-- la riga di Statistiche dell'elemento
             If bGUID AndAlso sTab <> "Statistiche" AndAlso r.Table.DataSet.Tables.Contains("Statistiche") Then
                 For Each rs As DataRow In r.Table.DataSet.Tables("Statistiche").Select("GUID = '" & r("GUID").ToString & "'")
