@@ -24,13 +24,14 @@ Public Class ExpImpTests
     Public Sub New()
         TestApp.Start()
         Directory.CreateDirectory(sCartella)
-        For Each s As String In {"A", "P", "M", "F1", "F2", "S", "V", "RC", "RP", "RR", "C", "H", "N", "R", "MN", "B", "RA"}
+        For Each s As String In {"A", "P", "M", "M2", "F1", "F2", "S", "V", "RC", "RP", "RR", "C", "H", "N", "R", "MN", "B", "RA"}
             g(s) = Guid.NewGuid()
         Next
         Esegui("INSERT INTO Azienda (GUID, CI, RagioneSociale) VALUES (@p0, @p1, 'Officine Test')", g("A"), "AZ-" & g("A").ToString.Substring(0, 8))
         Esegui("INSERT INTO AziendaLogo (GUID, Logo) VALUES (@p0, @p1)", g("A"), New Byte() {1, 2, 3})
         Esegui("INSERT INTO Progetto (GUID, GUIDP_Azienda, CI, flLinea) VALUES (@p0, @p1, 'Linea 1', 0)", g("P"), g("A"))
         Esegui("INSERT INTO Macchina (GUID, GUIDP_Progetto, CI, DS, Anno, flLinea) VALUES (@p0, @p1, @p2, 'Pressa idraulica', 2020, 0)", g("M"), g("P"), "MAC-" & g("M").ToString.Substring(0, 8))
+        Esegui("INSERT INTO Macchina (GUID, GUIDP_Progetto, CI, DS, Anno, flLinea) VALUES (@p0, @p1, @p2, 'Robot di saldatura', 2021, 0)", g("M2"), g("P"), "MAC-" & g("M2").ToString.Substring(0, 8))
         Esegui("INSERT INTO FascicoloTecnico (GUID, GUIDP_Macchina, Tipo, CI, Titolo, NodoSX, NodoDX) VALUES (@p0, @p1, 'S10', '1', 'Analisi dei rischi', 1, 4)", g("F1"), g("M"))
         Esegui("INSERT INTO FascicoloTecnico (GUID, GUIDP_Macchina, Tipo, CI, Titolo, NodoSX, NodoDX) VALUES (@p0, @p1, 'AS1', '1.1', 'Scheda pressa', 2, 3)", g("F2"), g("M"))
         Esegui("INSERT INTO docFTAS (GUID, GUIDP_Norma, CI, Titolo) VALUES (@p0, @p1, '1.1', 'Scheda pressa')", g("F2"), g("N"))
@@ -140,7 +141,10 @@ Public Class ExpImpTests
             frm.Show()
             Controllo(Of TextBox)(frm, "txtFileName").Text = sFile
             Controllo(Of SaveFileDialog)(frm, "diaSave").FilterIndex = iFiltro
-            Controllo(Of Framework.UI.ucDataListView)(frm, "grdPreview").CheckedAll()
+            '-- le macchine seminate, non quelle di altri test
+            For Each lvi As ListViewItem In Controllo(Of Framework.UI.ucDataListView)(frm, "grdPreview").Items
+                lvi.Checked = g.ContainsValue(CType(CType(lvi.Tag, DataRowView)("GUID"), Guid))
+            Next
             If bImpostazioni Then
                 '-- nel dialogo delle impostazioni si spuntano quelle generali
                 Using tim As Timer = Sul(Of frmSubExpImpAboutConfig)(Sub(c)
@@ -159,15 +163,14 @@ Public Class ExpImpTests
     End Function
 
     ''' <summary>
-    ''' Importa tutte le macchine del file; i conflitti (anche con righe di altri test) hanno la risposta eScelta.
+    ''' Importa tutte le macchine del file (mostrato, non modale); i conflitti si saltano.
     ''' </summary>
-    Private Function ImportaMacchina(ByVal sFile As String, ByVal bCompresso As Boolean, Optional ByVal eScelta As enUserFeedback = enUserFeedback.eUserSkip, Optional ByVal bSimula As Boolean = False) As String
-        Using tim As Timer = Rispondi(eScelta, True), cmd As New DataObjectCommandImpExp("Import"), frm As New frmImportMacchina(cmd)
+    Private Function ImportaMacchina(ByVal sFile As String, ByVal bCompresso As Boolean) As String
+        Using tim As Timer = Rispondi(enUserFeedback.eUserSkip, True), cmd As New DataObjectCommandImpExp("Import"), frm As New frmImportMacchina(cmd)
             frm.Show()
             Controllo(Of TextBox)(frm, "txtFileName").Text = sFile
             cmd.isCompress = bCompresso
             Chiama(frm, "priPreview")
-            Controllo(Of CheckBox)(frm, "cheSimulation").Checked = bSimula
             Controllo(Of Button)(frm, "buAll").PerformClick()
             Controllo(Of Button)(frm, "buOk").PerformClick()
             Return Controllo(Of Label)(frm, "labFileError").Text
@@ -175,64 +178,35 @@ Public Class ExpImpTests
     End Function
 #End Region
 
+    ''' <summary>
+    ''' The two machines of one project exported (compressed and as XML) and imported through File > Importa >
+    ''' Macchina into a database without them: nothing is asked, not even about the company and project the
+    ''' first machine's step wrote, and the rows come back as they were; a simulation writes nothing.
+    ''' </summary>
     <Fact>
-    Public Sub MacchinaCEM_EsportataEImportataInDatabaseSvuotato()
+    Public Sub MachinesExportedAndImportedIntoAnEmptiedDatabase()
         Dim arrPrima As List(Of String) = Fotografia()
         Dim sFile As String = EsportaMacchina(1, "CEM")
         Using gz As New GZipStream(File.OpenRead(sFile), CompressionMode.Decompress), sr As New StreamReader(gz)
-            Assert.Contains(g("M").ToString, sr.ReadToEnd())
+            Assert.Contains(g("M2").ToString, sr.ReadToEnd())
         End Using
+        Dim sXML As String = EsportaMacchina(2, "XML")
+        Assert.Contains(g("RA").ToString, File.ReadAllText(sXML))
         Svuota()
-        Assert.Empty(Fotografia())
-        ImportaMacchina(sFile, True)
-        Assert.Equal(arrPrima, Fotografia())
+        Using f As mdiMain = MainWindow.Open()
+            Assert.Equal(0, Importa(f, "mnuFileImportMacchina", sFile, enUserFeedback.eUserSkip, False, bSimula:=True))
+            Assert.Empty(Fotografia())
+            Assert.Equal(0, Importa(f, "mnuFileImportMacchina", sFile, enUserFeedback.eUserSkip, False))
+            Assert.Equal(arrPrima, Fotografia())
+            Svuota()
+            Assert.Equal(0, Importa(f, "mnuFileImportMacchina", sXML, enUserFeedback.eUserSkip, False))
+            Assert.Equal(arrPrima, Fotografia())
+            f.Close()
+        End Using
     End Sub
 
     <Fact>
-    Public Sub MacchinaXML_EsportataEImportataInDatabaseSvuotato()
-        Dim arrPrima As List(Of String) = Fotografia()
-        Dim sFile As String = EsportaMacchina(2, "XML")
-        Assert.Contains(g("RA").ToString, File.ReadAllText(sFile))
-        Svuota()
-        ImportaMacchina(sFile, False)
-        Assert.Equal(arrPrima, Fotografia())
-    End Sub
-
-    <Fact>
-    Public Sub MacchinaImportataSuSeStessa_ConflittiRispostiInOgniModo()
-        Dim sFile As String = EsportaMacchina(1, "CEM")
-        Dim arrPrima As List(Of String) = Fotografia()
-        Dim sCI As String = Leggi("SELECT CI FROM Macchina WHERE GUID = @p0", g("M")).Rows(0)(0).ToString
-        Esegui("UPDATE Macchina SET DS = 'cambiata' WHERE GUID = @p0", g("M"))
-        '-- salta: resta il dato del database
-        ImportaMacchina(sFile, True, enUserFeedback.eUserSkip)
-        Assert.Equal("cambiata", Leggi("SELECT DS FROM Macchina WHERE GUID = @p0", g("M")).Rows(0)(0))
-        '-- sovrascrivi se più recente: il database (modificato ora) è più recente del file
-        Esegui("UPDATE Statistiche SET dtModifica = @p1 WHERE GUID = @p0", g("M"), New Date(2030, 1, 1))
-        ImportaMacchina(sFile, True, enUserFeedback.eUserOverwriteNew)
-        Assert.Equal("cambiata", Leggi("SELECT DS FROM Macchina WHERE GUID = @p0", g("M")).Rows(0)(0))
-        '-- sovrascrivi: tornano le righe del file
-        ImportaMacchina(sFile, True, enUserFeedback.eUserOverwrite)
-        Assert.Equal(arrPrima, Fotografia())
-        '-- crea copia: una seconda macchina con il suo fascicolo
-        ImportaMacchina(sFile, True, enUserFeedback.eUserCreateCopy)
-        Dim dtCopie As DataTable = Leggi("SELECT GUID FROM Macchina WHERE CI = @p0", sCI)
-        Assert.Equal(2, dtCopie.Rows.Count)
-        Dim gCopia As Guid = dtCopie.Rows.Cast(Of DataRow).Select(Function(r) CType(r(0), Guid)).First(Function(x) x <> g("M"))
-        Assert.Equal(2, Leggi("SELECT GUID FROM FascicoloTecnico WHERE GUIDP_Macchina = @p0", gCopia).Rows.Count)
-        Assert.Equal(arrPrima, Fotografia())
-    End Sub
-
-    <Fact>
-    Public Sub ImportazioneSimulata_NonCambiaIlDatabase()
-        Dim sFile As String = EsportaMacchina(1, "CEM")
-        Svuota()
-        ImportaMacchina(sFile, True, bSimula:=True)
-        Assert.Empty(Fotografia())
-    End Sub
-
-    <Fact>
-    Public Sub FileDanneggiatoOEstraneo_Rifiutati()
+    Public Sub ADamagedOrForeignFileIsRefused()
         Dim sDanneggiato As String = Path.Combine(sCartella, "rotto.CEM")
         File.WriteAllBytes(sDanneggiato, New Byte() {31, 139, 8, 0, 1, 2, 3})
         Assert.Equal(BaseApp.GetString("Non è stato possibile caricare il file."), ImportaMacchina(sDanneggiato, True))
@@ -244,7 +218,7 @@ Public Class ExpImpTests
     End Sub
 
     <Fact>
-    Public Sub ImpostazioniScelte_ViaggianoColFileEAppaionoAllImport()
+    Public Sub ChosenSettingsTravelWithTheFileAndAreShownAtTheImport()
         Dim sChiave As String = "CEM464.import:config.CheckVersion.Message"
         clUtente.SystemUser.Configurazione(sChiave) = "Leggere le istruzioni di montaggio"
         clUtente.CurrentUser.Configurazione("CEM464.ExpImp.System.Config") = "ALL"
@@ -265,7 +239,7 @@ Public Class ExpImpTests
     End Sub
 
     <Fact>
-    Public Sub MacchinaEPUB_LibroValido()
+    Public Sub MachineEPUBIsAValidBook()
         Dim sFile As String = EsportaMacchina(3, "EPUB")
         Using z As New ZipArchive(File.OpenRead(sFile))
             Assert.Equal("mimetype", z.Entries(0).FullName)
@@ -296,49 +270,11 @@ Public Class ExpImpTests
     End Function
 
     <Fact>
-    Public Sub NormaEPUB_UnaPaginaPerNorma()
+    Public Sub StandardEPUBHasAPagePerStandard()
         Using z As New ZipArchive(File.OpenRead(EsportaNorma(3, "EPUB")))
             Assert.Equal("mimetype", z.Entries(0).FullName)
             Assert.Contains("Sicurezza del macchinario", XDocument.Load(z.GetEntry("OEBPS/p0.xhtml").Open()).ToString)
         End Using
-    End Sub
-
-    <Fact>
-    Public Sub NormaCEM_EsportataEImportata()
-        Dim arrPrima As List(Of String) = Fotografia().Where(Function(s) s.StartsWith("Norma:") OrElse s.StartsWith("Requisito:")).ToList()
-        Dim sFile As String = EsportaNorma(1, "CEM")
-        Svuota()
-        Using tim As Timer = Rispondi(enUserFeedback.eUserSkip, True), cmd As New DataObjectCommandImpExp("ImportNorma", Nothing, {"Norma", "Statistiche"}), frm As New frmImportNorma(cmd)
-            frm.Show()
-            Controllo(Of TextBox)(frm, "txtFileName").Text = sFile
-            Chiama(frm, "priPreview")
-            Dim grd As Framework.UI.ucDataListView = Controllo(Of Framework.UI.ucDataListView)(frm, "grdPreview")
-            grd.SelectedIndex = IndiceDi(grd, g("N"))
-            Controllo(Of Button)(frm, "buOk").PerformClick()
-        End Using
-        Assert.Equal(arrPrima, Fotografia().Where(Function(s) s.StartsWith("Norma:") OrElse s.StartsWith("Requisito:")).ToList())
-    End Sub
-
-    <Fact>
-    Public Sub RaccoltaXML_EsportataEImportata()
-        Dim sFile As String = Path.Combine(sCartella, "cartelli.XML")
-        Dim arrPrima As List(Of String) = Fotografia().Where(Function(s) s.StartsWith("norCartello:")).ToList()
-        Using frm As New frmExportRaccolta
-            frm.Show()
-            Controllo(Of TextBox)(frm, "txtFileName").Text = sFile
-            Controllo(Of SaveFileDialog)(frm, "diaSave").FilterIndex = 2
-            Controllo(Of Button)(frm, "buOk").Enabled = True
-            Controllo(Of Button)(frm, "buOk").PerformClick()
-        End Using
-        Svuota()
-        Using tim As Timer = Rispondi(enUserFeedback.eUserSkip, True), cmd As New DataObjectCommandImpExp("ImportRaccolta", Nothing, {"norCartello", "Statistiche"}), frm As New frmImportRaccolta(cmd)
-            frm.Show()
-            Controllo(Of TextBox)(frm, "txtFileName").Text = sFile
-            cmd.isCompress = False
-            Chiama(frm, "priPreview")
-            Controllo(Of Button)(frm, "buOk").PerformClick()
-        End Using
-        Assert.Equal(arrPrima, Fotografia().Where(Function(s) s.StartsWith("norCartello:")).ToList())
     End Sub
 
     Private Shared Function IndiceDi(ByVal grd As Framework.UI.ucDataListView, ByVal gGUID As Guid) As Integer
@@ -350,8 +286,9 @@ Public Class ExpImpTests
     End Function
 
     ' ----- File > sMenu: the modal import form gets sFile and its OK from the message loop, as a click; the
-    ' conflict dialog is answered eScelta (bSempre: "always"). Returns how many times it asked. -----
-    Private Shared Function Importa(ByVal f As mdiMain, ByVal sMenu As String, ByVal sFile As String, ByVal eScelta As enUserFeedback, ByVal bSempre As Boolean, Optional ByVal gNorma As Guid = Nothing) As Integer
+    ' conflict dialog is answered eScelta (bSempre: "always"); a .XML file is read uncompressed. Returns how many
+    ' times it asked. -----
+    Private Shared Function Importa(ByVal f As mdiMain, ByVal sMenu As String, ByVal sFile As String, ByVal eScelta As enUserFeedback, ByVal bSempre As Boolean, Optional ByVal gNorma As Guid = Nothing, Optional ByVal bSimula As Boolean = False) As Integer
         Dim iDomande As Integer = 0
         Dim boAvviato As Boolean = False
         MainWindow.Answering(Sub(frm)
@@ -363,8 +300,9 @@ Public Class ExpImpTests
                                  ElseIf Not boAvviato Then
                                      boAvviato = True
                                      CType(MainWindow.Item(frm, "txtFileName"), TextBox).Text = sFile
-                                     CType(MainWindow.Item(frm, "InternalCommand"), DataObjectCommandImpExp).isCompress = True
+                                     CType(MainWindow.Item(frm, "InternalCommand"), DataObjectCommandImpExp).isCompress = Not sFile.EndsWith(".XML")
                                      MainWindow.Invoke(frm, "priPreview")
+                                     If bSimula Then CType(MainWindow.Item(frm, "cheSimulation"), CheckBox).Checked = True
                                      If TypeOf frm Is frmImportMacchina Then MainWindow.Click(frm, "buAll")
                                      If TypeOf frm Is frmImportNorma Then Seleziona(frm, gNorma)
                                      frm.BeginInvoke(New Action(Sub() CType(MainWindow.Item(frm, "buOk"), Button).PerformClick()))
@@ -382,12 +320,12 @@ Public Class ExpImpTests
                                                                       End Function)
     End Sub
 
-    ' ----- The export form frm, shown, writes sFile (compressed) -----
+    ' ----- The export form frm, shown, writes sFile (compressed, or XML for a .XML file) -----
     Private Shared Function Esporta(ByVal frm As Form, ByVal sFile As String) As String
         Using frm
             frm.Show()
             CType(MainWindow.Item(frm, "txtFileName"), TextBox).Text = sFile
-            CType(MainWindow.Item(frm, "diaSave"), SaveFileDialog).FilterIndex = 1
+            CType(MainWindow.Item(frm, "diaSave"), SaveFileDialog).FilterIndex = If(sFile.EndsWith(".XML"), 2, 1)
             If TypeOf frm Is frmExportMacchina Then CType(MainWindow.Item(frm, "grdPreview"), Framework.UI.ucDataListView).CheckedAll()
             CType(MainWindow.Item(frm, "buOk"), Button).Enabled = True
             MainWindow.Click(frm, "buOk")
@@ -396,8 +334,8 @@ Public Class ExpImpTests
     End Function
 
     ''' <summary>
-    ''' Item 1: File > Import of a machine, a collection, a standard over the rows already there: the conflict
-    ''' dialog opens, "always" asks once, and skip, overwrite and new copy act on the database.
+    ''' File > Import of a machine, a collection (as XML), a standard over the rows already there: the conflict
+    ''' dialog opens, "always" asks once, and skip, overwrite if newer, overwrite and new copy act on the database.
     ''' </summary>
     <Fact>
     Public Sub ImportShownModallyAsksAndActsOnTheConflicts()
@@ -412,7 +350,7 @@ Public Class ExpImpTests
             MainWindow.Sql("INSERT INTO Statistiche (GUID, dtCreazione, dtModifica) VALUES (@p0, @p1, @p1)", g, New Date(2024, 1, 1))
         Next
         Dim sMacchina As String = Esporta(New frmExportMacchina, Path.Combine(sCartella, sId & "m.CEM"))
-        Dim sRaccolta As String = Esporta(New frmExportRaccolta, Path.Combine(sCartella, sId & "r.CEM"))
+        Dim sRaccolta As String = Esporta(New frmExportRaccolta, Path.Combine(sCartella, sId & "r.XML"))
         Dim sNorma As String = Path.Combine(sCartella, sId & "n.CEM")
         Using frm As New frmExportNorma
             frm.Show()
@@ -426,6 +364,9 @@ Public Class ExpImpTests
             Assert.Equal(1, Importa(f, "mnuFileImportCollection", sRaccolta, enUserFeedback.eUserSkip, True))
             ' the standard and its two requirements
             Assert.Equal(3, Importa(f, "mnuFileImportNorma", sNorma, enUserFeedback.eUserSkip, False, gN))
+            Assert.Equal("Dopo", MainWindow.Scalar("SELECT DS FROM Norma WHERE GUID = @p0", gN))
+            ' the file's standard is no newer than the database's
+            Assert.Equal(1, Importa(f, "mnuFileImportNorma", sNorma, enUserFeedback.eUserOverwriteNew, True, gN))
             Assert.Equal("Dopo", MainWindow.Scalar("SELECT DS FROM Norma WHERE GUID = @p0", gN))
             Assert.Equal(1, Importa(f, "mnuFileImportNorma", sNorma, enUserFeedback.eUserOverwrite, True, gN))
             Assert.Equal("Prima", MainWindow.Scalar("SELECT DS FROM Norma WHERE GUID = @p0", gN))
