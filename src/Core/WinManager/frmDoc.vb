@@ -105,12 +105,12 @@ Namespace Core.WinManager
         Private Sub priConfermaModifica()
             grdRighe.EndEdit()
             Me.BindingContext(dati.Righe).EndCurrentEdit()
-            ' le righe nuove lasciate vuote nella griglia non sono righe del documento: si tolgono a griglia staccata (o quella di
-            ' Mono ne aggiunge altre); staccandosi apre ancora una riga, che si annulla
+            ' le righe nuove lasciate vuote (o con i soli valori predefiniti) nella griglia non sono righe del documento: si tolgono
+            ' a griglia staccata (o quella di Mono ne aggiunge altre); staccandosi apre ancora una riga, che si annulla
             grdRighe.DataSource = Nothing
             Me.BindingContext(dati.Righe).CancelCurrentEdit()
             For Each dr As DataRow In dati.Righe.Select(String.Empty, String.Empty, DataViewRowState.Added)
-                If dati.Righe.Columns.Cast(Of DataColumn).All(Function(c) c.DataType Is GetType(Guid) OrElse dr.IsNull(c)) Then dr.Delete()
+                If dati.Righe.Columns.Cast(Of DataColumn).All(Function(c) c.DataType Is GetType(Guid) OrElse dr.IsNull(c) OrElse dr(c).Equals(c.DefaultValue)) Then dr.Delete()
             Next
         End Sub
 
@@ -156,9 +156,11 @@ Namespace Core.WinManager
         End Sub
 
         Private Sub tbrDel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles tbrDel.Click
-            For Each r As DataGridViewRow In grdRighe.SelectedRows
-                If Not r.IsNewRow Then grdRighe.Rows.Remove(r)
+            ' si cancellano le righe dei dati (la griglia di Mono, togliendo le sue, le lascia) e le restanti tornano in una griglia nuova
+            For Each drv As DataRowView In (From r As DataGridViewRow In grdRighe.SelectedRows Where Not r.IsNewRow Select r.DataBoundItem).ToList
+                drv.Delete()
             Next
+            priCollega()
         End Sub
 
         Private Sub frmDoc_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
