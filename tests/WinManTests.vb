@@ -87,13 +87,27 @@ Public Class WinManTests
     End Sub
 
     ''' <summary>
-    ''' The hazards document from the main window (Strumenti ▸ Pericoli): an edited hazard and one typed into
-    ''' the grid's new row make it modified; File ▸ Save all (UpdateItem) saves both, the new one with its GUID
-    ''' and Statistiche row and not the empty new row after it, and leaves it unmodified.
+    ''' A click on the column's cell of the document grid's new row, as the user clicks it; renders the grid then
+    ''' shown (a fresh one once the click has added the row).
+    ''' </summary>
+    Private Shared Function ClickNewRow(ByVal frm As frmDoc, ByVal sColonna As String) As DataGridView
+        Dim grd As DataGridView = CType(MainWindow.Item(frm, "grdRighe"), DataGridView)
+        Dim r As Rectangle = grd.GetCellDisplayRectangle(grd.Columns(sColonna).Index, grd.NewRowIndex, False)
+        MainWindow.Invoke(grd, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, r.X + 5, r.Y + 5, 0))
+        MainWindow.Invoke(grd, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, r.X + 5, r.Y + 5, 0))
+        Application.DoEvents()
+        Return CType(MainWindow.Item(frm, "grdRighe"), DataGridView)
+    End Function
+
+    ''' <summary>
+    ''' The hazards document from the main window (Strumenti ▸ Pericoli): an edited hazard makes it modified; twice
+    ''' a hazard is typed into the grid's new row (click, F2, text, Tab) and File ▸ Save all (UpdateItem) saves it
+    ''' (the edit with the first), each once with its Statistiche row, no empty row, and leaves it unmodified.
     ''' </summary>
     <Fact>
     Public Sub DocFormEditsHazardsAndUpdateItemSavesThem()
         Dim gPericolo As Guid = Guid.NewGuid
+        Dim sCI() As String = {"PA " & gPericolo.ToString, "PB " & gPericolo.ToString}
         Using f As mdiMain = MainWindow.Open()
             Try
                 Sql("INSERT INTO norPericolo (GUID, CI, DS) VALUES (@p0, 'PER', 'prima')", gPericolo)
@@ -101,20 +115,66 @@ Public Class WinManTests
                 Dim frm As frmDoc = f.MdiChildren.OfType(Of frmDoc)().Single(Function(d) d.Oggetto = "norPericolo")
                 Assert.False(frm.isModi)
                 frm.Righe.Rows.Find(gPericolo)("DS") = "dopo"
-                ' a row typed into the grid's new row, and the next new row left empty
-                Dim cm As CurrencyManager = CType(frm.BindingContext(frm.Righe), CurrencyManager)
-                cm.AddNew()
-                Dim gNuovo As Guid = CType(CType(cm.Current, DataRowView)("GUID"), Guid)
-                CType(cm.Current, DataRowView)("CI") = "NUOVO"
-                cm.AddNew()
                 Assert.True(frm.isModi)
-
-                MainWindow.Click(f, "mnuFileSaveAll")
-                Assert.False(frm.isModi)
+                For Each s As String In sCI
+                    Dim grd As DataGridView = ClickNewRow(frm, "CI")
+                    MainWindow.Invoke(grd, "ProcessDataGridViewKey", New KeyEventArgs(Keys.F2))
+                    grd.EditingControl.Text = s
+                    MainWindow.Invoke(grd, "ProcessDataGridViewKey", New KeyEventArgs(Keys.Tab))
+                    MainWindow.Click(f, "mnuFileSaveAll")
+                    Assert.False(frm.isModi)
+                Next
                 Assert.Equal("dopo", Sql("SELECT DS FROM norPericolo WHERE GUID = @p0", gPericolo))
-                Assert.Equal("NUOVO", Sql("SELECT CI FROM norPericolo WHERE GUID = @p0", gNuovo))
+                For Each s As String In sCI
+                    Assert.Equal(1, CInt(Sql("SELECT COUNT(*) FROM Statistiche WHERE Tabella = 'norPericolo' AND GUID IN (SELECT GUID FROM norPericolo WHERE CI = @p0)", s)))
+                Next
                 Assert.Equal(0, CInt(Sql("SELECT COUNT(*) FROM norPericolo WHERE CI IS NULL")))
-                Assert.Equal("norPericolo", Sql("SELECT Tabella FROM Statistiche WHERE GUID = @p0", gNuovo))
+            Finally
+                f.Close()
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Elimina on a hazard's row selected in Strumenti ▸ Pericoli, then Salva: that hazard is gone from the
+    ''' database, the other one stays.
+    ''' </summary>
+    <Fact>
+    Public Sub DocFormEliminaDeletesTheSelectedRowOnSalva()
+        Dim g() As Guid = {Guid.NewGuid, Guid.NewGuid}
+        Using f As mdiMain = MainWindow.Open()
+            Try
+                For Each gP As Guid In g
+                    Sql("INSERT INTO norPericolo (GUID, CI) VALUES (@p0, 'ELIMINA')", gP)
+                Next
+                MainWindow.Click(f, "mnuToolManPericoli")
+                Dim frm As frmDoc = f.MdiChildren.OfType(Of frmDoc)().Single(Function(d) d.Oggetto = "norPericolo")
+                Dim grd As DataGridView = CType(MainWindow.Item(frm, "grdRighe"), DataGridView)
+                grd.Rows.Cast(Of DataGridViewRow).Single(Function(r) Not r.IsNewRow AndAlso CType(r.DataBoundItem, DataRowView)("GUID").Equals(g(0))).Selected = True
+                MainWindow.Click(frm, "tbrDel")
+                MainWindow.Click(frm, "tbrSave")
+                Assert.Equal(0, CInt(Sql("SELECT COUNT(*) FROM norPericolo WHERE GUID = @p0", g(0))))
+                Assert.Equal(1, CInt(Sql("SELECT COUNT(*) FROM norPericolo WHERE GUID = @p0", g(1))))
+            Finally
+                f.Close()
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A machine's technical file as WinMan opens it: the grid's new row clicked and left blank (a section's Stato
+    ''' has a default) is not saved by Salva.
+    ''' </summary>
+    <Fact>
+    Public Sub DocFormSavesNoBlankRowOfATechnicalFile()
+        Using f As mdiMain = MainWindow.Open()
+            Try
+                Dim gMacchina As Guid = CType(Sql("SELECT GUIDP_Macchina FROM FascicoloTecnico WHERE GUID = @p0", GruppoS10()), Guid)
+                WinMan.Current.OpenDOC(New OpenDocFormEventArgs("FascicoloTecnico", gMacchina))
+                Dim frm As frmDoc = f.MdiChildren.OfType(Of frmDoc)().Single(Function(d) d.Oggetto = "FascicoloTecnico")
+                ClickNewRow(frm, "CI")
+                MainWindow.Click(frm, "tbrSave")
+                Assert.Equal(1, CInt(Sql("SELECT COUNT(*) FROM FascicoloTecnico WHERE GUIDP_Macchina = @p0", gMacchina)))
             Finally
                 f.Close()
             End Try
@@ -220,36 +280,6 @@ Public Class WinManTests
                             End Sub, Sub() MainWindow.Click(f, "mnuUserProperties"))
                End Sub)
         Assert.Equal(CInt(enRuoliUtente.Operator), CInt(MainWindow.Scalar("SELECT Ruolo FROM Utente WHERE GUID = @p0", u.UserGUID)))
-    End Sub
-
-    ''' <summary>
-    ''' Strumenti ▸ Pericoli, with a hazard already there: twice a hazard is typed into the grid's new row (click, F2,
-    ''' text, Tab) and saved with File ▸ Save all; both are saved, and no empty row.
-    ''' </summary>
-    <Fact>
-    Public Sub HazardsTypedIntoTheGridsNewRowAreSavedOneAfterTheOther()
-        Dim sCI() As String = {"PA " & Guid.NewGuid.ToString, "PB " & Guid.NewGuid.ToString}
-        Con(Utente(enRuoliUtente.Administrator), Sub(f)
-                                                     MainWindow.Sql("INSERT INTO norPericolo (GUID, CI, DS) VALUES (@p0, 'P0', 'già presente')", Guid.NewGuid)
-                                                     MainWindow.Click(f, "mnuToolManPericoli")
-                                                     Dim frm As frmDoc = f.MdiChildren.OfType(Of frmDoc)().Single(Function(d) d.Oggetto = "norPericolo")
-                                                     For Each s As String In sCI
-                                                         Dim grd As DataGridView = CType(MainWindow.Item(frm, "grdRighe"), DataGridView)
-                                                         Dim r As Rectangle = grd.GetCellDisplayRectangle(grd.Columns("CI").Index, grd.NewRowIndex, False)
-                                                         MainWindow.Invoke(grd, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, r.X + 5, r.Y + 5, 0))
-                                                         MainWindow.Invoke(grd, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, r.X + 5, r.Y + 5, 0))
-                                                         Application.DoEvents()
-                                                         grd = CType(MainWindow.Item(frm, "grdRighe"), DataGridView)
-                                                         MainWindow.Invoke(grd, "ProcessDataGridViewKey", New KeyEventArgs(Keys.F2))
-                                                         grd.EditingControl.Text = s
-                                                         MainWindow.Invoke(grd, "ProcessDataGridViewKey", New KeyEventArgs(Keys.Tab))
-                                                         MainWindow.Click(f, "mnuFileSaveAll")
-                                                     Next
-                                                 End Sub)
-        For Each s As String In sCI
-            Assert.Equal(1, CInt(MainWindow.Scalar("SELECT COUNT(*) FROM norPericolo WHERE CI = @p0", s)))
-        Next
-        Assert.Equal(0, CInt(MainWindow.Scalar("SELECT COUNT(*) FROM norPericolo WHERE CI IS NULL AND DS IS NULL")))
     End Sub
 
     ''' <summary>
