@@ -261,6 +261,9 @@ Partial Public Class Form1
         ' With OnPropertyChanged, each selection change is parsed and written to GUIDP_Progetto
         ' right away.
         bnd2 = New Binding("SelectedIndex", Me.BindingSource3, "GUIDP_Progetto", True, DataSourceUpdateMode.OnPropertyChanged)
+        ' Mono's constructor drops formattingEnabled: without it a failed write (the DBNull of no selection, seen
+        ' on the way to another row) is thrown instead of reported to BindingComplete.
+        bnd2.FormattingEnabled = True
 
         AddHandler bnd2.BindingComplete, AddressOf proBindingCompleteCTRL
         AddHandler bnd2.Format, AddressOf proFormatCTRL

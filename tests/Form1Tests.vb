@@ -58,6 +58,33 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
+    Public Sub AnotherParentProjectChosenIsSaved()
+        TestApp.Start()
+        Dim gA As Guid = Guid.NewGuid, gB As Guid = Guid.NewGuid, gMa As Guid = Guid.NewGuid
+        MainWindow.Sql("INSERT INTO Progetto (GUID, CI) VALUES (@p0, 'P-A')", gA)
+        MainWindow.Sql("INSERT INTO Progetto (GUID, CI) VALUES (@p0, 'P-B')", gB)
+        MainWindow.Sql("INSERT INTO Macchina (GUID, GUIDP_Progetto, CI) VALUES (@p0, @p1, 'M-A')", gMa, gA)
+        Using f As New Form1
+            f.Show()
+            Premi(f, "Button1")
+            Dim grdMa As BrightIdeasSoftware.DataListView = CType(Campo(f, "grdMacchine"), BrightIdeasSoftware.DataListView)
+            Dim grdPr As BrightIdeasSoftware.DataListView = CType(Campo(f, "grdProgettoPadre"), BrightIdeasSoftware.DataListView)
+            Dim Indice = Function(grd As BrightIdeasSoftware.DataListView, g As Guid) grd.Items.Cast(Of ListViewItem).First(Function(i) CType(i.Tag, DataRowView)("GUID").Equals(g)).Index
+            ' the machine chosen, its parent project shown checked; then the other project chosen and saved
+            grdMa.SelectedIndex = Indice(grdMa, gMa)
+            Premi(f, "Button10")
+            Assert.Equal(Indice(grdPr, gA), grdPr.SelectedIndex)
+            grdPr.SelectedIndex = Indice(grdPr, gB)
+            ' no project chosen (a click beside the rows) leaves the parent as it is
+            grdPr.SelectedIndex = -1
+            Premi(f, "Button2")
+        End Using
+        Assert.Equal(gB.ToString, MainWindow.Scalar("SELECT GUIDP_Progetto FROM Macchina WHERE GUID = @p0", gMa).ToString)
+        MainWindow.Sql("DELETE FROM Macchina WHERE GUID = @p0", gMa)
+        MainWindow.Sql("DELETE FROM Progetto WHERE GUID IN (@p0, @p1)", gA, gB)
+    End Sub
+
+    <Fact>
     Public Sub Form1FillsUpdatesRaisesEncryptsExportsAndListsIcons()
         TestApp.Start()
         Dim sC As String = Path.Combine(Environment.CurrentDirectory, "C:")
@@ -146,9 +173,7 @@ Public Class Form1Tests
                 Assert.Equal({"Codice", "Domanda"}, grd.Columns.Cast(Of ColumnHeader).Select(Function(c) c.Text))
                 Assert.True(grd.CheckBoxes)
 
-                ' the parent projects' column drawn as radio buttons; a new RTF grid on its page
-                Premi(f, "Button10")
-                Assert.IsType(Of Form1.RadioButtonCellRenderer)(CType(Campo(f, "grdProgettoPadre"), BrightIdeasSoftware.DataListView).AllColumns(0).Renderer)
+                ' a new RTF grid on its page
                 Premi(f, "Button6")
                 Assert.IsType(Of Jallavik.Framework.UI.RTF.rtfDataGridView)(CType(Campo(f, "TabPage5"), TabPage).Controls.Cast(Of Control).Last)
 
