@@ -114,12 +114,12 @@ Public Class Form1Tests
                 Premi(f, "Button1")
                 Assert.Equal("P-F1", ds.Progetto.FindByGUID(gPr).CI)
 
-                ' the trees: companies under the tree model, the ordered model with the archive icons
+                ' the companies filled, then reloaded with a name changed meanwhile; the ordered model with the archive icons
                 Premi(f, "Button13")
-                Assert.NotNull(CType(Campo(f, "TV"), Aga.Controls.Tree.TreeViewAdv).Model)
-                Premi(f, "Button14")
-                Premi(f, "Button16")
                 Assert.Equal("Alfa", ds.Azienda.FindByGUID(gAz).RagioneSociale)
+                MainWindow.Sql("UPDATE Azienda SET RagioneSociale = 'Alfa Srl' WHERE GUID = @p0", gAz)
+                Premi(f, "Button16")
+                Assert.Equal("Alfa Srl", ds.Azienda.FindByGUID(gAz).RagioneSociale)
                 Premi(f, "Button27")
                 Assert.True(CType(Campo(f, "colStateIco"), Core.UI.Tree.NodeStateIconAdv).ImageList.Images.Count > 0)
 
@@ -167,11 +167,17 @@ Public Class Form1Tests
                 Assert.Contains(mTesti, Function(s) s.Split("|"c).Contains(Guid.Empty.ToString & " " & nStat))
                 Assert.Contains(mTesti, Function(s) s.Split("|"c).Contains("50d4e23e-3b79-4c56-96ec-33473fef996b 0"))
 
-                ' the check grid: the columns of its layout, bound to the locale table, with the check column
+                ' the check grid: the questions of the locale table in the columns of its layout, each with its check box
+                Dim tbDomande As DataTable = BaseApp.Current.LocaleDataSet.Tables("MacchinaDomanda01")
+                tbDomande.Rows.Add("D1", "La macchina ha la marcatura CE?")
+                tbDomande.Rows.Add("D2", "Il manuale d'uso e' presente?")
                 Premi(f, "Button12")
                 Dim grd As Jallavik.Framework.UI.ucDataListView = CType(Campo(f, "grdCheck"), Jallavik.Framework.UI.ucDataListView)
                 Assert.Equal({"Codice", "Domanda"}, grd.Columns.Cast(Of ColumnHeader).Select(Function(c) c.Text))
+                Assert.Equal({"D1|La macchina ha la marcatura CE?", "D2|Il manuale d'uso e' presente?"},
+                             grd.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(0).Text & "|" & i.SubItems(1).Text))
                 Assert.True(grd.CheckBoxes)
+                tbDomande.Clear()
 
                 ' a new RTF grid on its page
                 Premi(f, "Button6")
