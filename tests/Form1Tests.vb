@@ -58,6 +58,33 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
+    Public Sub AnotherParentProjectChosenIsSaved()
+        TestApp.Start()
+        Dim gA As Guid = Guid.NewGuid, gB As Guid = Guid.NewGuid, gMa As Guid = Guid.NewGuid
+        MainWindow.Sql("INSERT INTO Progetto (GUID, CI) VALUES (@p0, 'P-A')", gA)
+        MainWindow.Sql("INSERT INTO Progetto (GUID, CI) VALUES (@p0, 'P-B')", gB)
+        MainWindow.Sql("INSERT INTO Macchina (GUID, GUIDP_Progetto, CI) VALUES (@p0, @p1, 'M-A')", gMa, gA)
+        Using f As New Form1
+            f.Show()
+            Premi(f, "Button1")
+            Dim grdMa As BrightIdeasSoftware.DataListView = CType(Campo(f, "grdMacchine"), BrightIdeasSoftware.DataListView)
+            Dim grdPr As BrightIdeasSoftware.DataListView = CType(Campo(f, "grdProgettoPadre"), BrightIdeasSoftware.DataListView)
+            Dim Indice = Function(grd As BrightIdeasSoftware.DataListView, g As Guid) grd.Items.Cast(Of ListViewItem).First(Function(i) CType(i.Tag, DataRowView)("GUID").Equals(g)).Index
+            ' the machine chosen, its parent project shown checked; then the other project chosen and saved
+            grdMa.SelectedIndex = Indice(grdMa, gMa)
+            Premi(f, "Button10")
+            Assert.Equal(Indice(grdPr, gA), grdPr.SelectedIndex)
+            grdPr.SelectedIndex = Indice(grdPr, gB)
+            ' no project chosen (a click beside the rows) leaves the parent as it is
+            grdPr.SelectedIndex = -1
+            Premi(f, "Button2")
+        End Using
+        Assert.Equal(gB.ToString, MainWindow.Scalar("SELECT GUIDP_Progetto FROM Macchina WHERE GUID = @p0", gMa).ToString)
+        MainWindow.Sql("DELETE FROM Macchina WHERE GUID = @p0", gMa)
+        MainWindow.Sql("DELETE FROM Progetto WHERE GUID IN (@p0, @p1)", gA, gB)
+    End Sub
+
+    <Fact>
     Public Sub Form1FillsUpdatesRaisesEncryptsExportsAndListsIcons()
         TestApp.Start()
         Dim sC As String = Path.Combine(Environment.CurrentDirectory, "C:")
@@ -87,12 +114,12 @@ Public Class Form1Tests
                 Premi(f, "Button1")
                 Assert.Equal("P-F1", ds.Progetto.FindByGUID(gPr).CI)
 
-                ' the trees: companies under the tree model, the ordered model with the archive icons
+                ' the companies filled, then reloaded with a name changed meanwhile; the ordered model with the archive icons
                 Premi(f, "Button13")
-                Assert.NotNull(CType(Campo(f, "TV"), Aga.Controls.Tree.TreeViewAdv).Model)
-                Premi(f, "Button14")
-                Premi(f, "Button16")
                 Assert.Equal("Alfa", ds.Azienda.FindByGUID(gAz).RagioneSociale)
+                MainWindow.Sql("UPDATE Azienda SET RagioneSociale = 'Alfa Srl' WHERE GUID = @p0", gAz)
+                Premi(f, "Button16")
+                Assert.Equal("Alfa Srl", ds.Azienda.FindByGUID(gAz).RagioneSociale)
                 Premi(f, "Button27")
                 Assert.True(CType(Campo(f, "colStateIco"), Core.UI.Tree.NodeStateIconAdv).ImageList.Images.Count > 0)
 
@@ -140,15 +167,19 @@ Public Class Form1Tests
                 Assert.Contains(mTesti, Function(s) s.Split("|"c).Contains(Guid.Empty.ToString & " " & nStat))
                 Assert.Contains(mTesti, Function(s) s.Split("|"c).Contains("50d4e23e-3b79-4c56-96ec-33473fef996b 0"))
 
-                ' the check grid: the columns of its layout, bound to the locale table, with the check column
+                ' the check grid: the questions of the locale table in the columns of its layout, each with its check box
+                Dim tbDomande As DataTable = BaseApp.Current.LocaleDataSet.Tables("MacchinaDomanda01")
+                tbDomande.Rows.Add("D1", "La macchina ha la marcatura CE?")
+                tbDomande.Rows.Add("D2", "Il manuale d'uso e' presente?")
                 Premi(f, "Button12")
                 Dim grd As Jallavik.Framework.UI.ucDataListView = CType(Campo(f, "grdCheck"), Jallavik.Framework.UI.ucDataListView)
                 Assert.Equal({"Codice", "Domanda"}, grd.Columns.Cast(Of ColumnHeader).Select(Function(c) c.Text))
+                Assert.Equal({"D1|La macchina ha la marcatura CE?", "D2|Il manuale d'uso e' presente?"},
+                             grd.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(0).Text & "|" & i.SubItems(1).Text))
                 Assert.True(grd.CheckBoxes)
+                tbDomande.Clear()
 
-                ' the parent projects' column drawn as radio buttons; a new RTF grid on its page
-                Premi(f, "Button10")
-                Assert.IsType(Of Form1.RadioButtonCellRenderer)(CType(Campo(f, "grdProgettoPadre"), BrightIdeasSoftware.DataListView).AllColumns(0).Renderer)
+                ' a new RTF grid on its page
                 Premi(f, "Button6")
                 Assert.IsType(Of Jallavik.Framework.UI.RTF.rtfDataGridView)(CType(Campo(f, "TabPage5"), TabPage).Controls.Cast(Of Control).Last)
 
