@@ -39,6 +39,9 @@ Namespace PlainBrowser
         ' the line being written: its text, its links (start, length, anchor) and heading level
         Private sbRiga As New StringBuilder
         Private lisLink As New List(Of Tuple(Of Integer, Integer, HtmlNode))
+        ' the link being written and where it starts on the line: a block inside it splits it on two lines
+        Private nLink As HtmlNode = Nothing
+        Private iInizioLink As Integer = 0
         Private iLivello As Integer = 0
 
         ' the page's lines
@@ -101,9 +104,14 @@ Namespace PlainBrowser
         End Sub
 
         ''' <summary>
-        ''' Loads the page's file again.
+        ''' Loads the page's file again; called from another thread (a generator's), it is done on the
+        ''' browser's own thread, as a browser control marshals its calls.
         ''' </summary>
         Public Overrides Sub Refresh()
+            If Threading.Thread.CurrentThread IsNot thrUI Then
+                If IsHandleCreated Then BeginInvoke(New MethodInvoker(AddressOf Refresh))
+                Return
+            End If
             If uUrl IsNot Nothing AndAlso Not boAbilita Then priCarica(IO.File.ReadAllText(uUrl.LocalPath))
             MyBase.Refresh()
         End Sub
@@ -150,11 +158,11 @@ Namespace PlainBrowser
             If boBlocco Then priACapo()
             If Regex.IsMatch(n.Name, "^h\d$") Then iLivello = CInt(n.Name.Substring(1))
             If n.Name = "li" Then priTesto("• ")
-            Dim iInizio As Integer = sbRiga.Length
+            If n.Name = "a" AndAlso n.Attributes.Contains("href") Then nLink = n : iInizioLink = sbRiga.Length
             For Each c As HtmlNode In n.ChildNodes
                 priScrivi(c)
             Next
-            If n.Name = "a" AndAlso n.Attributes.Contains("href") AndAlso sbRiga.Length > iInizio Then lisLink.Add(Tuple.Create(iInizio, sbRiga.Length - iInizio, n))
+            If n Is nLink Then priLink() : nLink = Nothing
             If boBlocco Then priACapo()
         End Sub
 
@@ -164,8 +172,14 @@ Namespace PlainBrowser
             sbRiga.Append(s)
         End Sub
 
+        ' the part of the line written since the link began is the link's
+        Private Sub priLink()
+            If nLink IsNot Nothing AndAlso sbRiga.Length > iInizioLink Then lisLink.Add(Tuple.Create(iInizioLink, sbRiga.Length - iInizioLink, nLink))
+        End Sub
+
         ' the line written so far becomes a label with its links
         Private Sub priACapo()
+            priLink()
             If sbRiga.ToString.Trim <> String.Empty Then
                 Dim r As New priRiga(Me)
                 r.AutoSize = True
@@ -180,6 +194,7 @@ Namespace PlainBrowser
             End If
             sbRiga.Length = 0
             lisLink.Clear()
+            iInizioLink = 0
             iLivello = 0
         End Sub
 
