@@ -19,11 +19,13 @@ Namespace Jallavik.Framework.Data
         End Sub
 
         ''' <summary>
-        ''' Scarica il feed e ne rende le voci (clRSSItem).
+        ''' Scarica il feed (tramite il proxy delle impostazioni, se c'è) e ne rende le voci (clRSSItem).
         ''' </summary>
         Public Function GetChannelItems() As ArrayList
             Dim doc As New XmlDocument
             Dim al As New ArrayList
+            Dim p As Net.WebProxy = App.BaseApp.Current.MyProxy.GetProxy
+            If p.Address IsNot Nothing Then doc.XmlResolver = New XmlUrlResolver With {.Proxy = p}
             doc.Load(sUrl)
             For Each n As XmlNode In doc.SelectNodes("/rss/channel/item")
                 Dim it As New clRSSItem
