@@ -474,4 +474,107 @@ Public Class HomeTests
         End Using
     End Sub
 
+    ' runs azione with a feed of two news served on a free loopback port, the proxy of the settings
+    Private Shared Sub ConNotizie(ByVal azione As Action)
+        Dim srv As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        srv.Start()
+        Call New Threading.Thread(
+            Sub()
+                Try
+                    Do
+                        Using c As Net.Sockets.TcpClient = srv.AcceptTcpClient, r As New StreamReader(c.GetStream), w As New StreamWriter(c.GetStream)
+                            While r.ReadLine <> String.Empty
+                            End While
+                            w.Write("HTTP/1.0 200 OK" & vbCrLf & "Content-Type: text/xml" & vbCrLf & vbCrLf & "<rss><channel>" &
+                                    "<item><title>Prima notizia</title><link>http://news.example/1</link><description>Uno</description></item>" &
+                                    "<item><title>Seconda notizia</title><link>http://news.example/2</link><description>Due</description></item></channel></rss>")
+                        End Using
+                    Loop
+                Catch ex As Exception
+                End Try
+            End Sub) With {.IsBackground = True}.Start()
+        With FrameworkSettings.Default
+            Dim sIndirizzo As String = .ProxyAddress, iPorta As Integer = .ProxyPort
+            .ProxyAddress = "localhost"
+            .ProxyPort = CType(srv.LocalEndpoint, Net.IPEndPoint).Port
+            Try
+                azione()
+            Finally
+                .ProxyAddress = sIndirizzo
+                .ProxyPort = iPorta
+                srv.Stop()
+            End Try
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' The news (modern generator) are read from the feed through the proxy of the program's settings.
+    ''' </summary>
+    <Fact>
+    Public Sub NewsAreReadThroughTheProxySettings()
+        TestApp.Start()
+        ConNotizie(Sub()
+                       Dim sIE As String = VersioneIE("9.0")
+                       Try
+                           Using f As New frmHome
+                               f.Show()
+                               Dim g As absHomeGenerator = Generatore(f)
+                               Assert.True(g.Navigate(Link(g.TempFile, "News")))
+                               Attendi(Function() File.ReadAllText(g.TempFile).Contains("Seconda notizia"))
+                           End Using
+                       Finally
+                           VersioneIE(sIE)
+                       End Try
+                   End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Home > News: once read, the news show on the Home page, its lines made on the page's thread.
+    ''' </summary>
+    <Fact>
+    Public Sub NewsShowOnTheHomePage()
+        ConNotizie(Sub()
+                       Using f As mdiMain = MainWindow.Open()
+                           Try
+                               Dim wb As Control = MainWindow.Item(f.MdiChildren.OfType(Of frmHome).Single, "webHome")
+                               Clicca(wb, "News")
+                               Attendi(Function() Righe(wb).Contains("Seconda notizia"))
+                               Assert.All(wb.Controls(0).Controls.Cast(Of Control), Sub(r) Assert.False(r.InvokeRequired))
+                           Finally
+                               f.Close()
+                           End Try
+                       End Using
+                   End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Home > Link esterni: a link whose text ends in a line break is clickable, and its address is
+    ''' handed to the desktop (xdg-open) as other outside links.
+    ''' </summary>
+    <Fact>
+    Public Sub OutsideLinksAreClickableAndHandedOn()
+        Dim sCartella As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(sCartella)
+        File.WriteAllText(Path.Combine(sCartella, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" >> " & sCartella & "/aperti" & vbLf)
+        Process.Start("chmod", "+x " & sCartella & "/xdg-open").WaitForExit()
+        Dim sPath As String = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", sCartella & ":" & sPath)
+        Try
+            Using f As mdiMain = MainWindow.Open()
+                Try
+                    Dim wb As Control = MainWindow.Item(f.MdiChildren.OfType(Of frmHome).Single, "webHome")
+                    Clicca(wb, "Link esterni")
+                    Clicca(wb, "www.portale-sicurezza.example")
+                    Attendi(Function() File.Exists(sCartella & "/aperti"))
+                    Assert.Equal("http://www.portale-sicurezza.example/", File.ReadAllText(sCartella & "/aperti").Trim)
+                Finally
+                    f.Close()
+                End Try
+            End Using
+        Finally
+            Environment.SetEnvironmentVariable("PATH", sPath)
+            Directory.Delete(sCartella, True)
+        End Try
+    End Sub
+
 End Class
