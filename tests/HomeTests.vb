@@ -557,10 +557,7 @@ Public Class HomeTests
     ''' </summary>
     <Fact>
     Public Sub OutsideLinksAreClickableAndHandedOn()
-        Dim sCartella As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N"))
-        Directory.CreateDirectory(sCartella)
-        File.WriteAllText(Path.Combine(sCartella, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" >> " & sCartella & "/aperti" & vbLf)
-        Process.Start("chmod", "+x " & sCartella & "/xdg-open").WaitForExit()
+        Dim sCartella As String = Registratore("xdg-open")
         Dim sPath As String = Environment.GetEnvironmentVariable("PATH")
         Environment.SetEnvironmentVariable("PATH", sCartella & ":" & sPath)
         Try
@@ -569,8 +566,7 @@ Public Class HomeTests
                     Dim wb As Control = MainWindow.Item(f.MdiChildren.OfType(Of frmHome).Single, "webHome")
                     Clicca(wb, "Link esterni")
                     Clicca(wb, "www.portale-sicurezza.example")
-                    Attendi(Function() File.Exists(sCartella & "/aperti"))
-                    Assert.Equal("http://www.portale-sicurezza.example/", File.ReadAllText(sCartella & "/aperti").Trim)
+                    Assert.Equal("http://www.portale-sicurezza.example/", Consegnato(sCartella))
                 Finally
                     f.Close()
                 End Try

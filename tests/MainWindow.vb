@@ -1,4 +1,5 @@
 Imports System.Data.SqlClient
+Imports System.IO
 Imports System.Reflection
 Imports Jallavik.Framework.App
 Imports Jallavik.Framework.Users
@@ -169,5 +170,24 @@ Public Module MainWindow
             TestApp.Start()
         End Try
     End Sub
+
+    ' ----- A new folder with a program sNome that writes the argument it is handed to the folder's file "arg" -----
+    Public Function Registratore(ByVal sNome As String) As String
+        Dim sCartella As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(sCartella)
+        File.WriteAllText(Path.Combine(sCartella, sNome), "#!/bin/sh" & vbLf & "echo ""$1"" > " & sCartella & "/arg" & vbLf)
+        Process.Start("chmod", "+x " & Path.Combine(sCartella, sNome)).WaitForExit()
+        Return sCartella
+    End Function
+
+    ' ----- What the program of Registratore was handed (waited for up to 5 seconds) -----
+    Public Function Consegnato(ByVal sCartella As String) As String
+        Dim sFile As String = Path.Combine(sCartella, "arg")
+        For i As Integer = 1 To 50
+            If File.Exists(sFile) AndAlso New FileInfo(sFile).Length > 0 Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+        Return File.ReadAllText(sFile).Trim
+    End Function
 
 End Module

@@ -303,25 +303,6 @@ Public Class MainWindowDataTests
                      End Sub)
     End Sub
 
-    ' ----- A new folder with a program sNome that writes the argument it is handed to the folder's file "arg" -----
-    Private Shared Function Registratore(ByVal sNome As String) As String
-        Dim sCartella As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N"))
-        Directory.CreateDirectory(sCartella)
-        File.WriteAllText(Path.Combine(sCartella, sNome), "#!/bin/sh" & vbLf & "echo ""$1"" > " & sCartella & "/arg" & vbLf)
-        Process.Start("chmod", "+x " & Path.Combine(sCartella, sNome)).WaitForExit()
-        Return sCartella
-    End Function
-
-    ' ----- What the program of Registratore was handed (waited for up to 5 seconds) -----
-    Private Shared Function Consegnato(ByVal sCartella As String) As String
-        Dim sFile As String = Path.Combine(sCartella, "arg")
-        For i As Integer = 1 To 50
-            If File.Exists(sFile) AndAlso New FileInfo(sFile).Length > 0 Then Exit For
-            Threading.Thread.Sleep(100)
-        Next
-        Return File.ReadAllText(sFile).Trim
-    End Function
-
     ''' <summary>
     ''' "help:topic" asks the help viewer for topic.htm of the help file, and opens no search.
     ''' </summary>
