@@ -224,8 +224,8 @@ Public Class MainWindowLayoutTests
     End Sub
 
     ''' <summary>
-    ''' Item 4: the active document's barMain items are in the main bar, and leave it when another document
-    ''' is active (opened, or brought forward from the Finestra menu) or none is.
+    ''' Item 4: the active document's barMain items (a home page's, a list's) are in the main bar, and leave it when
+    ''' another document is active (opened, or brought forward from the Finestra menu) or none is.
     ''' </summary>
     <Fact>
     Public Sub ActiveChildToolbarIsMergedIntoTheMainBar()
@@ -238,9 +238,13 @@ Public Class MainWindowLayoutTests
             f.GoHomeMacchina(PanelTests.gMac)
             Application.DoEvents()
             Assert.DoesNotContain(tbr, bar.Items.Cast(Of ToolStripItem))
+            MainWindow.Click(f, "mnuFileManage")
+            Dim man As frmMan = f.MdiChildren.OfType(Of frmMan).Single
+            Assert.Contains(CType(MainWindow.Item(man, "tbrNew"), ToolStripItem), bar.Items.Cast(Of ToolStripItem))
             CType(MainWindow.Item(f, "mnuWindow"), ToolStripMenuItem).DropDownItems.OfType(Of ToolStripMenuItem).Last(Function(v) v.Text.EndsWith(home.Text)).PerformClick()
             Application.DoEvents()
             Assert.Contains(tbr, bar.Items.Cast(Of ToolStripItem))
+            man.Close()
             f.MdiChildren.OfType(Of frmHomeMacchina).Single.Close()
             home.Close()
             Assert.DoesNotContain(tbr, bar.Items.Cast(Of ToolStripItem))

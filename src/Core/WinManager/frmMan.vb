@@ -72,13 +72,14 @@ Namespace Core.WinManager
             panTitolo.Controls.Add(picIcona)
             panTitolo.Controls.Add(labTitolo)
 
-            Dim tbrMan As New ToolStrip
+            ' il nome della barra che la finestra principale unisce alla sua (reMerge)
+            Dim barMain As New ToolStrip With {.Name = "barMain"}
             tbrNew.Text = BaseApp.GetString("Nuovo")
             tbrProp.Text = BaseApp.GetString("Proprietà")
             tbrDel.Text = BaseApp.GetString("Elimina")
             tbrNew.Enabled = Not Object.Equals(eArgs.Parametro("ADMIN.NEW"), False)
             tbrDel.Enabled = Not Object.Equals(eArgs.Parametro("ADMIN.DEL"), False)
-            tbrMan.Items.AddRange(New ToolStripItem() {tbrNew, tbrProp, tbrDel})
+            barMain.Items.AddRange(New ToolStripItem() {tbrNew, tbrProp, tbrDel})
 
             grdRighe.Dock = DockStyle.Fill
             grdRighe.ReadOnly = True
@@ -97,7 +98,7 @@ Namespace Core.WinManager
             End If
 
             Me.Controls.Add(grdRighe)
-            Me.Controls.Add(tbrMan)
+            Me.Controls.Add(barMain)
             Me.Controls.Add(panTitolo)
             Me.ClientSize = New Size(640, 400)
         End Sub
