@@ -263,7 +263,7 @@ Public Class MainWindowDataTests
     End Sub
 
     ' ----- Enter in the search box -----
-    Private Shared Sub Cerca(ByVal f As mdiMain, ByVal sTesto As String)
+    Friend Shared Sub Cerca(ByVal f As mdiMain, ByVal sTesto As String)
         Dim txt As ToolStripTextBox = CType(MainWindow.Item(f, "txtSearch"), ToolStripTextBox)
         txt.Text = sTesto
         MainWindow.Invoke(f, "txtSearch_KeyDown", txt, New KeyEventArgs(Keys.Enter))

@@ -293,7 +293,7 @@ Public Class WinManTests
                 MainWindow.Click(f, "mnuToolManNorme")
                 Dim man As frmMan = Lista(f, " Tipo <> 'CKL' ")
                 Assert.Contains("EN 16-1", Colonna(man, "CI"))
-                MainWindow.Invoke(man, "priSeleziona", g)
+                man.Seleziona(g)
                 Dim sCI As String = Nothing
                 Using Compila("CI", Sub(c) sCI = c.Text, False)
                     MainWindow.Click(man, "tbrProp")
@@ -382,6 +382,26 @@ Public Class WinManTests
                 f.Close()
             End Try
         End Using
+    End Sub
+
+    ''' <summary>
+    ''' Apri on a standard found by the search box selects it in the standards list, a new one and one already open.
+    ''' </summary>
+    <Fact>
+    Public Sub SearchApriSelectsTheStandardInTheStandardsList()
+        Dim sId As String = Guid.NewGuid.ToString("N").Substring(0, 8)
+        Con(Nothing, Sub(f)
+                         Dim gNorme() As Guid = {"A", "B", "C"}.Select(Function(s) HomeTests.Norma("EN " & s & sId, "")).ToArray
+                         MainWindowDataTests.Cerca(f, sId)
+                         Dim g As absHomeGenerator = HomeTests.Generatore(f.MdiChildren.OfType(Of frmHomeSearch).Single)
+                         HomeTests.Attendi(Function() g("results").Contains(gNorme(2).ToString))
+                         For Each gN As Guid In {gNorme(1), gNorme(2)}
+                             Dim m As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(g("results"), "<a href=""([^""]*" & gN.ToString & "[^""]*)"">Apri</a>")
+                             Assert.True(g.Navigate(New Uri(Net.WebUtility.HtmlDecode(m.Groups(1).Value))))
+                             Dim grd As DataGridView = CType(MainWindow.Item(Lista(f, " Tipo <> 'CKL' "), "grdRighe"), DataGridView)
+                             Assert.Equal(gN, CType(grd.SelectedRows.Cast(Of DataGridViewRow).Single.DataBoundItem, DataRowView)("GUID"))
+                         Next
+                     End Sub)
     End Sub
 
     ''' <summary>

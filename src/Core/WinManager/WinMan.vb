@@ -110,6 +110,7 @@ Namespace Core.WinManager
                     If .Object = e.Object AndAlso .ObjectParent = e.ObjectParent AndAlso .Filter = e.Filter AndAlso Object.Equals(.Parametro("GUIDP"), e.Parametro("GUIDP")) Then
                         frm.Ricarica()
                         frm.Activate()
+                        If e.Parametro("GUIDSEL") IsNot Nothing Then frm.Seleziona(CType(e.Parametro("GUIDSEL"), Guid))
                         Return
                     End If
                 End With

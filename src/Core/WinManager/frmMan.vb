@@ -33,7 +33,7 @@ Namespace Core.WinManager
             End If
             InitializeComponent()
             Ricarica()
-            If e.Parametro("GUIDSEL") IsNot Nothing Then priSeleziona(CType(e.Parametro("GUIDSEL"), Guid))
+            If e.Parametro("GUIDSEL") IsNot Nothing Then Seleziona(CType(e.Parametro("GUIDSEL"), Guid))
         End Sub
 
         ''' <summary>
@@ -112,10 +112,13 @@ Namespace Core.WinManager
             grdRighe.DataSource = dvRighe
         End Sub
 
-        Private Sub priSeleziona(ByVal gGUID As Guid)
+        ''' <summary>
+        ''' Seleziona la riga con il GUID dato (il parametro GUIDSEL), rendendola corrente.
+        ''' </summary>
+        Public Sub Seleziona(ByVal gGUID As Guid)
             For Each r As DataGridViewRow In grdRighe.Rows
                 If CType(r.DataBoundItem, DataRowView)("GUID").Equals(gGUID) Then
-                    r.Selected = True
+                    grdRighe.CurrentCell = r.Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
                     Exit For
                 End If
             Next
@@ -129,7 +132,7 @@ Namespace Core.WinManager
         Private Sub priApri(ByVal e As OpenProFormEventArgs)
             If WinMan.Current.OpenPRO(e) AndAlso e.FormResult = DialogResult.OK Then
                 Ricarica()
-                priSeleziona(e.GUID)
+                Seleziona(e.GUID)
                 ' come un salvataggio dal menu principale, anche gli alberi dei pannelli
                 WinMan.Current.ReloadTree()
             End If
