@@ -405,11 +405,12 @@ Public Class WinManTests
     End Sub
 
     ''' <summary>
-    ''' The company list, given again, shows a company made by File ▸ New ▸ Azienda; one made by its own Nuovo
-    ''' shows in the archive tree.
+    ''' The company list, given again, shows a company made by File ▸ New ▸ Azienda, and brought forward from the
+    ''' Finestra menu one made meanwhile; one made by its own Nuovo shows in the archive tree, and leaves it by its
+    ''' Elimina. The machine list of a project selected in the archive shows a machine made by the archive's Nuovo.
     ''' </summary>
     <Fact>
-    Public Sub CompanyListReloadsWhenGivenAgainAndItsNuovoReloadsTheTree()
+    Public Sub OpenListsShowTheRowsMadeElsewhereAndTheirChangesReachTheTree()
         Using f As mdiMain = MainWindow.Open()
             Try
                 MainWindow.Click(f, "mnuFileManage")
@@ -419,12 +420,29 @@ Public Class WinManTests
                 End Using
                 MainWindow.Click(f, "mnuFileManage")
                 Assert.Contains("Az 16-5a", Colonna(man, "RagioneSociale"))
+                Dim finestra = Sub(frm As Form) CType(MainWindow.Item(f, "mnuWindow"), ToolStripMenuItem).DropDownItems.OfType(Of ToolStripMenuItem).Last(Function(v) v.Text.EndsWith(frm.Text)).PerformClick()
+                finestra(f.MdiChildren.OfType(Of frmHome).Single)
+                Riga("Azienda", "RagioneSociale", "Az 22-3b")
+                finestra(man)
+                Assert.Contains("Az 22-3b", Colonna(man, "RagioneSociale"))
 
                 Using Compila("RagioneSociale", Sub(c) c.Text = "Az 16-5b", True)
                     MainWindow.Click(man, "tbrNew")
                 End Using
                 Dim tv As TreeViewAdv = CType(MainWindow.Item(MainWindow.Item(f, "panArchivio"), "tvStruttura"), TreeViewAdv)
                 Assert.Contains("Az 16-5b", tv.Root.Children.Select(Function(n) CType(n.Tag, BaseNode).Text))
+                man.Seleziona(CType(MainWindow.Scalar("SELECT GUID FROM Azienda WHERE RagioneSociale = 'Az 16-5b'"), Guid))
+                MainWindow.Answering(Sub(frm) frm.DialogResult = DialogResult.Yes, Sub() MainWindow.Click(man, "tbrDel"))
+                Assert.DoesNotContain("Az 16-5b", tv.Root.Children.Select(Function(n) CType(n.Tag, BaseNode).Text))
+
+                ' the project of a machine shown in the archive, selected there
+                WinMan.Current.EnsureVisibleInTree("Macchina", CType(MainWindow.Scalar("SELECT GUIDP_Macchina FROM FascicoloTecnico WHERE GUID = @p0", GruppoS10()), Guid), False, False)
+                tv.SelectedNode = tv.SelectedNode.Parent
+                Dim macchine As frmMan = f.MdiChildren.OfType(Of frmMan)().Single(Function(m) m.Args.ObjectListed = "Macchina")
+                Using Compila("CI", Sub(c) c.Text = "M 22-3c", True)
+                    CType(MainWindow.Item(f, "panArchivio"), frmArchivio).Nuovo()
+                End Using
+                Assert.Equal({"M 16", "M 22-3c"}, Colonna(macchine, "CI"))
             Finally
                 f.Close()
             End Try

@@ -98,6 +98,8 @@ Namespace Core.WinManager
                 If Not CheckAuthorization(frm) Then Return False
                 e.FormResult = frm.ShowDialog(priProprietario)
             End Using
+            ' le finestre gestione aperte mostrano la riga salvata
+            If e.FormResult = DialogResult.OK Then lstFinestre.OfType(Of frmMan)().ToList.ForEach(Sub(m) m.Ricarica())
             Return True
         End Function
 

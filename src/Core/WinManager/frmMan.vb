@@ -104,12 +104,20 @@ Namespace Core.WinManager
         End Sub
 
         ''' <summary>
-        ''' Rilegge le righe dal database.
+        ''' Rilegge le righe dal database; la riga selezionata resta tale.
         ''' </summary>
         Public Sub Ricarica()
+            Dim drv As DataRowView = priRigaSelezionata()
+            Dim gSel As Object = If(drv Is Nothing, Nothing, drv("GUID"))
             dati.Carica(sColonnaPadre, gPadre)
             dvRighe = New DataView(dati.Righe, eArgs.Filter, If(eArgs.Parametro("ORDER"), String.Empty), DataViewRowState.CurrentRows)
             grdRighe.DataSource = dvRighe
+            If gSel IsNot Nothing Then Seleziona(CType(gSel, Guid))
+        End Sub
+
+        ' Portata davanti (menu Finestra, linguetta) mostra le righe come sono ora
+        Private Sub frmMan_Activated(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Activated
+            Ricarica()
         End Sub
 
         ''' <summary>
@@ -131,7 +139,6 @@ Namespace Core.WinManager
 
         Private Sub priApri(ByVal e As OpenProFormEventArgs)
             If WinMan.Current.OpenPRO(e) AndAlso e.FormResult = DialogResult.OK Then
-                Ricarica()
                 Seleziona(e.GUID)
                 ' come un salvataggio dal menu principale, anche gli alberi dei pannelli
                 WinMan.Current.ReloadTree()
@@ -163,6 +170,7 @@ Namespace Core.WinManager
             drv.Row.Delete()
             If Not dati.Salva() Then BaseApp.Current.EventMan.Display()
             Ricarica()
+            WinMan.Current.ReloadTree()
         End Sub
 
         ' Le colonne si generano a ogni collegamento dei dati (anche alla creazione della griglia): le chiavi
