@@ -323,7 +323,7 @@ Public Class WinManTests
                 MainWindow.Click(f, "mnuToolManNorme")
                 Dim man As frmMan = Lista(f, " Tipo <> 'CKL' ")
                 Assert.Contains("EN 16-1", Colonna(man, "CI"))
-                MainWindow.Invoke(man, "priSeleziona", g)
+                man.Seleziona(g)
                 Dim sCI As String = Nothing
                 Using Compila("CI", Sub(c) sCI = c.Text, False)
                     MainWindow.Click(man, "tbrProp")
@@ -415,11 +415,32 @@ Public Class WinManTests
     End Sub
 
     ''' <summary>
-    ''' The company list, given again, shows a company made by File ▸ New ▸ Azienda; one made by its own Nuovo
-    ''' shows in the archive tree.
+    ''' Apri on a standard found by the search box selects it in the standards list, a new one and one already open.
     ''' </summary>
     <Fact>
-    Public Sub CompanyListReloadsWhenGivenAgainAndItsNuovoReloadsTheTree()
+    Public Sub SearchApriSelectsTheStandardInTheStandardsList()
+        Dim sId As String = Guid.NewGuid.ToString("N").Substring(0, 8)
+        Con(Nothing, Sub(f)
+                         Dim gNorme() As Guid = {"A", "B", "C"}.Select(Function(s) HomeTests.Norma("EN " & s & sId, "")).ToArray
+                         MainWindowDataTests.Cerca(f, sId)
+                         Dim g As absHomeGenerator = HomeTests.Generatore(f.MdiChildren.OfType(Of frmHomeSearch).Single)
+                         HomeTests.Attendi(Function() g("results").Contains(gNorme(2).ToString))
+                         For Each gN As Guid In {gNorme(1), gNorme(2)}
+                             Dim m As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(g("results"), "<a href=""([^""]*" & gN.ToString & "[^""]*)"">Apri</a>")
+                             Assert.True(g.Navigate(New Uri(Net.WebUtility.HtmlDecode(m.Groups(1).Value))))
+                             Dim grd As DataGridView = CType(MainWindow.Item(Lista(f, " Tipo <> 'CKL' "), "grdRighe"), DataGridView)
+                             Assert.Equal(gN, CType(grd.SelectedRows.Cast(Of DataGridViewRow).Single.DataBoundItem, DataRowView)("GUID"))
+                         Next
+                     End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' The company list, given again, shows a company made by File ▸ New ▸ Azienda, and brought forward from the
+    ''' Finestra menu one made meanwhile; one made by its own Nuovo shows in the archive tree, and leaves it by its
+    ''' Elimina. The machine list of a project selected in the archive shows a machine made by the archive's Nuovo.
+    ''' </summary>
+    <Fact>
+    Public Sub OpenListsShowTheRowsMadeElsewhereAndTheirChangesReachTheTree()
         Using f As mdiMain = MainWindow.Open()
             Try
                 MainWindow.Click(f, "mnuFileManage")
@@ -429,12 +450,29 @@ Public Class WinManTests
                 End Using
                 MainWindow.Click(f, "mnuFileManage")
                 Assert.Contains("Az 16-5a", Colonna(man, "RagioneSociale"))
+                Dim finestra = Sub(frm As Form) CType(MainWindow.Item(f, "mnuWindow"), ToolStripMenuItem).DropDownItems.OfType(Of ToolStripMenuItem).Last(Function(v) v.Text.EndsWith(frm.Text)).PerformClick()
+                finestra(f.MdiChildren.OfType(Of frmHome).Single)
+                Riga("Azienda", "RagioneSociale", "Az 22-3b")
+                finestra(man)
+                Assert.Contains("Az 22-3b", Colonna(man, "RagioneSociale"))
 
                 Using Compila("RagioneSociale", Sub(c) c.Text = "Az 16-5b", True)
                     MainWindow.Click(man, "tbrNew")
                 End Using
                 Dim tv As TreeViewAdv = CType(MainWindow.Item(MainWindow.Item(f, "panArchivio"), "tvStruttura"), TreeViewAdv)
                 Assert.Contains("Az 16-5b", tv.Root.Children.Select(Function(n) CType(n.Tag, BaseNode).Text))
+                man.Seleziona(CType(MainWindow.Scalar("SELECT GUID FROM Azienda WHERE RagioneSociale = 'Az 16-5b'"), Guid))
+                MainWindow.Answering(Sub(frm) frm.DialogResult = DialogResult.Yes, Sub() MainWindow.Click(man, "tbrDel"))
+                Assert.DoesNotContain("Az 16-5b", tv.Root.Children.Select(Function(n) CType(n.Tag, BaseNode).Text))
+
+                ' the project of a machine shown in the archive, selected there
+                WinMan.Current.EnsureVisibleInTree("Macchina", CType(MainWindow.Scalar("SELECT GUIDP_Macchina FROM FascicoloTecnico WHERE GUID = @p0", GruppoS10()), Guid), False, False)
+                tv.SelectedNode = tv.SelectedNode.Parent
+                Dim macchine As frmMan = f.MdiChildren.OfType(Of frmMan)().Single(Function(m) m.Args.ObjectListed = "Macchina")
+                Using Compila("CI", Sub(c) c.Text = "M 22-3c", True)
+                    CType(MainWindow.Item(f, "panArchivio"), frmArchivio).Nuovo()
+                End Using
+                Assert.Equal({"M 16", "M 22-3c"}, Colonna(macchine, "CI"))
             Finally
                 f.Close()
             End Try

@@ -98,6 +98,8 @@ Namespace Core.WinManager
                 If Not CheckAuthorization(frm) Then Return False
                 e.FormResult = frm.ShowDialog(priProprietario)
             End Using
+            ' le finestre gestione aperte mostrano la riga salvata
+            If e.FormResult = DialogResult.OK Then lstFinestre.OfType(Of frmMan)().ToList.ForEach(Sub(m) m.Ricarica())
             Return True
         End Function
 
@@ -110,6 +112,7 @@ Namespace Core.WinManager
                     If .Object = e.Object AndAlso .ObjectParent = e.ObjectParent AndAlso .Filter = e.Filter AndAlso Object.Equals(.Parametro("GUIDP"), e.Parametro("GUIDP")) Then
                         frm.Ricarica()
                         frm.Activate()
+                        If e.Parametro("GUIDSEL") IsNot Nothing Then frm.Seleziona(CType(e.Parametro("GUIDSEL"), Guid))
                         Return
                     End If
                 End With

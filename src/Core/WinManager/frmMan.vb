@@ -33,7 +33,7 @@ Namespace Core.WinManager
             End If
             InitializeComponent()
             Ricarica()
-            If e.Parametro("GUIDSEL") IsNot Nothing Then priSeleziona(CType(e.Parametro("GUIDSEL"), Guid))
+            If e.Parametro("GUIDSEL") IsNot Nothing Then Seleziona(CType(e.Parametro("GUIDSEL"), Guid))
         End Sub
 
         ''' <summary>
@@ -72,13 +72,14 @@ Namespace Core.WinManager
             panTitolo.Controls.Add(picIcona)
             panTitolo.Controls.Add(labTitolo)
 
-            Dim tbrMan As New ToolStrip
+            ' il nome della barra che la finestra principale unisce alla sua (reMerge)
+            Dim barMain As New ToolStrip With {.Name = "barMain"}
             tbrNew.Text = BaseApp.GetString("Nuovo")
             tbrProp.Text = BaseApp.GetString("Proprietà")
             tbrDel.Text = BaseApp.GetString("Elimina")
             tbrNew.Enabled = Not Object.Equals(eArgs.Parametro("ADMIN.NEW"), False)
             tbrDel.Enabled = Not Object.Equals(eArgs.Parametro("ADMIN.DEL"), False)
-            tbrMan.Items.AddRange(New ToolStripItem() {tbrNew, tbrProp, tbrDel})
+            barMain.Items.AddRange(New ToolStripItem() {tbrNew, tbrProp, tbrDel})
 
             grdRighe.Dock = DockStyle.Fill
             grdRighe.ReadOnly = True
@@ -97,24 +98,35 @@ Namespace Core.WinManager
             End If
 
             Me.Controls.Add(grdRighe)
-            Me.Controls.Add(tbrMan)
+            Me.Controls.Add(barMain)
             Me.Controls.Add(panTitolo)
             Me.ClientSize = New Size(640, 400)
         End Sub
 
         ''' <summary>
-        ''' Rilegge le righe dal database.
+        ''' Rilegge le righe dal database; la riga selezionata resta tale.
         ''' </summary>
         Public Sub Ricarica()
+            Dim drv As DataRowView = priRigaSelezionata()
+            Dim gSel As Object = If(drv Is Nothing, Nothing, drv("GUID"))
             dati.Carica(sColonnaPadre, gPadre)
             dvRighe = New DataView(dati.Righe, eArgs.Filter, If(eArgs.Parametro("ORDER"), String.Empty), DataViewRowState.CurrentRows)
             grdRighe.DataSource = dvRighe
+            If gSel IsNot Nothing Then Seleziona(CType(gSel, Guid))
         End Sub
 
-        Private Sub priSeleziona(ByVal gGUID As Guid)
+        ' Portata davanti (menu Finestra, linguetta) mostra le righe come sono ora
+        Private Sub frmMan_Activated(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Activated
+            Ricarica()
+        End Sub
+
+        ''' <summary>
+        ''' Seleziona la riga con il GUID dato (il parametro GUIDSEL), rendendola corrente.
+        ''' </summary>
+        Public Sub Seleziona(ByVal gGUID As Guid)
             For Each r As DataGridViewRow In grdRighe.Rows
                 If CType(r.DataBoundItem, DataRowView)("GUID").Equals(gGUID) Then
-                    r.Selected = True
+                    grdRighe.CurrentCell = r.Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
                     Exit For
                 End If
             Next
@@ -127,8 +139,7 @@ Namespace Core.WinManager
 
         Private Sub priApri(ByVal e As OpenProFormEventArgs)
             If WinMan.Current.OpenPRO(e) AndAlso e.FormResult = DialogResult.OK Then
-                Ricarica()
-                priSeleziona(e.GUID)
+                Seleziona(e.GUID)
                 ' come un salvataggio dal menu principale, anche gli alberi dei pannelli
                 WinMan.Current.ReloadTree()
             End If
@@ -159,6 +170,7 @@ Namespace Core.WinManager
             drv.Row.Delete()
             If Not dati.Salva() Then BaseApp.Current.EventMan.Display()
             Ricarica()
+            WinMan.Current.ReloadTree()
         End Sub
 
         ' Le colonne si generano a ogni collegamento dei dati (anche alla creazione della griglia): le chiavi
