@@ -270,6 +270,10 @@ Public Class MainWindowLayoutTests
             MainWindow.Click(f, "mnuFileManage")
             Dim man As frmMan = f.MdiChildren.OfType(Of frmMan).Single
             Assert.Contains(CType(MainWindow.Item(man, "tbrNew"), ToolStripItem), bar.Items.Cast(Of ToolStripItem))
+            MainWindow.Click(f, "mnuToolManPericoli")
+            Dim doc As frmDoc = f.MdiChildren.OfType(Of frmDoc).Single
+            Assert.Contains(CType(MainWindow.Item(doc, "tbrSave"), ToolStripItem), bar.Items.Cast(Of ToolStripItem))
+            doc.Close()
             CType(MainWindow.Item(f, "mnuWindow"), ToolStripMenuItem).DropDownItems.OfType(Of ToolStripMenuItem).Last(Function(v) v.Text.EndsWith(home.Text)).PerformClick()
             Application.DoEvents()
             Assert.Contains(tbr, bar.Items.Cast(Of ToolStripItem))

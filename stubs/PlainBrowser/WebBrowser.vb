@@ -183,6 +183,7 @@ Namespace PlainBrowser
             If sbRiga.ToString.Trim <> String.Empty Then
                 Dim r As New priRiga(Me)
                 r.AutoSize = True
+                r.UseMnemonic = False
                 r.MaximumSize = New Size(ClientSize.Width - SystemInformation.VerticalScrollBarWidth - 10, 0)
                 If iLivello > 0 Then r.Font = New Font(Font.FontFamily, Font.Size * (1.7F - iLivello / 10.0F), FontStyle.Bold)
                 r.Text = Regex.Replace(sbRiga.ToString, "\| $", String.Empty)

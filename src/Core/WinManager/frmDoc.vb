@@ -57,7 +57,8 @@ Namespace Core.WinManager
             Me.Text = BaseApp.GetString(sOggetto)
             Me.TabText = Me.Text
 
-            Dim tbrDoc As New ToolStrip
+            ' il nome della barra che la finestra principale unisce alla sua (reMerge)
+            Dim tbrDoc As New ToolStrip With {.Name = "barMain"}
             tbrSave.Text = BaseApp.GetString("Salva")
             tbrDel.Text = BaseApp.GetString("Elimina")
             tbrDoc.Items.AddRange(New ToolStripItem() {tbrSave, tbrDel})
