@@ -27,42 +27,32 @@ Public Class ExpImpTests
         For Each s As String In {"A", "P", "M", "M2", "F1", "F2", "S", "V", "RC", "RP", "RR", "C", "H", "N", "R", "MN", "B", "RA"}
             g(s) = Guid.NewGuid()
         Next
-        Esegui("INSERT INTO Azienda (GUID, CI, RagioneSociale) VALUES (@p0, @p1, 'Officine Test')", g("A"), "AZ-" & g("A").ToString.Substring(0, 8))
-        Esegui("INSERT INTO AziendaLogo (GUID, Logo) VALUES (@p0, @p1)", g("A"), New Byte() {1, 2, 3})
-        Esegui("INSERT INTO Progetto (GUID, GUIDP_Azienda, CI, flLinea) VALUES (@p0, @p1, 'Linea 1', 0)", g("P"), g("A"))
-        Esegui("INSERT INTO Macchina (GUID, GUIDP_Progetto, CI, DS, Anno, flLinea) VALUES (@p0, @p1, @p2, 'Pressa idraulica', 2020, 0)", g("M"), g("P"), "MAC-" & g("M").ToString.Substring(0, 8))
-        Esegui("INSERT INTO Macchina (GUID, GUIDP_Progetto, CI, DS, Anno, flLinea) VALUES (@p0, @p1, @p2, 'Robot di saldatura', 2021, 0)", g("M2"), g("P"), "MAC-" & g("M2").ToString.Substring(0, 8))
-        Esegui("INSERT INTO FascicoloTecnico (GUID, GUIDP_Macchina, Tipo, CI, Titolo, NodoSX, NodoDX) VALUES (@p0, @p1, 'S10', '1', 'Analisi dei rischi', 1, 4)", g("F1"), g("M"))
-        Esegui("INSERT INTO FascicoloTecnico (GUID, GUIDP_Macchina, Tipo, CI, Titolo, NodoSX, NodoDX) VALUES (@p0, @p1, 'AS1', '1.1', 'Scheda pressa', 2, 3)", g("F2"), g("M"))
-        Esegui("INSERT INTO docFTAS (GUID, GUIDP_Norma, CI, Titolo) VALUES (@p0, @p1, '1.1', 'Scheda pressa')", g("F2"), g("N"))
-        Esegui("INSERT INTO docFTASScheda (GUID, GUIDP_DOC, GUIDP_Requisito, CI, Ordine) VALUES (@p0, @p1, @p2, 'Req 1', 1)", g("S"), g("F2"), g("R"))
-        Esegui("INSERT INTO docFTASSchedaVR (GUID, GUIDP_DOC, CI, Rischio) VALUES (@p0, @p1, 'Schiacciamento', 3)", g("V"), g("S"))
-        Esegui("INSERT INTO relVRCartello (GUID, GUIDP_VR, GUIDP_Cartello) VALUES (@p0, @p1, @p2)", g("RC"), g("V"), g("C"))
-        Esegui("INSERT INTO relVRPericolo (GUID, GUIDP_VR, GUIDP_Pericolo) VALUES (@p0, @p1, @p2)", g("RP"), g("V"), g("H"))
-        Esegui("INSERT INTO relVRRequisito (GUID, GUIDP_VR, GUIDP_Requisito) VALUES (@p0, @p1, @p2)", g("RR"), g("V"), g("R"))
-        Esegui("INSERT INTO norCartello (GUID, CI, DS, Immagine) VALUES (@p0, @p1, 'Obbligo guanti', @p2)", g("C"), "CAR-" & g("C").ToString.Substring(0, 8), New Byte() {9, 8, 7})
-        Esegui("INSERT INTO norPericolo (GUID, CI, DS) VALUES (@p0, 'PER-1', 'Schiacciamento')", g("H"))
-        Esegui("INSERT INTO Norma (GUID, CI, Titolo, Tipo, SYS) VALUES (@p0, @p1, 'Sicurezza del macchinario', 'A', 0)", g("N"), "EN-" & g("N").ToString.Substring(0, 8))
-        Esegui("INSERT INTO Requisito (GUID, GUIDP_Norma, CI, Titolo) VALUES (@p0, @p1, '5.1', 'Ripari')", g("R"), g("N"))
-        Esegui("INSERT INTO relMacchinaNorma (GUID, GUIDP_Macchina, GUIDP_Norma) VALUES (@p0, @p1, @p2)", g("MN"), g("M"), g("N"))
-        Esegui("INSERT INTO fraBLOB (GUID, CI, Estensione, Dati) VALUES (@p0, 'foto.png', 'png', @p1)", g("B"), New Byte() {4, 5, 6})
-        Esegui("INSERT INTO relRTFAllegato (GUID, GUIDP_RTF, GUIDP_BLOB) VALUES (@p0, @p1, @p2)", g("RA"), g("F2"), g("B"))
+        Sql("INSERT INTO Azienda (GUID, CI, RagioneSociale) VALUES (@p0, @p1, 'Officine Test')", g("A"), "AZ-" & g("A").ToString.Substring(0, 8))
+        Sql("INSERT INTO AziendaLogo (GUID, Logo) VALUES (@p0, @p1)", g("A"), New Byte() {1, 2, 3})
+        Sql("INSERT INTO Progetto (GUID, GUIDP_Azienda, CI, flLinea) VALUES (@p0, @p1, 'Linea 1', 0)", g("P"), g("A"))
+        Sql("INSERT INTO Macchina (GUID, GUIDP_Progetto, CI, DS, Anno, flLinea) VALUES (@p0, @p1, @p2, 'Pressa idraulica', 2020, 0)", g("M"), g("P"), "MAC-" & g("M").ToString.Substring(0, 8))
+        Sql("INSERT INTO Macchina (GUID, GUIDP_Progetto, CI, DS, Anno, flLinea) VALUES (@p0, @p1, @p2, 'Robot di saldatura', 2021, 0)", g("M2"), g("P"), "MAC-" & g("M2").ToString.Substring(0, 8))
+        Sql("INSERT INTO FascicoloTecnico (GUID, GUIDP_Macchina, Tipo, CI, Titolo, NodoSX, NodoDX) VALUES (@p0, @p1, 'S10', '1', 'Analisi dei rischi', 1, 4)", g("F1"), g("M"))
+        Sql("INSERT INTO FascicoloTecnico (GUID, GUIDP_Macchina, Tipo, CI, Titolo, NodoSX, NodoDX) VALUES (@p0, @p1, 'AS1', '1.1', 'Scheda pressa', 2, 3)", g("F2"), g("M"))
+        Sql("INSERT INTO docFTAS (GUID, GUIDP_Norma, CI, Titolo) VALUES (@p0, @p1, '1.1', 'Scheda pressa')", g("F2"), g("N"))
+        Sql("INSERT INTO docFTASScheda (GUID, GUIDP_DOC, GUIDP_Requisito, CI, Ordine) VALUES (@p0, @p1, @p2, 'Req 1', 1)", g("S"), g("F2"), g("R"))
+        Sql("INSERT INTO docFTASSchedaVR (GUID, GUIDP_DOC, CI, Rischio) VALUES (@p0, @p1, 'Schiacciamento', 3)", g("V"), g("S"))
+        Sql("INSERT INTO relVRCartello (GUID, GUIDP_VR, GUIDP_Cartello) VALUES (@p0, @p1, @p2)", g("RC"), g("V"), g("C"))
+        Sql("INSERT INTO relVRPericolo (GUID, GUIDP_VR, GUIDP_Pericolo) VALUES (@p0, @p1, @p2)", g("RP"), g("V"), g("H"))
+        Sql("INSERT INTO relVRRequisito (GUID, GUIDP_VR, GUIDP_Requisito) VALUES (@p0, @p1, @p2)", g("RR"), g("V"), g("R"))
+        Sql("INSERT INTO norCartello (GUID, CI, DS, Immagine) VALUES (@p0, @p1, 'Obbligo guanti', @p2)", g("C"), "CAR-" & g("C").ToString.Substring(0, 8), New Byte() {9, 8, 7})
+        Sql("INSERT INTO norPericolo (GUID, CI, DS) VALUES (@p0, 'PER-1', 'Schiacciamento')", g("H"))
+        Sql("INSERT INTO Norma (GUID, CI, Titolo, Tipo, SYS) VALUES (@p0, @p1, 'Sicurezza del macchinario', 'A', 0)", g("N"), "EN-" & g("N").ToString.Substring(0, 8))
+        Sql("INSERT INTO Requisito (GUID, GUIDP_Norma, CI, Titolo) VALUES (@p0, @p1, '5.1', 'Ripari')", g("R"), g("N"))
+        Sql("INSERT INTO relMacchinaNorma (GUID, GUIDP_Macchina, GUIDP_Norma) VALUES (@p0, @p1, @p2)", g("MN"), g("M"), g("N"))
+        Sql("INSERT INTO fraBLOB (GUID, CI, Estensione, Dati) VALUES (@p0, 'foto.png', 'png', @p1)", g("B"), New Byte() {4, 5, 6})
+        Sql("INSERT INTO relRTFAllegato (GUID, GUIDP_RTF, GUIDP_BLOB) VALUES (@p0, @p1, @p2)", g("RA"), g("F2"), g("B"))
         For Each k As String In g.Keys
-            Esegui("INSERT INTO Statistiche (GUID, dtCreazione, dtModifica, ContatoreModifiche) VALUES (@p0, @p1, @p1, 1)", g(k), New Date(2024, 1, 1))
+            Sql("INSERT INTO Statistiche (GUID, dtCreazione, dtModifica, ContatoreModifiche) VALUES (@p0, @p1, @p1, 1)", g(k), New Date(2024, 1, 1))
         Next
     End Sub
 
 #Region "Aiuti"
-    Private Shared Sub Esegui(ByVal sSQL As String, ByVal ParamArray valori() As Object)
-        Using cn As SqlConnection = BaseApp.Current.ConnectionMan.MyConnection("Tests"), cmd As New SqlCommand(sSQL, cn)
-            For i As Integer = 0 To valori.Length - 1
-                cmd.Parameters.AddWithValue("@p" & i, valori(i))
-            Next
-            cn.Open()
-            cmd.ExecuteNonQuery()
-        End Using
-    End Sub
-
     Private Shared Function Leggi(ByVal sSQL As String, ByVal ParamArray valori() As Object) As DataTable
         Dim dt As New DataTable
         Using da As New SqlDataAdapter(sSQL, BaseApp.Current.ConnectionMan.MyConnection("Tests"))
@@ -93,7 +83,7 @@ Public Class ExpImpTests
     Private Sub Svuota()
         For Each t As String In arrTabelle
             For Each k As String In g.Keys
-                Esegui("DELETE FROM " & t & " WHERE GUID = @p0", g(k))
+                Sql("DELETE FROM " & t & " WHERE GUID = @p0", g(k))
             Next
         Next
     End Sub

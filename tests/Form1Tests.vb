@@ -33,16 +33,6 @@ Public Class Form1Tests
         Application.DoEvents()
     End Sub
 
-    Private Shared Sub Esegui(ByVal sSQL As String, ByVal ParamArray args() As Object)
-        Using cn As SqlConnection = BaseApp.Current.ConnectionMan.MyConnection("Tests"), cmd As New SqlCommand(sSQL, cn)
-            For i As Integer = 0 To args.Length - 1
-                cmd.Parameters.AddWithValue("@p" & i, args(i))
-            Next
-            cn.Open()
-            cmd.ExecuteNonQuery()
-        End Using
-    End Sub
-
     ''' <summary>
     ''' Closes every other modal window (message boxes, dialogs), keeping the texts it shows.
     ''' </summary>
@@ -93,8 +83,8 @@ Public Class Form1Tests
         Directory.CreateDirectory(sC)
         ' the schema seeds the global GUID of 98/37/CE
         Dim gNorma As Guid = BaseApp.Current.GlobalGUID("98/37/CE"), gAz As Guid = Guid.NewGuid, gPr As Guid = Guid.NewGuid
-        Esegui("INSERT INTO Norma (GUID, CI, Tipo) VALUES (@p0, @p1, 'DIR')", gNorma, "98/37/CE")
-        Esegui("INSERT INTO Azienda (GUID, RagioneSociale) VALUES (@p0, @p1)", gAz, "Alfa")
+        Sql("INSERT INTO Norma (GUID, CI, Tipo) VALUES (@p0, @p1, 'DIR')", gNorma, "98/37/CE")
+        Sql("INSERT INTO Azienda (GUID, RagioneSociale) VALUES (@p0, @p1)", gAz, "Alfa")
         Using tmr As New Timer With {.Interval = 200}
             AddHandler tmr.Tick, AddressOf Chiudi
             tmr.Start()
@@ -154,8 +144,8 @@ Public Class Form1Tests
 
                 ' the template technical-file rows in English written with their schema
                 Dim gEN As Guid = Guid.NewGuid, gIT As Guid = Guid.NewGuid
-                Esegui("INSERT INTO FascicoloTecnico (GUID, CI, Localizzazione) VALUES (@p0, 'F1-EN', 'EN')", gEN)
-                Esegui("INSERT INTO FascicoloTecnico (GUID, CI, Localizzazione) VALUES (@p0, 'F1-IT', 'IT')", gIT)
+                Sql("INSERT INTO FascicoloTecnico (GUID, CI, Localizzazione) VALUES (@p0, 'F1-EN', 'EN')", gEN)
+                Sql("INSERT INTO FascicoloTecnico (GUID, CI, Localizzazione) VALUES (@p0, 'F1-IT', 'IT')", gIT)
                 Premi(f, "Button28")
                 Assert.Contains(mTesti, Function(s) s.Contains("Esportazione completata"))
                 Dim sFT As String = File.ReadAllText(Path.Combine(sC, "FascicoloTecnico.en.xml"))

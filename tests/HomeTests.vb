@@ -12,16 +12,6 @@ Imports Jallavik.Macchine.Core.WinManager
 ''' </summary>
 Public Class HomeTests
 
-    Friend Shared Sub Sql(ByVal sSql As String, ByVal ParamArray valori() As Object)
-        Using cn As SqlConnection = BaseApp.Current.ConnectionMan.MyConnection("Tests"), cmd As New SqlCommand(sSql, cn)
-            For i As Integer = 0 To valori.Length - 1
-                cmd.Parameters.AddWithValue("@p" & i, valori(i))
-            Next
-            cn.Open()
-            cmd.ExecuteNonQuery()
-        End Using
-    End Sub
-
     Friend Shared Function Macchina(ByVal sCI As String, ByVal sStato As String) As Guid
         Dim g As Guid = Guid.NewGuid
         Sql("INSERT INTO Macchina (GUID, CI, Tipo, Stato) VALUES (@p0, @p1, 'M1', @p2)", g, sCI, sStato)
@@ -121,10 +111,10 @@ Public Class HomeTests
     Friend Shared Function MacchinaConFascicolo(ByVal sId As String) As Guid
         Dim g As Guid = Macchina("Pressa " & sId, "LAV")
         Dim sql As String = "INSERT INTO FascicoloTecnico (GUID, GUIDP_Macchina, Tipo, CI, Titolo, Stato, NodoSX, NodoDX) VALUES (@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7)"
-        HomeTests.Sql(sql, Guid.NewGuid, g, "FT2", "0", "Fascicolo " & sId, DBNull.Value, 1, 8)
-        HomeTests.Sql(sql, Guid.NewGuid, g, "S10", "1", "Descrizione " & sId, DBNull.Value, 2, 5)
-        HomeTests.Sql(sql, Guid.NewGuid, g, DBNull.Value, "1.1", "Schemi " & sId, DBNull.Value, 3, 4)
-        HomeTests.Sql(sql, Guid.NewGuid, g, "S20", "2", "Nascosta " & sId, "HID", 6, 7)
+        MainWindow.Sql(sql, Guid.NewGuid, g, "FT2", "0", "Fascicolo " & sId, DBNull.Value, 1, 8)
+        MainWindow.Sql(sql, Guid.NewGuid, g, "S10", "1", "Descrizione " & sId, DBNull.Value, 2, 5)
+        MainWindow.Sql(sql, Guid.NewGuid, g, DBNull.Value, "1.1", "Schemi " & sId, DBNull.Value, 3, 4)
+        MainWindow.Sql(sql, Guid.NewGuid, g, "S20", "2", "Nascosta " & sId, "HID", 6, 7)
         Return g
     End Function
 
