@@ -195,8 +195,7 @@ Public Class ArchivioTests
     Public Sub FilterAndGroupingOptionsPersist()
         Seed()
         Dim frm As frmArchivio = NuovoArchivio(New List(Of OpenFormEventArgs))
-        Dim t As Type = GetType(frmArchivio).Assembly.GetType("Jallavik.Macchine.My.MySettings")
-        Dim settings As Configuration.ApplicationSettingsBase = CType(t.GetProperty("Default").GetValue(Nothing, Nothing), Configuration.ApplicationSettingsBase)
+        Dim settings As Configuration.ApplicationSettingsBase = MainWindow.Settings
         Dim boFiltro As Boolean = CBool(settings("frmArchivioShowFilter"))
 
         CType(Ctl(frm, "mnuShowFilter"), ToolStripMenuItem).PerformClick()

@@ -150,10 +150,20 @@ Public Module MainWindow
         Return u
     End Function
 
+    ' ----- The program's own settings (My.Settings) -----
+    Public ReadOnly Property Settings() As Configuration.ApplicationSettingsBase
+        Get
+            Return CType(GetType(mdiMain).Assembly.GetType("Jallavik.Macchine.My.MySettings").GetProperty("Default").GetValue(Nothing, Nothing), Configuration.ApplicationSettingsBase)
+        End Get
+    End Property
+
     ' ----- The main window opened with u as the current user; the administrator comes back after -----
     Public Sub Con(ByVal u As clUtente, ByVal azione As Action(Of mdiMain))
         TestApp.Start()
         If u IsNot Nothing Then clUtente.CurrentUser = u
+        ' logged in as the program does: the user's name (CI) in the settings
+        Dim sNome As Object = settings("UtenteDS")
+        settings("UtenteDS") = clUtente.CurrentUser.Campi("CI")
         Try
             Using f As mdiMain = MainWindow.Open()
                 Try
@@ -166,6 +176,7 @@ Public Module MainWindow
             End Using
         Finally
             BaseApp.Current.EventMan.AutoReply = clEvent.MsgBoxResult.Ok
+            settings("UtenteDS") = sNome
             clUtente.CurrentUser = New clUtente(Nothing)
             TestApp.Start()
         End Try
