@@ -199,6 +199,8 @@ Partial Public Class mdiMain
                 ' saved layout.
                 panArchivio.DockPanel = Nothing
                 panNormativa.DockPanel = Nothing
+                panCheckList.DockPanel = Nothing
+                panFileSharing.DockPanel = Nothing
                 For Each dc As IDockContent In DockPanel.Documents
                     dc.DockHandler.Close()
                 Next

@@ -94,6 +94,25 @@ Public Class MainWindowLayoutTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' With the panels docked as at the start, Window > Last session gives each its tab again, in the saved order and
+    ''' all in view (the hidden file-sharing panel scrolled them).
+    ''' </summary>
+    <Fact>
+    Public Sub LastSessionBringsBackEveryDockedPanelInItsPlace()
+        File.Delete(Path.Combine(Application.StartupPath, "DockPanel.config"))
+        Using f As mdiMain = MainWindow.Open()
+            f.Close()
+        End Using
+        Using f As mdiMain = MainWindow.Open()
+            MainWindow.Click(f, "mnuWindowLastSession")
+            Dim schede As TabControl = CType(CType(MainWindow.Item(f, "panArchivio"), Control).Parent.Parent, TabControl)
+            Assert.Equal({"panArchivio", "panNormativa", "panCheckList"}.Select(Function(s) CType(MainWindow.Item(f, s), Control)), schede.TabPages.Cast(Of TabPage).Select(Function(p) p.Controls(0)))
+            Assert.True(schede.GetTabRect(0).Left >= 0)
+            f.Close()
+        End Using
+    End Sub
+
     <Fact>
     Public Sub NewOpensThePropertiesOfANewObject()
         Using f As mdiMain = MainWindow.Open()

@@ -207,9 +207,11 @@ Namespace Jallavik.Framework.UI.Docking
             Dim tab As TabControl = TryCast(pag.Parent, TabControl)
             If tab Is Nothing Then Return
             tab.TabPages.Remove(pag)
-            ' Mono leaves hidden the page it selects in place of the one taken away: it is selected again.
+            ' Mono leaves hidden the page it selects in place of the one taken away: it is selected again. Nor does it
+            ' scroll the tabs back when the last one goes: the first is selected on the way, so that they show from it.
             Dim i As Integer = tab.SelectedIndex
             tab.SelectedIndex = -1
+            If tab.TabCount > 0 Then tab.SelectedIndex = 0
             If tab.TabCount > 0 Then tab.SelectedIndex = Math.Max(0, Math.Min(i, tab.TabCount - 1))
         End Sub
 
