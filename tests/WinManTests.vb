@@ -163,18 +163,26 @@ Public Class WinManTests
 
     ''' <summary>
     ''' A machine's technical file as WinMan opens it: the grid's new row clicked and left blank (a section's Stato
-    ''' has a default) is not saved by Salva.
+    ''' has a default) is not saved by Salva; a section added is, and shows under the machine expanded in the archive.
     ''' </summary>
     <Fact>
-    Public Sub DocFormSavesNoBlankRowOfATechnicalFile()
+    Public Sub DocFormSavesNoBlankRowOfATechnicalFileAndTheArchiveShowsItsNewSection()
         Using f As mdiMain = MainWindow.Open()
             Try
                 Dim gMacchina As Guid = CType(Sql("SELECT GUIDP_Macchina FROM FascicoloTecnico WHERE GUID = @p0", GruppoS10()), Guid)
+                WinMan.Current.EnsureVisibleInTree("Macchina", gMacchina, False, True)
                 WinMan.Current.OpenDOC(New OpenDocFormEventArgs("FascicoloTecnico", gMacchina))
                 Dim frm As frmDoc = f.MdiChildren.OfType(Of frmDoc)().Single(Function(d) d.Oggetto = "FascicoloTecnico")
                 ClickNewRow(frm, "CI")
                 MainWindow.Click(frm, "tbrSave")
                 Assert.Equal(1, CInt(Sql("SELECT COUNT(*) FROM FascicoloTecnico WHERE GUIDP_Macchina = @p0", gMacchina)))
+                Dim dr As DataRow = frm.Righe.NewRow
+                dr("Tipo") = "S20" : dr("CI") = "Sezione 20" : dr("NodoSX") = 3 : dr("NodoDX") = 4
+                frm.Righe.Rows.Add(dr)
+                MainWindow.Click(frm, "tbrSave")
+                WinMan.Current.EnsureVisibleInTree("FascicoloTecnico", CType(dr("GUID"), Guid), False, False)
+                Dim tv As TreeViewAdv = CType(MainWindow.Item(MainWindow.Item(f, "panArchivio"), "tvStruttura"), TreeViewAdv)
+                Assert.Equal(dr("GUID"), CType(tv.SelectedNode.Tag, BaseNode).GUID)
             Finally
                 f.Close()
             End Try

@@ -232,11 +232,11 @@ Namespace Core.WinManager
 #Region " Albero "
 
         ''' <summary>
-        ''' Ricarica gli alberi di tutti i pannelli.
+        ''' Ricarica gli alberi di tutti i pannelli, o di quelli che mostrano l'oggetto.
         ''' </summary>
-        Public Sub ReloadTree()
+        Public Sub ReloadTree(Optional ByVal sOggetto As String = "*", Optional ByVal gGUID As Guid = Nothing)
             For Each h As IWinManagerHelper In lstHelpers.ToArray
-                h.ReloadTree("*", Guid.Empty)
+                h.ReloadTree(sOggetto, gGUID)
             Next
         End Sub
 

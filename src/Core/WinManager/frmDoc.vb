@@ -100,6 +100,8 @@ Namespace Core.WinManager
             priConfermaModifica()
             UpdateItem = dati.Salva()
             priCollega()
+            ' gli alberi dei pannelli mostrano le righe salvate
+            If UpdateItem Then WinMan.Current.ReloadTree(sOggetto, gGUID)
         End Function
 
         ' Porta nella tabella la cella e la riga in modifica nella griglia, che resta staccata
