@@ -150,11 +150,15 @@ Public Class WinManTests
                 MainWindow.Click(f, "mnuToolManPericoli")
                 Dim frm As frmDoc = f.MdiChildren.OfType(Of frmDoc)().Single(Function(d) d.Oggetto = "norPericolo")
                 Dim grd As DataGridView = CType(MainWindow.Item(frm, "grdRighe"), DataGridView)
-                grd.Rows.Cast(Of DataGridViewRow).Single(Function(r) Not r.IsNewRow AndAlso CType(r.DataBoundItem, DataRowView)("GUID").Equals(g(0))).Selected = True
+                ' the last row, clicked on its header, holding the current cell
+                frm.Seleziona(g(1))
+                Dim r As Rectangle = grd.GetCellDisplayRectangle(-1, grd.CurrentRow.Index, False)
+                MainWindow.Invoke(grd, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, r.X + 5, r.Y + 5, 0))
+                MainWindow.Invoke(grd, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, r.X + 5, r.Y + 5, 0))
                 MainWindow.Click(frm, "tbrDel")
                 MainWindow.Click(frm, "tbrSave")
-                Assert.Equal(0, CInt(Sql("SELECT COUNT(*) FROM norPericolo WHERE GUID = @p0", g(0))))
-                Assert.Equal(1, CInt(Sql("SELECT COUNT(*) FROM norPericolo WHERE GUID = @p0", g(1))))
+                Assert.Equal(1, CInt(Sql("SELECT COUNT(*) FROM norPericolo WHERE GUID = @p0", g(0))))
+                Assert.Equal(0, CInt(Sql("SELECT COUNT(*) FROM norPericolo WHERE GUID = @p0", g(1))))
             Finally
                 f.Close()
             End Try

@@ -160,7 +160,10 @@ Namespace Core.WinManager
 
         Private Sub tbrDel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles tbrDel.Click
             ' si cancellano le righe dei dati (la griglia di Mono, togliendo le sue, le lascia) e le restanti tornano in una griglia nuova
-            For Each drv As DataRowView In (From r As DataGridViewRow In grdRighe.SelectedRows Where Not r.IsNewRow Select r.DataBoundItem).ToList
+            ' la cella corrente si lascia prima: su una riga tolta, Mono non la lascia più
+            Dim drvCancella = (From r As DataGridViewRow In grdRighe.SelectedRows Where Not r.IsNewRow Select r.DataBoundItem).ToList
+            grdRighe.CurrentCell = Nothing
+            For Each drv As DataRowView In drvCancella
                 drv.Delete()
             Next
             priCollega()
