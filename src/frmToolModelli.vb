@@ -24,9 +24,33 @@ Public Class frmToolModelli
         adpModelli.DeleteCommand.Parameters.Add("@GUID", SqlDbType.UniqueIdentifier, 0, "GUID").SourceVersion = DataRowVersion.Original
 
         adpModelli.Fill(tabModelli)
+        priCollega()
+    End Sub
+
+    ' I modelli tornano in una griglia nuova: quella di Mono, dopo le righe in più che aggiunge, non mostra più la riga nuova
+    Private Sub priCollega()
+        grdModelli.DataSource = Nothing
+        Me.BindingContext(tabModelli).CancelCurrentEdit()
+        Me.Controls.Remove(grdModelli)
+        grdModelli.Dispose()
+        grdModelli = New DataGridView With {.Dock = DockStyle.Fill}
+        Me.Controls.Add(grdModelli)
+        grdModelli.BringToFront()
         grdModelli.DataSource = tabModelli
         grdModelli.Columns("GUID").Visible = False
         grdModelli.Columns("Testo").AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
+    End Sub
+
+    ' La riga aggiunta cliccando la riga nuova entra subito nella tabella, e la si scrive in una griglia nuova: quella di Mono,
+    ' chiudendo la modifica della sua riga nuova, ne aggiunge un'altra mentre la toglie e si ferma
+    Private Sub grdModelli_UserAddedRow(sender As Object, e As DataGridViewRowEventArgs) Handles grdModelli.UserAddedRow
+        Dim iColonna As Integer = grdModelli.CurrentCellAddress.X
+        Me.BeginInvoke(New MethodInvoker(Sub()
+                                             Me.BindingContext(tabModelli).EndCurrentEdit()
+                                             priCollega()
+                                             grdModelli.CurrentCell = grdModelli(iColonna, grdModelli.RowCount - 2)
+                                             grdModelli.Focus()
+                                         End Sub))
     End Sub
 
     Private Sub tabModelli_TableNewRow(sender As Object, e As DataTableNewRowEventArgs) Handles tabModelli.TableNewRow
@@ -47,8 +71,7 @@ Public Class frmToolModelli
         Catch ex As Exception
             BaseApp.Current.EventMan.Generate(ex)
             BaseApp.Current.EventMan.Display()
-            grdModelli.DataSource = tabModelli
-            grdModelli.Columns("GUID").Visible = False
+            priCollega()
         End Try
     End Sub
 

@@ -215,6 +215,30 @@ Public Class MainWindowLayoutTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Two models typed one after the other in the grid's new row (cell, edit, text), as the user types them, are both saved.
+    ''' </summary>
+    <Fact>
+    Public Sub TwoTextModelsTypedInTheGridAreBothSaved()
+        Using f As mdiMain = MainWindow.Open()
+            Modelli(f, Sub(t)
+                           Dim frm As frmToolModelli = Application.OpenForms.OfType(Of frmToolModelli)().Single
+                           For Each s() As String In {New String() {"Saluto", "Cordiali saluti"}, New String() {"Oggetto", "Verifica annuale"}}
+                               For i As Integer = 0 To 1
+                                   Dim grd As DataGridView = CType(MainWindow.Item(frm, "grdModelli"), DataGridView)
+                                   grd.CurrentCell = grd({"Nome", "Testo"}(i), If(i = 0, grd.NewRowIndex, grd.CurrentCellAddress.Y))
+                                   grd.BeginEdit(True)
+                                   grd.EditingControl.Text = s(i)
+                                   Application.DoEvents()
+                               Next
+                           Next
+                       End Sub)
+            Assert.Equal("Cordiali saluti", MainWindow.Scalar("SELECT Testo FROM Modelli WHERE Nome = 'Saluto'"))
+            Assert.Equal("Verifica annuale", MainWindow.Scalar("SELECT Testo FROM Modelli WHERE Nome = 'Oggetto'"))
+            f.Close()
+        End Using
+    End Sub
+
     <Fact>
     Public Sub UserSettingsAreSavedOnCloseAndReadBack()
         Const sDato As String = "CEM447.ThemeManager.Custom.Theme"
