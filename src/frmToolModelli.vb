@@ -60,10 +60,10 @@ Public Class frmToolModelli
     Private Sub buOk_Click(sender As Object, e As EventArgs) Handles buOk.Click
         grdModelli.EndEdit()
         Me.BindingContext(tabModelli).EndCurrentEdit()
-        ' le righe nuove lasciate vuote nella griglia non sono modelli (staccata, la griglia di Mono non ne aggiunge altre)
+        ' le righe nuove lasciate vuote (o svuotate) nella griglia non sono modelli (staccata, la griglia di Mono non ne aggiunge altre)
         grdModelli.DataSource = Nothing
         For Each dr As DataRow In tabModelli.Select(String.Empty, String.Empty, DataViewRowState.Added)
-            If dr.IsNull("Nome") AndAlso dr.IsNull("Testo") Then dr.Delete()
+            If dr("Nome").ToString & dr("Testo").ToString = String.Empty Then dr.Delete()
         Next
         Try
             adpModelli.Update(tabModelli)
