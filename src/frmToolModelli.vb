@@ -29,14 +29,7 @@ Public Class frmToolModelli
 
     ' I modelli tornano in una griglia nuova: quella di Mono, dopo le righe in più che aggiunge, non mostra più la riga nuova
     Private Sub priCollega()
-        grdModelli.DataSource = Nothing
-        Me.BindingContext(tabModelli).CancelCurrentEdit()
-        Me.Controls.Remove(grdModelli)
-        grdModelli.Dispose()
-        grdModelli = New DataGridView With {.Dock = DockStyle.Fill}
-        Me.Controls.Add(grdModelli)
-        grdModelli.BringToFront()
-        grdModelli.DataSource = tabModelli
+        grdModelli = Core.WinManager.frmDoc.NuovaGriglia(Me, grdModelli, tabModelli)
         grdModelli.Columns("GUID").Visible = False
         grdModelli.Columns("Testo").AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
     End Sub

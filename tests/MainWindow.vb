@@ -162,8 +162,8 @@ Public Module MainWindow
         TestApp.Start()
         If u IsNot Nothing Then clUtente.CurrentUser = u
         ' logged in as the program does: the user's name (CI) in the settings
-        Dim sNome As Object = settings("UtenteDS")
-        settings("UtenteDS") = clUtente.CurrentUser.Campi("CI")
+        Dim sNome As Object = Settings("UtenteDS")
+        Settings("UtenteDS") = clUtente.CurrentUser.Campi("CI")
         Try
             Using f As mdiMain = MainWindow.Open()
                 Try
@@ -176,7 +176,7 @@ Public Module MainWindow
             End Using
         Finally
             BaseApp.Current.EventMan.AutoReply = clEvent.MsgBoxResult.Ok
-            settings("UtenteDS") = sNome
+            Settings("UtenteDS") = sNome
             clUtente.CurrentUser = New clUtente(Nothing)
             TestApp.Start()
         End Try

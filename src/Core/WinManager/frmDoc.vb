@@ -119,16 +119,22 @@ Namespace Core.WinManager
 
         ' Le righe tornano in una griglia nuova: quella di Mono, dopo le righe in più che aggiunge, non mostra più la riga nuova
         Private Sub priCollega()
-            grdRighe.DataSource = Nothing
-            Me.BindingContext(dati.Righe).CancelCurrentEdit()
-            Me.Controls.Remove(grdRighe)
-            grdRighe.Dispose()
-            grdRighe = New DataGridView
-            grdRighe.Dock = DockStyle.Fill
-            Me.Controls.Add(grdRighe)
-            grdRighe.BringToFront()
-            grdRighe.DataSource = dati.Righe
+            grdRighe = NuovaGriglia(Me, grdRighe, dati.Righe)
         End Sub
+
+        ''' <summary>
+        ''' Stacca la griglia del form dalle sue righe e ne rende una nuova al suo posto, legata alle stesse.
+        ''' </summary>
+        Friend Shared Function NuovaGriglia(ByVal frm As Form, ByVal grd As DataGridView, ByVal righe As DataTable) As DataGridView
+            grd.DataSource = Nothing
+            frm.BindingContext(righe).CancelCurrentEdit()
+            frm.Controls.Remove(grd)
+            grd.Dispose()
+            NuovaGriglia = New DataGridView With {.Dock = DockStyle.Fill}
+            frm.Controls.Add(NuovaGriglia)
+            NuovaGriglia.BringToFront()
+            NuovaGriglia.DataSource = righe
+        End Function
 
         Protected Overrides Function GetPersistString() As String
             Return "frmDoc," & sOggetto & "," & gGUID.ToString

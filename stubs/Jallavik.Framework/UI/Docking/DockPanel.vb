@@ -211,8 +211,10 @@ Namespace Jallavik.Framework.UI.Docking
             ' scroll the tabs back when the last one goes: the first is selected on the way, so that they show from it.
             Dim i As Integer = tab.SelectedIndex
             tab.SelectedIndex = -1
-            If tab.TabCount > 0 Then tab.SelectedIndex = 0
-            If tab.TabCount > 0 Then tab.SelectedIndex = Math.Max(0, Math.Min(i, tab.TabCount - 1))
+            If tab.TabCount > 0 Then
+                tab.SelectedIndex = 0
+                tab.SelectedIndex = Math.Max(0, Math.Min(i, tab.TabCount - 1))
+            End If
         End Sub
 
         Friend Sub Rimuovi(ByVal c As DockContent)
