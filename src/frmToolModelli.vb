@@ -30,6 +30,7 @@ Public Class frmToolModelli
     ' I modelli tornano in una griglia nuova: quella di Mono, dopo le righe in più che aggiunge, non mostra più la riga nuova
     Private Sub priCollega()
         grdModelli = Core.WinManager.frmDoc.NuovaGriglia(Me, grdModelli, tabModelli)
+        grdModelli.DataSource = tabModelli
         grdModelli.Columns("GUID").Visible = False
         grdModelli.Columns("Testo").AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
     End Sub

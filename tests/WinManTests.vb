@@ -137,7 +137,7 @@ Public Class WinManTests
 
     ''' <summary>
     ''' Elimina on a hazard's row selected in Strumenti ▸ Pericoli, then Salva: that hazard is gone from the
-    ''' database, the other one stays.
+    ''' database, the other one stays, and the grid shows no key column and keeps the focus.
     ''' </summary>
     <Fact>
     Public Sub DocFormEliminaDeletesTheSelectedRowOnSalva()
@@ -159,6 +159,10 @@ Public Class WinManTests
                 MainWindow.Click(frm, "tbrSave")
                 Assert.Equal(1, CInt(Sql("SELECT COUNT(*) FROM norPericolo WHERE GUID = @p0", g(0))))
                 Assert.Equal(0, CInt(Sql("SELECT COUNT(*) FROM norPericolo WHERE GUID = @p0", g(1))))
+                ' the grid rebuilt hides its keys and takes the keys typed, as the first one does
+                grd = CType(MainWindow.Item(frm, "grdRighe"), DataGridView)
+                Assert.DoesNotContain(grd.Columns.Cast(Of DataGridViewColumn), Function(c) c.Visible AndAlso c.ValueType Is GetType(Guid))
+                Assert.True(grd.Focused)
             Finally
                 f.Close()
             End Try

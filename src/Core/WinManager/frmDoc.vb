@@ -120,12 +120,15 @@ Namespace Core.WinManager
         ' Le righe tornano in una griglia nuova: quella di Mono, dopo le righe in più che aggiunge, non mostra più la riga nuova
         Private Sub priCollega()
             grdRighe = NuovaGriglia(Me, grdRighe, dati.Righe)
+            grdRighe.DataSource = dati.Righe
         End Sub
 
         ''' <summary>
-        ''' Stacca la griglia del form dalle sue righe e ne rende una nuova al suo posto, legata alle stesse.
+        ''' Stacca la griglia del form dalle sue righe e ne rende una nuova al suo posto, con il fuoco se l'aveva quella,
+        ''' da legare alle stesse una volta nel suo campo WithEvents (i gestori del collegamento vi si uniscono solo allora).
         ''' </summary>
         Friend Shared Function NuovaGriglia(ByVal frm As Form, ByVal grd As DataGridView, ByVal righe As DataTable) As DataGridView
+            Dim bFuoco As Boolean = grd.ContainsFocus
             grd.DataSource = Nothing
             frm.BindingContext(righe).CancelCurrentEdit()
             frm.Controls.Remove(grd)
@@ -133,7 +136,7 @@ Namespace Core.WinManager
             NuovaGriglia = New DataGridView With {.Dock = DockStyle.Fill}
             frm.Controls.Add(NuovaGriglia)
             NuovaGriglia.BringToFront()
-            NuovaGriglia.DataSource = righe
+            If bFuoco Then NuovaGriglia.Focus()
         End Function
 
         Protected Overrides Function GetPersistString() As String
