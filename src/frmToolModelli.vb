@@ -47,6 +47,11 @@ Public Class frmToolModelli
                                          End Sub))
     End Sub
 
+    ' La cella corrente si lascia prima che la riga (anche con il tasto Canc della griglia) si tolga: su una riga tolta, Mono non la lascia più
+    Private Sub tabModelli_RowDeleting(sender As Object, e As DataRowChangeEventArgs) Handles tabModelli.RowDeleting
+        grdModelli.CurrentCell = Nothing
+    End Sub
+
     Private Sub tabModelli_TableNewRow(sender As Object, e As DataTableNewRowEventArgs) Handles tabModelli.TableNewRow
         e.Row("GUID") = Guid.NewGuid()
     End Sub

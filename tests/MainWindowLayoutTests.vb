@@ -258,6 +258,35 @@ Public Class MainWindowLayoutTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A saved model's text edited and Return pressed, then the next saved model, holding the current cell, taken
+    ''' away by its row header and the grid's Delete key: OK saves the edit and the deletion.
+    ''' </summary>
+    <Fact>
+    Public Sub TextModelEditedAndAnotherDeletedWithTheDeleteKeyAreSaved()
+        Dim g() As Guid = {Guid.NewGuid, Guid.NewGuid}
+        Using f As mdiMain = MainWindow.Open()
+            For i As Integer = 0 To 1
+                MainWindow.Sql("INSERT INTO Modelli (GUID, Nome, Testo) VALUES (@p0, @p1, 'prima')", g(i), "00 " & i)
+            Next
+            Modelli(f, Sub(t)
+                           Dim frm As frmToolModelli = Application.OpenForms.OfType(Of frmToolModelli)().Single
+                           Dim grd As DataGridView = CType(MainWindow.Item(frm, "grdModelli"), DataGridView)
+                           grd.CurrentCell = grd("Testo", t.Rows.IndexOf(t.Select("Nome = '00 0'")(0)))
+                           grd.BeginEdit(True)
+                           grd.EditingControl.Text = "dopo"
+                           MainWindow.Invoke(grd, "ProcessDataGridViewKey", New KeyEventArgs(Keys.Enter))
+                           Dim r As Rectangle = grd.GetCellDisplayRectangle(-1, grd.CurrentRow.Index, False)
+                           MainWindow.Invoke(grd, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, r.X + 5, r.Y + 5, 0))
+                           MainWindow.Invoke(grd, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, r.X + 5, r.Y + 5, 0))
+                           MainWindow.Invoke(grd, "ProcessDataGridViewKey", New KeyEventArgs(Keys.Delete))
+                       End Sub)
+            Assert.Equal("dopo", MainWindow.Scalar("SELECT Testo FROM Modelli WHERE GUID = @p0", g(0)))
+            Assert.Equal(0, CInt(MainWindow.Scalar("SELECT COUNT(*) FROM Modelli WHERE GUID = @p0", g(1))))
+            f.Close()
+        End Using
+    End Sub
+
     <Fact>
     Public Sub UserSettingsAreSavedOnCloseAndReadBack()
         Const sDato As String = "CEM447.ThemeManager.Custom.Theme"

@@ -29,6 +29,7 @@ Namespace Core.WinManager
             InitializeComponent()
             dati.Carica(sColonnaChiave, gGUID)
             AddHandler dati.Righe.TableNewRow, AddressOf priNuovaRiga
+            AddHandler dati.Righe.RowDeleting, AddressOf priCancellaRiga
             grdRighe.DataSource = dati.Righe
         End Sub
 
@@ -163,15 +164,19 @@ Namespace Core.WinManager
                                              End Sub))
         End Sub
 
+        ' La cella corrente si lascia prima che la riga si tolga (con Elimina o con il tasto Canc della griglia): su una riga
+        ' tolta, Mono non la lascia più
+        Private Sub priCancellaRiga(ByVal sender As Object, ByVal e As DataRowChangeEventArgs)
+            grdRighe.CurrentCell = Nothing
+        End Sub
+
         Private Sub tbrSave_Click(ByVal sender As Object, ByVal e As EventArgs) Handles tbrSave.Click
             If Not UpdateItem() Then BaseApp.Current.EventMan.Display()
         End Sub
 
         Private Sub tbrDel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles tbrDel.Click
             ' si cancellano le righe dei dati (la griglia di Mono, togliendo le sue, le lascia) e le restanti tornano in una griglia nuova
-            ' la cella corrente si lascia prima: su una riga tolta, Mono non la lascia più
             Dim drvCancella = (From r As DataGridViewRow In grdRighe.SelectedRows Where Not r.IsNewRow Select r.DataBoundItem).ToList
-            grdRighe.CurrentCell = Nothing
             For Each drv As DataRowView In drvCancella
                 drv.Delete()
             Next
