@@ -75,6 +75,15 @@ Public Module MainWindow
     End Sub
 
     ''' <summary>
+    ''' Clicks a cell of the grid with the mouse (column -1: the row's header).
+    ''' </summary>
+    Public Sub ClickCell(ByVal grd As DataGridView, ByVal iColonna As Integer, ByVal iRiga As Integer)
+        Dim r As Rectangle = grd.GetCellDisplayRectangle(iColonna, iRiga, False)
+        Invoke(grd, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, r.X + 5, r.Y + 5, 0))
+        Invoke(grd, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, r.X + 5, r.Y + 5, 0))
+    End Sub
+
+    ''' <summary>
     ''' Calls a (private) method of the form.
     ''' </summary>
     Public Function Invoke(ByVal f As Object, ByVal sNome As String, ByVal ParamArray args() As Object) As Object

@@ -276,9 +276,7 @@ Public Class MainWindowLayoutTests
                            grd.BeginEdit(True)
                            grd.EditingControl.Text = "dopo"
                            MainWindow.Invoke(grd, "ProcessDataGridViewKey", New KeyEventArgs(Keys.Enter))
-                           Dim r As Rectangle = grd.GetCellDisplayRectangle(-1, grd.CurrentRow.Index, False)
-                           MainWindow.Invoke(grd, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, r.X + 5, r.Y + 5, 0))
-                           MainWindow.Invoke(grd, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, r.X + 5, r.Y + 5, 0))
+                           MainWindow.ClickCell(grd, -1, grd.CurrentRow.Index)
                            MainWindow.Invoke(grd, "ProcessDataGridViewKey", New KeyEventArgs(Keys.Delete))
                        End Sub)
             Assert.Equal("dopo", MainWindow.Scalar("SELECT Testo FROM Modelli WHERE GUID = @p0", g(0)))

@@ -92,9 +92,7 @@ Public Class WinManTests
     ''' </summary>
     Private Shared Function ClickNewRow(ByVal frm As frmDoc, ByVal sColonna As String) As DataGridView
         Dim grd As DataGridView = CType(MainWindow.Item(frm, "grdRighe"), DataGridView)
-        Dim r As Rectangle = grd.GetCellDisplayRectangle(grd.Columns(sColonna).Index, grd.NewRowIndex, False)
-        MainWindow.Invoke(grd, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, r.X + 5, r.Y + 5, 0))
-        MainWindow.Invoke(grd, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, r.X + 5, r.Y + 5, 0))
+        MainWindow.ClickCell(grd, grd.Columns(sColonna).Index, grd.NewRowIndex)
         Application.DoEvents()
         Return CType(MainWindow.Item(frm, "grdRighe"), DataGridView)
     End Function
@@ -152,9 +150,7 @@ Public Class WinManTests
                 Dim grd As DataGridView = CType(MainWindow.Item(frm, "grdRighe"), DataGridView)
                 ' the last row, clicked on its header, holding the current cell
                 frm.Seleziona(g(1))
-                Dim r As Rectangle = grd.GetCellDisplayRectangle(-1, grd.CurrentRow.Index, False)
-                MainWindow.Invoke(grd, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, r.X + 5, r.Y + 5, 0))
-                MainWindow.Invoke(grd, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, r.X + 5, r.Y + 5, 0))
+                MainWindow.ClickCell(grd, -1, grd.CurrentRow.Index)
                 MainWindow.Click(frm, "tbrDel")
                 MainWindow.Click(frm, "tbrSave")
                 Assert.Equal(1, CInt(Sql("SELECT COUNT(*) FROM norPericolo WHERE GUID = @p0", g(0))))
