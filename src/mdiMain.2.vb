@@ -82,7 +82,7 @@ Partial Public Class mdiMain
     Private Sub mnuFileSaveAll_Click(sender As System.Object, e As System.EventArgs) Handles mnuFileSaveAll.Click, buSaveAll.Click
 
         ' Only frmDoc children marked as modified are saved. A failed UpdateItem shows the pending
-        ' event. An exception is caught per form, so the remaining forms are still saved.
+        ' event. An exception is shown per form, and the remaining forms are still saved.
         For Each Form As System.Windows.Forms.Form In Me.MdiChildren
             If TypeOf Form Is frmDoc Then
                 Try
@@ -93,7 +93,8 @@ Partial Public Class mdiMain
                         End If
                     End With
                 Catch ex As Exception
-                    ''da chi devo farmi fare il log di errore?
+                    App.BaseApp.Current.EventMan.Generate(ex)
+                    App.BaseApp.Current.EventMan.Display()
                 End Try
             End If
         Next

@@ -162,6 +162,14 @@ Public Class MainWindowLayoutTests
             Assert.False(doc.isModi)
             Assert.Equal(1, CInt(MainWindow.Scalar("SELECT COUNT(*) FROM norPericolo WHERE CI = 'SAVEALL'")))
             MainWindow.Sql("DELETE FROM norPericolo WHERE CI = 'SAVEALL'")
+            ' a document whose update throws is told (the unexpected error), not passed over as saved
+            Dim rifiuta As DataRowChangeEventHandler = Sub() Throw New DataException("SAVEALL non salvato")
+            doc.Righe.Rows.Add(doc.Righe.NewRow())
+            AddHandler doc.Righe.RowDeleting, rifiuta
+            MainWindow.Click(f, "mnuFileSaveAll")
+            RemoveHandler doc.Righe.RowDeleting, rifiuta
+            Assert.Equal(1, BaseApp.Current.EventMan.LastID)
+            Assert.Contains("SAVEALL non salvato", BaseApp.Current.EventMan.LastText)
             f.Close()
         End Using
     End Sub
