@@ -541,6 +541,9 @@ Partial Public Class mdiMain
 
         Catch ex As Exception
 
+            Jallavik.Framework.App.frmLoadingWaitWin.CloseForm()
+            BaseApp.Current.EventMan.Generate(ex)
+            BaseApp.Current.EventMan.Display()
             mResult = False
 
         Finally

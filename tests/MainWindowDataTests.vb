@@ -411,6 +411,13 @@ Public Class MainWindowDataTests
                                              frm.DialogResult = DialogResult.Cancel
                                          End Sub, Sub() MainWindow.Click(f, "mnuUserProperties"))
                     Assert.Equal("Utente" & r2.UserGUID.ToString, oggetto, ignoreCase:=True)
+                    ' a change that fails on the way (here in docking the new panels) is told, and the wait window goes
+                    Dim guasto As WinMan.eInitDockPanelEventHandler = Sub() Throw New InvalidOperationException("pannelli non agganciati")
+                    AddHandler WinMan.Current.eInitDockPanel, guasto
+                    MainWindow.Answering(Sub(frm) If TypeOf frm Is frmLogin Then Accedi(frm, r1, "pwd"), Sub() MainWindow.Click(f, "mnuUserRelogin"))
+                    RemoveHandler WinMan.Current.eInitDockPanel, guasto
+                    Assert.Contains("pannelli non agganciati", BaseApp.Current.EventMan.LastText)
+                    Assert.Empty(Application.OpenForms.OfType(Of frmLoadingWaitWin))
                 End Sub)
     End Sub
 
