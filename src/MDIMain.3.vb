@@ -207,6 +207,8 @@ Partial Public Class mdiMain
                 DockPanel.LoadFromXml(sFile, desDeserializer)
             End If
         Catch ex As Exception
+            BaseApp.Current.EventMan.Generate(ex)
+            BaseApp.Current.EventMan.Display()
         Finally
             ' Runs even when the load throws, so the dock panel is never left with its layout
             ' suspended.
@@ -227,6 +229,7 @@ Partial Public Class mdiMain
 
         frm.URL = BaseApp.GetString("http://www.productsite.example")
         frm.ShowDialog(Me)
+        frm.Dispose()
     End Sub
 
     Private Sub mnuHelpContents_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuHelpContents.Click
@@ -515,6 +518,8 @@ Partial Public Class mdiMain
         timUpd.Enabled = False
         If (BaseApp.Current.TasteSpicy IsNot Nothing) AndAlso (BaseApp.Current.TasteSpicy.AutoUpdater IsNot Nothing) Then
             RefreshAutoUpdateState(BaseApp.Current.TasteSpicy.AutoUpdater)
+            ' Up to date: the refresh stopped the polling timer, and it stays stopped.
+            If BaseApp.Current.TasteSpicy.AutoUpdater.State = enDownloaderState.UpToDate Then Return
         End If
         timUpd.Enabled = True
     End Sub

@@ -152,6 +152,8 @@ Partial Public Class mdiMain
 
             End Try
 
+            mFrm.Dispose()
+
         Finally
 
             ' Whenever the request ends cancelled (dialog dismissed, wrong password, refused
@@ -428,7 +430,7 @@ Partial Public Class mdiMain
                 End Sub
 
             'Salvataggio delle impostazioni prima di relogin
-            priSaveUserSetting()
+            If Not priSaveUserSetting() Then BaseApp.Current.EventMan.Display()
 
             Dim mUtente As clUtente
 
@@ -520,6 +522,7 @@ Partial Public Class mdiMain
                         WinMan.Current.Init(Me.DockPanel)
 
                         Jallavik.Framework.App.frmLoadingWaitWin.CloseForm()
+                        mResult = True
 
                     Else
 
@@ -623,6 +626,7 @@ Partial Public Class mdiMain
 
         Catch ex As Exception
 
+            BaseApp.Current.EventMan.Generate(ex)
             mResult = False
 
         Finally
