@@ -2002,7 +2002,7 @@ Public Class clHomeGenerator
                 sbD.AppendLine("<blockquote class='rss'>")
                 sbD.AppendFormat("<a name=""{0}""></a><h4>{1}</h4><p><a href=""{2}"">Vai al sito</a> - <a href=""#indice"">Indice</a></p>", iItem, System.Net.WebUtility.HtmlEncode(c.Title), System.Net.WebUtility.HtmlEncode(c.Link))
                 sbD.AppendLine()
-                sbD.AppendFormat("{0}", c.Description)
+                sbD.AppendFormat("{0}", System.Net.WebUtility.HtmlEncode(c.Description))
                 sbD.AppendLine("</blockquote>")
             Next
             sb.AppendLine("<a name=""indice""></a>")

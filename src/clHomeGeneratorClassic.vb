@@ -1421,7 +1421,7 @@ Public Class clHomeGeneratorClassic
                 iCount = iCount + 1
                 sIndice = sIndice & String.Format("<li><a href=""#{0}"">{1}</a></li>", iCount, WebUtility.HtmlEncode(oItem.Title))
                 sLink = sLink & String.Format("<a name=""{0}""></a><h4>{1}</h4><p><a href=""{2}"">Vai al sito</a> - <a href=""#indice"">Indice</a></p>", iCount, WebUtility.HtmlEncode(oItem.Title), WebUtility.HtmlEncode(oItem.Link))
-                sLink = sLink & String.Format("<div id=""news"">{0}</div>", oItem.Description)
+                sLink = sLink & String.Format("<div id=""news"">{0}</div>", WebUtility.HtmlEncode(oItem.Description))
 
             Next
 

@@ -481,7 +481,7 @@ Public Class HomeTests
                             End While
                             w.Write("HTTP/1.0 200 OK" & vbCrLf & "Content-Type: text/xml" & vbCrLf & vbCrLf & "<rss><channel>" &
                                     "<item><title>Prima notizia</title><link>http://news.example/1</link><description>Uno</description></item>" &
-                                    "<item><title>Seconda notizia</title><link>http://news.example/2</link><description>Due</description></item></channel></rss>")
+                                    "<item><title>Seconda notizia</title><link>http://news.example/2</link><description>Testo &lt;b&gt;due&lt;/b&gt;</description></item></channel></rss>")
                         End Using
                     Loop
                 Catch ex As Exception
@@ -502,7 +502,8 @@ Public Class HomeTests
     End Sub
 
     ''' <summary>
-    ''' The news (modern generator) are read from the feed through the proxy of the program's settings.
+    ''' The news (modern generator) are read from the feed through the proxy of the program's settings;
+    ''' a description's markup is put into the page as text.
     ''' </summary>
     <Fact>
     Public Sub NewsAreReadThroughTheProxySettings()
@@ -515,6 +516,7 @@ Public Class HomeTests
                                Dim g As absHomeGenerator = Generatore(f)
                                Assert.True(g.Navigate(Link(g.TempFile, "News")))
                                Attendi(Function() File.ReadAllText(g.TempFile).Contains("Seconda notizia"))
+                               Assert.Contains("Testo &lt;b&gt;due&lt;/b&gt;", File.ReadAllText(g.TempFile))
                            End Using
                        Finally
                            VersioneIE(sIE)
@@ -523,7 +525,8 @@ Public Class HomeTests
     End Sub
 
     ''' <summary>
-    ''' Home > News: once read, the news show on the Home page, its lines made on the page's thread.
+    ''' Home > News: once read, the news show on the Home page, its lines made on the page's thread; a
+    ''' description's <b> shows as written.
     ''' </summary>
     <Fact>
     Public Sub NewsShowOnTheHomePage()
@@ -533,6 +536,7 @@ Public Class HomeTests
                                Dim wb As Control = MainWindow.Item(f.MdiChildren.OfType(Of frmHome).Single, "webHome")
                                Clicca(wb, "News")
                                Attendi(Function() Righe(wb).Contains("Seconda notizia"))
+                               Assert.Contains("Testo <b>due</b>", Righe(wb))
                                Assert.All(wb.Controls(0).Controls.Cast(Of Control), Sub(r) Assert.False(r.InvokeRequired))
                            Finally
                                f.Close()
