@@ -56,6 +56,12 @@ Public Class clHomeGenerator
     Private sLoadedNews As String = String.Empty
 
     ''' <summary>
+    ''' Pagina vista (l'ultima chiesta a GoToPage): le news recuperate in background la rigenerano solo se e' News.
+    ''' </summary>
+    ''' <remarks></remarks>
+    Private iPaginaVista As Integer = -1
+
+    ''' <summary>
     ''' Resituisce True se e' gia' stato scritto l'HTML dello store.
     ''' </summary>
     ''' <remarks></remarks>
@@ -863,6 +869,7 @@ Public Class clHomeGenerator
 
         'Svuoto il contenuto ed esco
         sbDocumentText = New System.Text.StringBuilder(1024)
+        iPaginaVista = iPagina
 
         Try
 
@@ -2023,8 +2030,9 @@ Public Class clHomeGenerator
             'Copio il contenuto per trasmetterlo all'istanziatore
             sLoadedNews = sb.ToString
 
-            'Faccio un refresh “parziale” visto ho sottomano già i dati
-            GoToPage(enHomeMenu.News)
+            'Faccio un refresh “parziale” visto ho sottomano già i dati, sul thread della finestra
+            'e solo se la pagina vista e' ancora News
+            If clThreadSafeCalls.MainForm IsNot Nothing Then clThreadSafeCalls.MainForm.BeginInvoke(New MethodInvoker(Sub() If iPaginaVista = enHomeMenu.News Then GoToPage(enHomeMenu.News)))
         End Try
     End Sub
 

@@ -67,6 +67,8 @@ Public Class clHomeGeneratorClassic
 
     Private thrBackgroundNews As Thread = Nothing
     Private sLoadedNews As String = String.Empty
+    ' Pagina vista (l'ultima chiesta a GoToPage): le news recuperate in background la rigenerano solo se e' quella delle news
+    Private iPaginaVista As Integer = -1
 
 #End Region
 
@@ -736,6 +738,7 @@ Public Class clHomeGeneratorClassic
 
         boResult = False
         sbDocumentText = New StringBuilder(1024)
+        iPaginaVista = iPagina
 
         Try
             'Aggiorna il menu
@@ -1436,7 +1439,8 @@ Public Class clHomeGeneratorClassic
 
             Me.sLoadedNews = sbPagina.ToString
 
-            Me.GoToPage(enHomeMenu.Store)
+            ' La pagina si rigenera sul thread della finestra, e solo se e' ancora quella delle news
+            If clThreadSafeCalls.MainForm IsNot Nothing Then clThreadSafeCalls.MainForm.BeginInvoke(New MethodInvoker(Sub() If iPaginaVista = enHomeMenu.Store Then Me.GoToPage(enHomeMenu.Store)))
 
         Catch ex As Exception
 

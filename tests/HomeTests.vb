@@ -468,9 +468,10 @@ Public Class HomeTests
         End Using
     End Sub
 
-    ' runs azione with a feed of two news served on a free loopback port, the proxy of the settings
-    Private Shared Sub ConNotizie(ByVal azione As Action)
-        Dim srv As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+    ' runs azione with a feed of two news served on a free loopback port, the proxy of the settings; the
+    ' feed is sent once azione opens the gate it is given
+    Private Shared Sub ConNotizie(ByVal azione As Action(Of Threading.ManualResetEvent))
+        Dim srv As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0), mreInvio As New Threading.ManualResetEvent(False)
         srv.Start()
         Call New Threading.Thread(
             Sub()
@@ -479,6 +480,7 @@ Public Class HomeTests
                         Using c As Net.Sockets.TcpClient = srv.AcceptTcpClient, r As New StreamReader(c.GetStream), w As New StreamWriter(c.GetStream)
                             While r.ReadLine <> String.Empty
                             End While
+                            mreInvio.WaitOne()
                             w.Write("HTTP/1.0 200 OK" & vbCrLf & "Content-Type: text/xml" & vbCrLf & vbCrLf & "<rss><channel>" &
                                     "<item><title>Prima notizia</title><link>http://news.example/1</link><description>Uno</description></item>" &
                                     "<item><title>Seconda notizia</title><link>http://news.example/2</link><description>Testo &lt;b&gt;due&lt;/b&gt;</description></item></channel></rss>")
@@ -492,29 +494,43 @@ Public Class HomeTests
             .ProxyAddress = "localhost"
             .ProxyPort = CType(srv.LocalEndpoint, Net.IPEndPoint).Port
             Try
-                azione()
+                azione(mreInvio)
             Finally
                 .ProxyAddress = sIndirizzo
                 .ProxyPort = iPorta
+                mreInvio.Set()
                 srv.Stop()
             End Try
         End With
     End Sub
 
+    ' waits for the news thread of generator g to end, then lets the window run what it left
+    Private Shared Sub FineNotizie(ByVal g As absHomeGenerator)
+        CType(g.GetType.GetField("thrBackgroundNews", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(g), Threading.Thread).Join()
+        Application.DoEvents()
+    End Sub
+
     ''' <summary>
     ''' The news (modern generator) are read from the feed through the proxy of the program's settings;
-    ''' a description's markup is put into the page as text.
+    ''' read while another page is shown, they leave that page; a description's markup is put into the
+    ''' page as text.
     ''' </summary>
     <Fact>
     Public Sub NewsAreReadThroughTheProxySettings()
         TestApp.Start()
-        ConNotizie(Sub()
+        ConNotizie(Sub(mreInvio)
                        Dim sIE As String = VersioneIE("9.0")
                        Try
                            Using f As New frmHome
                                f.Show()
                                Dim g As absHomeGenerator = Generatore(f)
-                               Assert.True(g.Navigate(Link(g.TempFile, "News")))
+                               Dim uNews As Uri = Link(g.TempFile, "News")
+                               Assert.True(g.Navigate(uNews))
+                               Assert.True(g.Navigate(Link(g.TempFile, "Normativa")))
+                               mreInvio.Set()
+                               FineNotizie(g)
+                               Assert.DoesNotContain("Seconda notizia", File.ReadAllText(g.TempFile))
+                               Assert.True(g.Navigate(uNews))
                                Attendi(Function() File.ReadAllText(g.TempFile).Contains("Seconda notizia"))
                                Assert.Contains("Testo &lt;b&gt;due&lt;/b&gt;", File.ReadAllText(g.TempFile))
                            End Using
@@ -525,15 +541,21 @@ Public Class HomeTests
     End Sub
 
     ''' <summary>
-    ''' Home > News: once read, the news show on the Home page, its lines made on the page's thread; a
-    ''' description's <b> shows as written.
+    ''' Home > News: once read, the news show on the Home page, its lines made on the page's thread; read
+    ''' while Normativa is shown, they leave it shown; a description's <b> shows as written.
     ''' </summary>
     <Fact>
     Public Sub NewsShowOnTheHomePage()
-        ConNotizie(Sub()
+        ConNotizie(Sub(mreInvio)
                        Using f As mdiMain = MainWindow.Open()
                            Try
-                               Dim wb As Control = MainWindow.Item(f.MdiChildren.OfType(Of frmHome).Single, "webHome")
+                               Dim h As frmHome = f.MdiChildren.OfType(Of frmHome).Single
+                               Dim wb As Control = MainWindow.Item(h, "webHome")
+                               Clicca(wb, "News")
+                               Clicca(wb, "Normativa")
+                               mreInvio.Set()
+                               FineNotizie(Generatore(h))
+                               Assert.DoesNotContain("Seconda notizia", Righe(wb))
                                Clicca(wb, "News")
                                Attendi(Function() Righe(wb).Contains("Seconda notizia"))
                                Assert.Contains("Testo <b>due</b>", Righe(wb))
