@@ -45,8 +45,14 @@ Public Class clHomeGenerator
     ''' <summary>
     ''' Thread di recupero news in background, in progress.
     ''' </summary>
-    ''' <remarks>Istanziato e liberato in priGeneraHTMLPagina.</remarks>
+    ''' <remarks>Istanziato in priGeneraHTMLPagina, liberato in priGeneraHTMLNews se il recupero fallisce.</remarks>
     Private thrBackgroundNews As System.Threading.Thread = Nothing
+
+    ''' <summary>
+    ''' Errore del recupero news in background, mostrato una volta dalla pagina News.
+    ''' </summary>
+    ''' <remarks></remarks>
+    Private exLoadedNews As Exception = Nothing
 
     ''' <summary>
     ''' Testo HTML delle news correttamente generato. 
@@ -1608,6 +1614,12 @@ Public Class clHomeGenerator
                 If sLoadedNews <> String.Empty Then
                     sb.AppendLine(sLoadedNews)
 
+                ElseIf exLoadedNews IsNot Nothing Then
+                    'Recupero fallito: l'errore va alla pagina, la visita successiva riprova
+                    Dim ex As Exception = exLoadedNews
+                    exLoadedNews = Nothing
+                    Throw ex
+
                 Else
                     'Metto una scritta sullo schermo e attivo la lettura del feed RSS
                     'in background facendo un reinvio.
@@ -2026,6 +2038,8 @@ Public Class clHomeGenerator
             sb.AppendLine(sbD.ToString)
 
         Catch ex As Exception
+            exLoadedNews = ex
+            thrBackgroundNews = Nothing
         Finally
             'Copio il contenuto per trasmetterlo all'istanziatore
             sLoadedNews = sb.ToString

@@ -67,6 +67,7 @@ Public Class clHomeGeneratorClassic
 
     Private thrBackgroundNews As Thread = Nothing
     Private sLoadedNews As String = String.Empty
+    Private exLoadedNews As Exception = Nothing
     ' Pagina vista (l'ultima chiesta a GoToPage): le news recuperate in background la rigenerano solo se e' quella delle news
     Private iPaginaVista As Integer = -1
 
@@ -1302,6 +1303,12 @@ Public Class clHomeGeneratorClassic
                 If sLoadedNews <> String.Empty Then
                     sb.Append(sLoadedNews)
 
+                ElseIf exLoadedNews IsNot Nothing Then
+                    ' Recupero fallito: l'errore va alla pagina, la visita successiva riprova
+                    Dim ex As Exception = exLoadedNews
+                    exLoadedNews = Nothing
+                    Throw ex
+
                 Else
                     sb.Append("<h3>Caricamento in corso...</h3>")
                     sb.Append("<p>Attendi mentre il sistema carica le news da Internet</p>")
@@ -1439,10 +1446,13 @@ Public Class clHomeGeneratorClassic
 
             Me.sLoadedNews = sbPagina.ToString
 
+        Catch ex As Exception
+            Me.exLoadedNews = ex
+            Me.thrBackgroundNews = Nothing
+
+        Finally
             ' La pagina si rigenera sul thread della finestra, e solo se e' ancora quella delle news
             If clThreadSafeCalls.MainForm IsNot Nothing Then clThreadSafeCalls.MainForm.BeginInvoke(New MethodInvoker(Sub() If iPaginaVista = enHomeMenu.Store Then Me.GoToPage(enHomeMenu.Store)))
-
-        Catch ex As Exception
 
         End Try
 

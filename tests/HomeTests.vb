@@ -468,10 +468,10 @@ Public Class HomeTests
         End Using
     End Sub
 
-    ' runs azione with a feed of two news served on a free loopback port, the proxy of the settings; the
-    ' feed is sent once azione opens the gate it is given
+    ' runs azione with a feed of two news served on a free loopback port, the proxy of the settings: the
+    ' first request is refused (503), the feed is sent once azione opens the gate it is given
     Private Shared Sub ConNotizie(ByVal azione As Action(Of Threading.ManualResetEvent))
-        Dim srv As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0), mreInvio As New Threading.ManualResetEvent(False)
+        Dim srv As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0), mreInvio As New Threading.ManualResetEvent(False), iRichieste As Integer = 0
         srv.Start()
         Call New Threading.Thread(
             Sub()
@@ -480,10 +480,15 @@ Public Class HomeTests
                         Using c As Net.Sockets.TcpClient = srv.AcceptTcpClient, r As New StreamReader(c.GetStream), w As New StreamWriter(c.GetStream)
                             While r.ReadLine <> String.Empty
                             End While
-                            mreInvio.WaitOne()
-                            w.Write("HTTP/1.0 200 OK" & vbCrLf & "Content-Type: text/xml" & vbCrLf & vbCrLf & "<rss><channel>" &
-                                    "<item><title>Prima notizia</title><link>http://news.example/1</link><description>Uno</description></item>" &
-                                    "<item><title>Seconda notizia</title><link>http://news.example/2</link><description>Testo &lt;b&gt;due&lt;/b&gt;</description></item></channel></rss>")
+                            iRichieste += 1
+                            If iRichieste = 1 Then
+                                w.Write("HTTP/1.0 503 Service Unavailable" & vbCrLf & vbCrLf)
+                            Else
+                                mreInvio.WaitOne()
+                                w.Write("HTTP/1.0 200 OK" & vbCrLf & "Content-Type: text/xml" & vbCrLf & vbCrLf & "<rss><channel>" &
+                                        "<item><title>Prima notizia</title><link>http://news.example/1</link><description>Uno</description></item>" &
+                                        "<item><title>Seconda notizia</title><link>http://news.example/2</link><description>Testo &lt;b&gt;due&lt;/b&gt;</description></item></channel></rss>")
+                            End If
                         End Using
                     Loop
                 Catch ex As Exception
@@ -512,8 +517,8 @@ Public Class HomeTests
 
     ''' <summary>
     ''' The news (modern generator) are read from the feed through the proxy of the program's settings;
-    ''' read while another page is shown, they leave that page; a description's markup is put into the
-    ''' page as text.
+    ''' a failed read shows its error and the next visit reads again; read while another page is shown,
+    ''' they leave that page; a description's markup is put into the page as text.
     ''' </summary>
     <Fact>
     Public Sub NewsAreReadThroughTheProxySettings()
@@ -525,6 +530,8 @@ Public Class HomeTests
                                f.Show()
                                Dim g As absHomeGenerator = Generatore(f)
                                Dim uNews As Uri = Link(g.TempFile, "News")
+                               Assert.True(g.Navigate(uNews))
+                               Attendi(Function() File.ReadAllText(g.TempFile).Contains("Errore di collegamento"))
                                Assert.True(g.Navigate(uNews))
                                Assert.True(g.Navigate(Link(g.TempFile, "Normativa")))
                                mreInvio.Set()
@@ -541,8 +548,9 @@ Public Class HomeTests
     End Sub
 
     ''' <summary>
-    ''' Home > News: once read, the news show on the Home page, its lines made on the page's thread; read
-    ''' while Normativa is shown, they leave it shown; a description's <b> shows as written.
+    ''' Home > News: a failed read shows its error, its lines made on the page's thread, and the next
+    ''' visit reads again; read while Normativa is shown, the news leave it shown; once read, they show
+    ''' on the Home page, a description's <b> as written.
     ''' </summary>
     <Fact>
     Public Sub NewsShowOnTheHomePage()
@@ -552,6 +560,9 @@ Public Class HomeTests
                                Dim h As frmHome = f.MdiChildren.OfType(Of frmHome).Single
                                Dim wb As Control = MainWindow.Item(h, "webHome")
                                Clicca(wb, "News")
+                               Attendi(Function() Righe(wb).Contains("Errore di collegamento"))
+                               Assert.All(wb.Controls(0).Controls.Cast(Of Control), Sub(r) Assert.False(r.InvokeRequired))
+                               Clicca(wb, "News")
                                Clicca(wb, "Normativa")
                                mreInvio.Set()
                                FineNotizie(Generatore(h))
@@ -559,7 +570,6 @@ Public Class HomeTests
                                Clicca(wb, "News")
                                Attendi(Function() Righe(wb).Contains("Seconda notizia"))
                                Assert.Contains("Testo <b>due</b>", Righe(wb))
-                               Assert.All(wb.Controls(0).Controls.Cast(Of Control), Sub(r) Assert.False(r.InvokeRequired))
                            Finally
                                f.Close()
                            End Try
