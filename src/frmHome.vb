@@ -33,10 +33,10 @@ Public Class frmHome
         Me.TabText = Me.Text
     End Sub
     Private Sub webHome_Navigating(sender As Object, e As System.Windows.Forms.WebBrowserNavigatingEventArgs) Handles webHome.Navigating
-        ' Only local file URLs, such as the generated temp page, load in place. Any other link is
-        ' cancelled and passed to htmGen; if htmGen does not handle it, it opens in a new browser
-        ' window.
-        If Not e.Url.IsFile Then
+        ' Only local file URLs, such as the generated temp page, and the blank page that DocumentText
+        ' loads first load in place. Any other link is cancelled and passed to htmGen; if htmGen does
+        ' not handle it, it opens in a new browser window.
+        If Not e.Url.IsFile AndAlso e.Url.ToString <> "about:blank" Then
             e.Cancel = True
             If htmGen.Navigate(e.Url) = False Then webHome.Navigate(e.Url, True)
         End If

@@ -73,9 +73,10 @@ Public Class frmHomeMacchina
 
   Private Sub webHome_Navigating(ByVal sender As Object, ByVal e As System.Windows.Forms.WebBrowserNavigatingEventArgs) Handles webHome.Navigating
 
-    ' Only file URLs (the local home page) load in this control. Any other link is cancelled and
-    ' passed to htmGen, and if htmGen does not handle it the link opens in a new browser window.
-    If Not (e.Url.IsFile) Then
+    ' Only file URLs (the local home page) and the blank page that DocumentText loads first load in
+    ' this control. Any other link is cancelled and passed to htmGen, and if htmGen does not handle
+    ' it the link opens in a new browser window.
+    If Not (e.Url.IsFile) AndAlso e.Url.ToString <> "about:blank" Then
       e.Cancel = True
 
       If Not (Me.htmGen.Navigate(e.Url)) Then

@@ -137,10 +137,10 @@ Public Class frmHomeSearch
     ByVal sender As System.Object, _
     ByVal e As WebBrowserNavigatingEventArgs) _
     Handles webHome.Navigating
-        ' Only file URLs, such as the generated temp page, load in place. Any other link is
-        ' cancelled and offered to htmGen first. If htmGen does not handle it, it opens in a new
-        ' window.
-        If Not e.Url.IsFile Then
+        ' Only file URLs, such as the generated temp page, and the blank page that DocumentText
+        ' loads first load in place. Any other link is cancelled and offered to htmGen first. If
+        ' htmGen does not handle it, it opens in a new window.
+        If Not e.Url.IsFile AndAlso e.Url.ToString <> "about:blank" Then
             e.Cancel = True
             If Not htmGen.Navigate(e.Url) _
             Then _
