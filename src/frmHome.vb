@@ -25,8 +25,9 @@ Public Class frmHome
         End If
     End Sub
     Private Sub tbrHomeSettings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tbrHomeSettings.Click, mnuStrumentiHomeSettings.Click
-        Dim f As New App.frmProxySettings
-        f.ShowDialog(Me)
+        Using f As New App.frmProxySettings
+            f.ShowDialog(Me)
+        End Using
     End Sub
     Private Sub webHome_DocumentTitleChanged(sender As Object, e As EventArgs) Handles webHome.DocumentTitleChanged
         If webHome.DocumentTitle <> String.Empty Then Me.Text = BaseApp.GetString("Home") & " - " & webHome.DocumentTitle Else Me.Text = BaseApp.GetString("Home")

@@ -128,9 +128,10 @@ Public Class frmHomeSearch
     Private Sub tbrHomeSettings_Click( _
     ByVal sender As Object, _
     ByVal e As EventArgs) Handles tbrHomeSettings.Click, mnuStrumentiHomeSettings.Click
-        Dim frm As New frmProxySettings
+        Using frm As New frmProxySettings
 
-        frm.ShowDialog(Me)
+            frm.ShowDialog(Me)
+        End Using
     End Sub
 
     Private Sub webHome_Navigating( _
