@@ -45,8 +45,14 @@ Public Class clHomeGenerator
     ''' <summary>
     ''' Thread di recupero news in background, in progress.
     ''' </summary>
-    ''' <remarks>Istanziato e liberato in priGeneraHTMLPagina.</remarks>
+    ''' <remarks>Istanziato in priGeneraHTMLPagina, liberato in priGeneraHTMLNews se il recupero fallisce.</remarks>
     Private thrBackgroundNews As System.Threading.Thread = Nothing
+
+    ''' <summary>
+    ''' Errore del recupero news in background, mostrato una volta dalla pagina News.
+    ''' </summary>
+    ''' <remarks></remarks>
+    Private exLoadedNews As Exception = Nothing
 
     ''' <summary>
     ''' Testo HTML delle news correttamente generato. 
@@ -54,6 +60,12 @@ Public Class clHomeGenerator
     ''' </summary>
     ''' <remarks></remarks>
     Private sLoadedNews As String = String.Empty
+
+    ''' <summary>
+    ''' Pagina vista (l'ultima chiesta a GoToPage): le news recuperate in background la rigenerano solo se e' News.
+    ''' </summary>
+    ''' <remarks></remarks>
+    Private iPaginaVista As Integer = -1
 
     ''' <summary>
     ''' Resituisce True se e' gia' stato scritto l'HTML dello store.
@@ -863,6 +875,7 @@ Public Class clHomeGenerator
 
         'Svuoto il contenuto ed esco
         sbDocumentText = New System.Text.StringBuilder(1024)
+        iPaginaVista = iPagina
 
         Try
 
@@ -1601,6 +1614,12 @@ Public Class clHomeGenerator
                 If sLoadedNews <> String.Empty Then
                     sb.AppendLine(sLoadedNews)
 
+                ElseIf exLoadedNews IsNot Nothing Then
+                    'Recupero fallito: l'errore va alla pagina, la visita successiva riprova
+                    Dim ex As Exception = exLoadedNews
+                    exLoadedNews = Nothing
+                    Throw ex
+
                 Else
                     'Metto una scritta sullo schermo e attivo la lettura del feed RSS
                     'in background facendo un reinvio.
@@ -2002,7 +2021,7 @@ Public Class clHomeGenerator
                 sbD.AppendLine("<blockquote class='rss'>")
                 sbD.AppendFormat("<a name=""{0}""></a><h4>{1}</h4><p><a href=""{2}"">Vai al sito</a> - <a href=""#indice"">Indice</a></p>", iItem, System.Net.WebUtility.HtmlEncode(c.Title), System.Net.WebUtility.HtmlEncode(c.Link))
                 sbD.AppendLine()
-                sbD.AppendFormat("{0}", c.Description)
+                sbD.AppendFormat("{0}", System.Net.WebUtility.HtmlEncode(c.Description))
                 sbD.AppendLine("</blockquote>")
             Next
             sb.AppendLine("<a name=""indice""></a>")
@@ -2019,12 +2038,15 @@ Public Class clHomeGenerator
             sb.AppendLine(sbD.ToString)
 
         Catch ex As Exception
+            exLoadedNews = ex
+            thrBackgroundNews = Nothing
         Finally
             'Copio il contenuto per trasmetterlo all'istanziatore
             sLoadedNews = sb.ToString
 
-            'Faccio un refresh “parziale” visto ho sottomano già i dati
-            GoToPage(enHomeMenu.News)
+            'Faccio un refresh “parziale” visto ho sottomano già i dati, sul thread della finestra
+            'e solo se la pagina vista e' ancora News
+            If clThreadSafeCalls.MainForm IsNot Nothing Then clThreadSafeCalls.MainForm.BeginInvoke(New MethodInvoker(Sub() If iPaginaVista = enHomeMenu.News Then GoToPage(enHomeMenu.News)))
         End Try
     End Sub
 

@@ -67,6 +67,9 @@ Public Class clHomeGeneratorClassic
 
     Private thrBackgroundNews As Thread = Nothing
     Private sLoadedNews As String = String.Empty
+    Private exLoadedNews As Exception = Nothing
+    ' Pagina vista (l'ultima chiesta a GoToPage): le news recuperate in background la rigenerano solo se e' quella delle news
+    Private iPaginaVista As Integer = -1
 
 #End Region
 
@@ -736,6 +739,7 @@ Public Class clHomeGeneratorClassic
 
         boResult = False
         sbDocumentText = New StringBuilder(1024)
+        iPaginaVista = iPagina
 
         Try
             'Aggiorna il menu
@@ -1299,6 +1303,12 @@ Public Class clHomeGeneratorClassic
                 If sLoadedNews <> String.Empty Then
                     sb.Append(sLoadedNews)
 
+                ElseIf exLoadedNews IsNot Nothing Then
+                    ' Recupero fallito: l'errore va alla pagina, la visita successiva riprova
+                    Dim ex As Exception = exLoadedNews
+                    exLoadedNews = Nothing
+                    Throw ex
+
                 Else
                     sb.Append("<h3>Caricamento in corso...</h3>")
                     sb.Append("<p>Attendi mentre il sistema carica le news da Internet</p>")
@@ -1421,7 +1431,7 @@ Public Class clHomeGeneratorClassic
                 iCount = iCount + 1
                 sIndice = sIndice & String.Format("<li><a href=""#{0}"">{1}</a></li>", iCount, WebUtility.HtmlEncode(oItem.Title))
                 sLink = sLink & String.Format("<a name=""{0}""></a><h4>{1}</h4><p><a href=""{2}"">Vai al sito</a> - <a href=""#indice"">Indice</a></p>", iCount, WebUtility.HtmlEncode(oItem.Title), WebUtility.HtmlEncode(oItem.Link))
-                sLink = sLink & String.Format("<div id=""news"">{0}</div>", oItem.Description)
+                sLink = sLink & String.Format("<div id=""news"">{0}</div>", WebUtility.HtmlEncode(oItem.Description))
 
             Next
 
@@ -1436,9 +1446,13 @@ Public Class clHomeGeneratorClassic
 
             Me.sLoadedNews = sbPagina.ToString
 
-            Me.GoToPage(enHomeMenu.Store)
-
         Catch ex As Exception
+            Me.exLoadedNews = ex
+            Me.thrBackgroundNews = Nothing
+
+        Finally
+            ' La pagina si rigenera sul thread della finestra, e solo se e' ancora quella delle news
+            If clThreadSafeCalls.MainForm IsNot Nothing Then clThreadSafeCalls.MainForm.BeginInvoke(New MethodInvoker(Sub() If iPaginaVista = enHomeMenu.Store Then Me.GoToPage(enHomeMenu.Store)))
 
         End Try
 

@@ -25,18 +25,19 @@ Public Class frmHome
         End If
     End Sub
     Private Sub tbrHomeSettings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tbrHomeSettings.Click, mnuStrumentiHomeSettings.Click
-        Dim f As New App.frmProxySettings
-        f.ShowDialog(Me)
+        Using f As New App.frmProxySettings
+            f.ShowDialog(Me)
+        End Using
     End Sub
     Private Sub webHome_DocumentTitleChanged(sender As Object, e As EventArgs) Handles webHome.DocumentTitleChanged
         If webHome.DocumentTitle <> String.Empty Then Me.Text = BaseApp.GetString("Home") & " - " & webHome.DocumentTitle Else Me.Text = BaseApp.GetString("Home")
         Me.TabText = Me.Text
     End Sub
     Private Sub webHome_Navigating(sender As Object, e As System.Windows.Forms.WebBrowserNavigatingEventArgs) Handles webHome.Navigating
-        ' Only local file URLs, such as the generated temp page, load in place. Any other link is
-        ' cancelled and passed to htmGen; if htmGen does not handle it, it opens in a new browser
-        ' window.
-        If Not e.Url.IsFile Then
+        ' Only local file URLs, such as the generated temp page, and the blank page that DocumentText
+        ' loads first load in place. Any other link is cancelled and passed to htmGen; if htmGen does
+        ' not handle it, it opens in a new browser window.
+        If Not e.Url.IsFile AndAlso e.Url.ToString <> "about:blank" Then
             e.Cancel = True
             If htmGen.Navigate(e.Url) = False Then webHome.Navigate(e.Url, True)
         End If

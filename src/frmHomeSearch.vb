@@ -128,19 +128,20 @@ Public Class frmHomeSearch
     Private Sub tbrHomeSettings_Click( _
     ByVal sender As Object, _
     ByVal e As EventArgs) Handles tbrHomeSettings.Click, mnuStrumentiHomeSettings.Click
-        Dim frm As New frmProxySettings
+        Using frm As New frmProxySettings
 
-        frm.ShowDialog(Me)
+            frm.ShowDialog(Me)
+        End Using
     End Sub
 
     Private Sub webHome_Navigating( _
     ByVal sender As System.Object, _
     ByVal e As WebBrowserNavigatingEventArgs) _
     Handles webHome.Navigating
-        ' Only file URLs, such as the generated temp page, load in place. Any other link is
-        ' cancelled and offered to htmGen first. If htmGen does not handle it, it opens in a new
-        ' window.
-        If Not e.Url.IsFile Then
+        ' Only file URLs, such as the generated temp page, and the blank page that DocumentText
+        ' loads first load in place. Any other link is cancelled and offered to htmGen first. If
+        ' htmGen does not handle it, it opens in a new window.
+        If Not e.Url.IsFile AndAlso e.Url.ToString <> "about:blank" Then
             e.Cancel = True
             If Not htmGen.Navigate(e.Url) _
             Then _
