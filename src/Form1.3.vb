@@ -72,7 +72,9 @@ Partial Public Class Form1
         com = New DataObjectCommand("GetNorma", BaseApp.Current.GlobalGUID("98/37/CE"), New String() {"Norma", "Requisito", "Statistiche"})
         do1.Fill(dsCemFU, com)
 
-        Dim dx As New System.Xml.XmlDataDocument(dsCemFU)
+        ' A copy is bound to the document: a data set bound to one stays bound to it, and can then
+        ' neither be filled again (its tables are cleared first) nor be bound to another document.
+        Dim dx As New System.Xml.XmlDataDocument(dsCemFU.Copy)
         Dim file As String = "C:\" & BaseApp.GetDefaultFileName("CEM", "XML")
 
         dx.Save(file)
@@ -84,11 +86,14 @@ Partial Public Class Form1
         do1 = factory.Create("Norma")
         com = New DataObjectCommand("GetNorma", BaseApp.Current.GlobalGUID("98/37/CE"), New String() {"Norma", "Requisito", "Statistiche"})
 
-        Dim dx As New System.Xml.XmlDataDocument(dsCemFU)
+        ' The file is loaded into an empty copy of the tables and merged into dsCemFU: a document
+        ' loads only while it holds no data, and dsCemFU may already hold rows of an earlier fill.
+        Dim dx As New System.Xml.XmlDataDocument(dsCemFU.Clone)
         Dim file As String = "C:\CEM-20090310-103000-400.XML"
 
 
         dx.Load(file)
+        dsCemFU.Merge(dx.DataSet)
     End Sub
 
     Private tree As Core.UI.Tree.BaseTreeModel

@@ -208,15 +208,18 @@ Public Class Form1Tests
                 Assert.True(fea.Controls.OfType(Of DataGridView).Single.Rows.Count >= 8)
                 fea.Close()
 
-                ' the standard 98/37/CE exported to C:\CEM-<date>.XML
+                ' the standard 98/37/CE exported to C:\CEM-<date>.XML; the tables filled again afterwards
                 Premi(f, "buEsporta")
+                Premi(f, "Button1")
+                Assert.DoesNotContain(mTesti, Function(s) s.StartsWith("ERROR|"))
             End Using
             Dim sFile As String = Directory.GetFiles(sC, "CEM-*.XML").Single
             Assert.Contains(gNorma.ToString, File.ReadAllText(sFile))
             File.Move(sFile, Path.Combine(sC, "CEM-20090310-103000-400.XML"))
-            ' and imported from the fixed file by a new bench
+            ' and imported from the fixed file by a new bench, after its tables were filled
             Using f As New Form1
                 f.Show()
+                Premi(f, "Button1")
                 Premi(f, "buImporta")
                 Assert.NotNull(CType(Campo(f, "dsCemFU"), cemfuDataSet).Norma.FindByGUID(gNorma))
             End Using
