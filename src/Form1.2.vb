@@ -209,6 +209,9 @@ Partial Public Class Form1
 
     Private Sub DataGridView4_CellContentClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView4.CellContentClick
 
+        ' A click on a column header reports row -1, which has no cells to read.
+        If e.RowIndex < 0 Then Exit Sub
+
         Select Case e.ColumnIndex
             Case 0
                 If Not DataGridView4.Rows(e.RowIndex).Cells(e.ColumnIndex).Value Is Nothing Then
