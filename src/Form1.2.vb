@@ -222,9 +222,9 @@ Partial Public Class Form1
 
             Case 1
 
-                ' The implicit cast requires column 0 to be a check box column. Any other cell
-                ' type throws InvalidCastException here.
-                Dim p As DataGridViewCheckBoxCell = DataGridView4.Rows(e.RowIndex).Cells(0)
+                ' Column 0 holds the image: the check box that column 1 opens or closes to editing
+                ' is the one in column 2.
+                Dim p As DataGridViewCheckBoxCell = DataGridView4.Rows(e.RowIndex).Cells(2)
                 If Not DataGridView4.Rows(e.RowIndex).Cells(e.ColumnIndex).Value Is Nothing Then
 
                     ' The value in column 1 is converted to Boolean and decides whether the check

@@ -169,6 +169,19 @@ Public Class Form1Tests
                 Assert.True(grd.CheckBoxes)
                 tbDomande.Clear()
 
+                ' the grid of page 4 (an image, then two check boxes): the first check box checked, then unchecked
+                ' by the mouse closes the second one to editing
+                CType(Campo(f, "TabControl1"), TabControl).SelectedTab = CType(Campo(f, "TabPage4"), TabPage)
+                Dim grd4 As DataGridView = CType(Campo(f, "DataGridView4"), DataGridView)
+                For i As Integer = 1 To 2
+                    Application.DoEvents()
+                    Dim r As Rectangle = grd4.GetCellDisplayRectangle(1, 0, False)
+                    For Each sEvento As String In {"OnMouseDown", "OnMouseUp", "OnMouseClick"}
+                        MainWindow.Invoke(grd4, sEvento, New MouseEventArgs(MouseButtons.Left, 1, r.X + r.Width \ 2, r.Y + r.Height \ 2, 0))
+                    Next
+                Next
+                Assert.True(grd4.Rows(0).Cells(2).ReadOnly)
+
                 ' a new RTF grid on its page
                 Premi(f, "Button6")
                 Assert.IsType(Of Jallavik.Framework.UI.RTF.rtfDataGridView)(CType(Campo(f, "TabPage5"), TabPage).Controls.Cast(Of Control).Last)
