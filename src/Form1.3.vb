@@ -20,7 +20,7 @@ Partial Public Class Form1
         Else
             state = Windows.Forms.VisualStyles.RadioButtonState.UncheckedNormal
         End If
-        RadioButtonRenderer.DrawRadioButton(g, New Point(0, 0), state)
+        RadioButtonRenderer.DrawRadioButton(g, r.Location, state)
         Return True
     End Function
 
@@ -479,9 +479,10 @@ Partial Public Class Form1
     End Sub
 
     Private Sub buShowTooltip_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles buShowTooltip.Click
-        Dim h As Html.HtmlToolTip
+        ' One tool tip for the button: a later click sets its text again.
+        Static h As Html.HtmlToolTip
 
-        h = New Html.HtmlToolTip
+        If h Is Nothing Then h = New Html.HtmlToolTip
         h.UseFading = True
         h.UseAnimation = True
         h.OwnerDraw = True

@@ -70,6 +70,11 @@ Partial Public Class Form1
                 ' The base picture is required; the mask and the state picture may each be
                 ' Nothing.
                 immOUT = Jallavik.Framework.UI.Icons.absIconManager.Current.DrawCompleteResource(immBase, immMask, immArg)
+                ' The pictures read are released, so their files are no longer locked and may be
+                ' saved over.
+                immBase.Dispose()
+                If immMask IsNot Nothing Then immMask.Dispose()
+                If immArg IsNot Nothing Then immArg.Dispose()
 
                 'salva
                 diaSave.InitialDirectory = "P:\NET\Jallavik Macchine\Jallavik Macchine\Jallavik.Macchine.Icons\Resources\ICO\CEM"
@@ -80,6 +85,7 @@ Partial Public Class Form1
                 If diaSave.ShowDialog = Windows.Forms.DialogResult.OK Then
                     immOUT.Save(diaSave.FileName, Drawing.Imaging.ImageFormat.Png)
                 End If
+                immOUT.Dispose()
             End If
 
             prosegui = (MessageBox.Show("Vuoi continuare?", "Conferma", MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes)
@@ -117,7 +123,7 @@ Partial Public Class Form1
 
             Me.DrawBackground(g, r)
             Dim contains As Boolean = False
-            Dim pt As Point = Control.MousePosition
+            Dim pt As Point = Me.ListView.PointToClient(Control.MousePosition)
 
             ' Check if the mouse-over row is same one under the cursor...
             contains = r.Contains(pt)
