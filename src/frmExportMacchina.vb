@@ -71,8 +71,8 @@ Public Class frmExportMacchina
         'Visualizzo le eventuali eccezioni
         BaseApp.Current.EventMan.Display()
 
-        'Annullo
-        CType(sender, ICommandExporter).OperationState = enImpExpOperationState.Aborted
+        'Annullo, se il comando è stato creato
+        If sender IsNot Nothing Then CType(sender, ICommandExporter).OperationState = enImpExpOperationState.Aborted
     End Sub
 
     ''' <summary>
@@ -156,6 +156,8 @@ Public Class frmExportMacchina
             Next
 
         Catch ex As Exception
+            ' Reported as the command's own exceptions are, so buOk_Click shows no success.
+            command_ExceptionThrown(command, New ExceptionThrownEventArgs(ex))
         Finally
             ' Re-enabled even when the export failed, because any exception is caught above.
             buOk.Enabled = True

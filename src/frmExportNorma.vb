@@ -19,8 +19,8 @@ Public Class frmExportNorma
 #Region " Private Methods "
 
     ''' <summary>
-    ''' Logs event 2602 with the target file, then sets the state to Abort. That way the success
-    ''' message in buOk_Click is skipped.
+    ''' Logs event 2602 with the target file, then sets the command's state, if there is a command,
+    ''' to Abort. That way the success message in buOk_Click is skipped.
     ''' </summary>
     Private Sub command_ExceptionThrown(ByVal sender As Library.DataObjectCommand, ByVal e As Library.ExceptionThrownEventArgs)
 
@@ -30,8 +30,8 @@ Public Class frmExportNorma
         ' Visualizza eccezione
         App.BaseApp.Current.EventMan.Display()
 
-        ' Annulla comando
-        DirectCast(sender, Library.ICommandExporter).OperationState = enImpExpOperationState.Abort
+        ' Annulla comando, se creato
+        If sender IsNot Nothing Then DirectCast(sender, Library.ICommandExporter).OperationState = enImpExpOperationState.Abort
 
     End Sub
 
@@ -175,6 +175,8 @@ Public Class frmExportNorma
             End If
 
         Catch ex As Exception
+            ' Reported as the command's own exceptions are, so buOk_Click shows no success.
+            command_ExceptionThrown(command, New Library.ExceptionThrownEventArgs(ex))
         Finally
             buOk.Enabled = True
         End Try

@@ -239,8 +239,9 @@ Public Class frmImportMacchina
         'creo un oggetto dataobjectfactory per la macchina
         Dim oDao As IDataObject(Of System.Data.DataSet)
 
-        ' An exception from any step ends the sequence at that point and is not reported here. The
-        ' Finally block still shows the closing message and reloads the tree, also after a cancel.
+        ' An exception from any step ends the sequence at that point and is reported as the command's
+        ' own ones. The Finally block still shows the closing message and reloads the tree, also after
+        ' a cancel.
         Try
             buOk.Enabled = False
             priShowMessage("CEM464.import:config.Execute.Message")
@@ -351,6 +352,8 @@ Public Class frmImportMacchina
                 oDao.Execute(DataSource, InternalCommand)
             End If
         Catch ex As Exception
+            ' Failed is set there, so buOk_Click shows no success.
+            command_ExceptionThrown(InternalCommand, New ExceptionThrownEventArgs(ex))
         Finally
             ' Shown only when the import configuration defines this key, the same as the message
             ' shown at the start.

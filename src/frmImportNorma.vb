@@ -236,8 +236,9 @@ Public Class frmImportNorma
 
     ''' <summary>
     ''' The norm is imported first, then images (fraBLOB), then attachments (relRTFAllegato).
-    ''' Exceptions are swallowed, and the Finally block always runs: it shows the closing message,
-    ''' re-enables OK and reloads the tree, even after a cancel or a simulation.
+    ''' Exceptions are reported as the command's own ones, and the Finally block always runs: it
+    ''' shows the closing message, re-enables OK and reloads the tree, even after a cancel or a
+    ''' simulation.
     ''' </summary>
     Private Sub priImporta()
 
@@ -302,7 +303,8 @@ Public Class frmImportNorma
             End If
 
         Catch ex As Exception
-
+            ' ImportStopped is set there, so buOk_Click shows no success.
+            command_ExceptionThrown(InternalCommand, New ExceptionThrownEventArgs(ex))
         Finally
             Me.priShowMessage("CEM464.import:config.Execute.Finally.Message")
             Me.buOk.Enabled = True

@@ -277,8 +277,8 @@ Public Class ExpImpTests
 
     ' ----- File > sMenu: the modal import form gets sFile and its OK from the message loop, as a click; the
     ' conflict dialog is answered eScelta (bSempre: "always"); a .XML file is read uncompressed. Returns how many
-    ' times it asked. -----
-    Private Shared Function Importa(ByVal f As mdiMain, ByVal sMenu As String, ByVal sFile As String, ByVal eScelta As enUserFeedback, ByVal bSempre As Boolean, Optional ByVal gNorma As Guid = Nothing, Optional ByVal bSimula As Boolean = False) As Integer
+    ' times it asked. The form creates its data objects through factory, when one is given. -----
+    Private Shared Function Importa(ByVal f As mdiMain, ByVal sMenu As String, ByVal sFile As String, ByVal eScelta As enUserFeedback, ByVal bSempre As Boolean, Optional ByVal gNorma As Guid = Nothing, Optional ByVal bSimula As Boolean = False, Optional ByVal factory As DataObjectFactory = Nothing) As Integer
         Dim iDomande As Integer = 0
         Dim boAvviato As Boolean = False
         MainWindow.Answering(Sub(frm)
@@ -289,6 +289,7 @@ Public Class ExpImpTests
                                      CType(MainWindow.Item(frm, "buOk"), Button).PerformClick()
                                  ElseIf Not boAvviato Then
                                      boAvviato = True
+                                     If factory IsNot Nothing Then frm.GetType.GetField("factory", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(frm, factory)
                                      CType(MainWindow.Item(frm, "txtFileName"), TextBox).Text = sFile
                                      CType(MainWindow.Item(frm, "InternalCommand"), DataObjectCommandImpExp).isCompress = Not sFile.EndsWith(".XML")
                                      MainWindow.Invoke(frm, "priPreview")
@@ -368,6 +369,39 @@ Public Class ExpImpTests
         For Each s As String In {sMacchina, sRaccolta, sNorma}
             File.Delete(s)
         Next
+    End Sub
+
+    ''' <summary>
+    ''' File > Esporta and File > Importa when the form cannot create its data object (definitions without any):
+    ''' the error is shown (2602; 2702 and then 2704, import stopped), not the job's success (2601, 2701).
+    ''' </summary>
+    <Fact>
+    Public Sub ADataObjectThatCannotBeCreatedIsShownAsAnError()
+        Dim sMacchina As String = EsportaMacchina(1, "CEM")
+        Dim sNorma As String = EsportaNorma(1, "CEM")
+        Directory.CreateDirectory(Path.Combine(sCartella, "Resources", "DataObjects"))
+        File.WriteAllText(Path.Combine(sCartella, "Resources", "DataObjects", "cemfu.xml"), "<DataObjects/>")
+        Dim vuota As New DataObjectFactory("cemfu", sCartella)
+        Using f As mdiMain = MainWindow.Open()
+            For Each sMenu As String In {"mnuFileExportMacchina", "mnuFileExportNorma"}
+                Dim boAvviato As Boolean = False
+                MainWindow.Answering(Sub(frm)
+                                         If boAvviato Then Return
+                                         boAvviato = True
+                                         frm.GetType.GetField("factory", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(frm, vuota)
+                                         CType(MainWindow.Item(frm, "txtFileName"), TextBox).Text = Path.Combine(sCartella, sMenu & ".CEM")
+                                         If TypeOf frm Is frmExportNorma Then Seleziona(frm, g("N")) Else CType(MainWindow.Item(frm, "grdPreview"), Framework.UI.ucDataListView).CheckedAll()
+                                         frm.BeginInvoke(New Action(Sub() CType(MainWindow.Item(frm, "buOk"), Button).PerformClick()))
+                                     End Sub, Sub() MainWindow.Click(f, sMenu))
+                Assert.Equal(2602, BaseApp.Current.EventMan.LastID)
+                Assert.Contains(sMenu & ".CEM", BaseApp.Current.EventMan.LastText)
+            Next
+            Importa(f, "mnuFileImportMacchina", sMacchina, enUserFeedback.eUserSkip, False, factory:=vuota)
+            Assert.Equal(2704, BaseApp.Current.EventMan.LastID)
+            Importa(f, "mnuFileImportNorma", sNorma, enUserFeedback.eUserSkip, False, g("N"), factory:=vuota)
+            Assert.Equal(2704, BaseApp.Current.EventMan.LastID)
+            f.Close()
+        End Using
     End Sub
 
 End Class
