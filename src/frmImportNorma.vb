@@ -268,8 +268,8 @@ Public Class frmImportNorma
                 If InternalCommand.dsExternal IsNot Nothing AndAlso
                     InternalCommand.dsExternal.Tables.Contains("fraBLOB") AndAlso
                     InternalCommand.dsExternal.Tables.Contains("relRTFAllegato") AndAlso
-                    InternalCommand.dsExternal.Tables("fraBLOB").Rows.Count > 0 AndAlso
-                    InternalCommand.dsExternal.Tables("relRTFAllegato").Rows.Count > 0 Then
+                    (InternalCommand.dsExternal.Tables("fraBLOB").Rows.Count > 0 OrElse
+                    InternalCommand.dsExternal.Tables("relRTFAllegato").Rows.Count > 0) Then
 
                     ' Canceled can be set during the previous step, either from the feedback
                     ' dialog or from the Cancel button. Once set, it skips every following step.

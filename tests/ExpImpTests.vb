@@ -404,4 +404,20 @@ Public Class ExpImpTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A standard whose requirement has an attachment, with no image in the file, comes back with its attachment.
+    ''' </summary>
+    <Fact>
+    Public Sub StandardImportedWithAnAttachmentAndNoImage()
+        g("RA2") = Guid.NewGuid()
+        Sql("INSERT INTO relRTFAllegato (GUID, GUIDP_RTF, GUIDP_BLOB) VALUES (@p0, @p1, @p2)", g("RA2"), g("R"), Guid.NewGuid())
+        Dim sFile As String = EsportaNorma(1, "CEM")
+        Svuota()
+        Using f As mdiMain = MainWindow.Open()
+            Importa(f, "mnuFileImportNorma", sFile, enUserFeedback.eUserSkip, False, g("N"))
+            f.Close()
+        End Using
+        Assert.Equal(1, Leggi("SELECT * FROM relRTFAllegato WHERE GUID = @p0", g("RA2")).Rows.Count)
+    End Sub
+
 End Class
