@@ -321,9 +321,11 @@ Public Class frmExportMacchina
                 Dim comando As New DataObjectCommand("GetMacchine")
                 fact.Execute(dsCEM, comando)
                 grdPreview.SetDataSource(dsCEM, "MacchinaProgettoView")
+                Return True
             End If
         Catch ex As Exception
-
+            BaseApp.Current.EventMan.Generate(ex)
+            BaseApp.Current.EventMan.Display()
         End Try
     End Function
 
@@ -517,6 +519,7 @@ Public Class frmExportMacchina
             ' Replaced only on OK; cancelling keeps the previous choice.
             dicExportConfig = frmConfigExportUser.SelectedScope
         End If
+        frmConfigExportUser.Dispose()
     End Sub
 
 End Class

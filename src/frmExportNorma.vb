@@ -410,6 +410,7 @@ Public Class frmExportNorma
             dicExportConfig = dlg.SelectedScope
 
         End If
+        dlg.Dispose()
 
     End Sub
 

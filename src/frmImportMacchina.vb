@@ -375,6 +375,7 @@ Public Class frmImportMacchina
                 oFormEI.Info = myMessageImport
                 oFormEI.ReadOnlyInfo = True
                 oFormEI.ShowDialog(Me)
+                oFormEI.Dispose()
             End If
         End If
     End Sub
@@ -601,6 +602,7 @@ Public Class frmImportMacchina
                     InternalCommand.ImportConfig(sKey) = oValori(sKey)
                 Next
             End If
+            oForm.Dispose()
         End If
 
     End Sub

@@ -326,6 +326,7 @@ Public Class frmImportNorma
         msg.Info = sInfo
         msg.ReadOnlyInfo = True
         msg.ShowDialog(Me)
+        msg.Dispose()
 
     End Sub
 
@@ -474,6 +475,7 @@ Public Class frmImportNorma
                 InternalCommand.ImportConfig(key) = dicScope.Item(key)
             Next
         End If
+        msg.Dispose()
     End Sub
 #End Region
 
