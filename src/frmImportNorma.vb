@@ -236,8 +236,9 @@ Public Class frmImportNorma
 
     ''' <summary>
     ''' The norm is imported first, then images (fraBLOB), then attachments (relRTFAllegato).
-    ''' Exceptions are swallowed, and the Finally block always runs: it shows the closing message,
-    ''' re-enables OK and reloads the tree, even after a cancel or a simulation.
+    ''' Exceptions are reported as the command's own ones, and the Finally block always runs: it
+    ''' shows the closing message, re-enables OK and reloads the tree, even after a cancel or a
+    ''' simulation.
     ''' </summary>
     Private Sub priImporta()
 
@@ -267,8 +268,8 @@ Public Class frmImportNorma
                 If InternalCommand.dsExternal IsNot Nothing AndAlso
                     InternalCommand.dsExternal.Tables.Contains("fraBLOB") AndAlso
                     InternalCommand.dsExternal.Tables.Contains("relRTFAllegato") AndAlso
-                    InternalCommand.dsExternal.Tables("fraBLOB").Rows.Count > 0 AndAlso
-                    InternalCommand.dsExternal.Tables("relRTFAllegato").Rows.Count > 0 Then
+                    (InternalCommand.dsExternal.Tables("fraBLOB").Rows.Count > 0 OrElse
+                    InternalCommand.dsExternal.Tables("relRTFAllegato").Rows.Count > 0) Then
 
                     ' Canceled can be set during the previous step, either from the feedback
                     ' dialog or from the Cancel button. Once set, it skips every following step.
@@ -302,7 +303,8 @@ Public Class frmImportNorma
             End If
 
         Catch ex As Exception
-
+            ' ImportStopped is set there, so buOk_Click shows no success.
+            command_ExceptionThrown(InternalCommand, New ExceptionThrownEventArgs(ex))
         Finally
             Me.priShowMessage("CEM464.import:config.Execute.Finally.Message")
             Me.buOk.Enabled = True
@@ -324,6 +326,7 @@ Public Class frmImportNorma
         msg.Info = sInfo
         msg.ReadOnlyInfo = True
         msg.ShowDialog(Me)
+        msg.Dispose()
 
     End Sub
 
@@ -472,6 +475,7 @@ Public Class frmImportNorma
                 InternalCommand.ImportConfig(key) = dicScope.Item(key)
             Next
         End If
+        msg.Dispose()
     End Sub
 #End Region
 
