@@ -209,17 +209,19 @@ Public Class frmFileSharing
 
     Private Sub buPlayAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles buPlayAll.Click
         Dim oCurrent As DataRow
+        Dim oSelected As DataRow = clFileSharingConnectionManager.Traffic.Selected
         Dim eState As Byte
         ' Walks every Traffic row, uploads and downloads alike, whatever the tab filter shows.
         For Each oCurrent In Me.DataSource.Tables("Traffic").Rows
             eState = oCurrent("State")
             If eState = 6 Then
-                ' Start works on Selected, so it is set before each call; after the loop it holds
-                ' the last row started, not the grid's selection.
+                ' Start works on Selected, so it is set before each call and given back to the
+                ' grid's selection after the loop.
                 clFileSharingConnectionManager.Traffic.Selected = oCurrent
                 clFileSharingConnectionManager.Traffic.Start()
             End If
         Next
+        clFileSharingConnectionManager.Traffic.Selected = oSelected
     End Sub
 
 #End Region

@@ -141,7 +141,7 @@ Public Class PanelTests
         Dim dati(200000) As Byte
         Call New Random(1).NextBytes(dati)
         IO.File.WriteAllBytes(IO.Path.Combine(sLoc, "manuale.pdf"), dati)
-        IO.File.WriteAllBytes(IO.Path.Combine(sCond, "schema.dwg"), New Byte(100) {})
+        IO.File.WriteAllBytes(IO.Path.Combine(sCond, "schema.dwg"), New Byte(200000) {})
         Dim frm As New frmFileSharing
         frm.Show()
         Dim traffic As clFileSharingTraffic = clFileSharingConnectionManager.Traffic
@@ -173,7 +173,11 @@ Public Class PanelTests
         traffic.Avanza()
         CType(Ctl(frm, "buShutDown"), ToolStripItem).PerformClick()
         Assert.Equal(6, CInt(riga("State")))
-        traffic.Selected = riga
+        ' after Play All, Pause acts on the row still selected, not on the download started last
+        CType(Ctl(frm, "buPlayAll"), ToolStripItem).PerformClick()
+        CType(Ctl(frm, "buPause"), ToolStripItem).PerformClick()
+        Assert.Equal(6, CInt(riga("State")))
+        Assert.Equal(4, CInt(traffic.DataSource.Tables("Traffic").Select("File = 'schema.dwg'")(0)("State")))
         CType(Ctl(frm, "buPlay"), ToolStripItem).PerformClick()
         For i As Integer = 1 To 10
             traffic.Avanza()
