@@ -813,6 +813,7 @@ Public Class frmArchivio
     ''' children of e.Node, chosen by its group name in lower case.
     ''' </summary>
     Private Sub tree_DataLoading(ByVal sender As Object, ByVal e As Jallavik.Macchine.Core.UI.Tree.BaseTreeModelDataLoadingEventArgs)
+        Dim oConn As System.Data.SqlClient.SqlConnection = Nothing
 
         Try
             Dim sCom As String = System.String.Empty
@@ -952,7 +953,7 @@ Public Class frmArchivio
             End If
 
             ' The connection string comes from the "Tree Refresh" connection.
-            Dim oConn As New System.Data.SqlClient.SqlConnection(BaseApp.Current.ConnectionMan.MyConnection("Tree Refresh").ConnectionString)
+            oConn = New System.Data.SqlClient.SqlConnection(BaseApp.Current.ConnectionMan.MyConnection("Tree Refresh").ConnectionString)
             oConn.Open()
             Dim oCom As New System.Data.SqlClient.SqlCommand(sCom, oConn)
             If Not dicPara Is Nothing Then
@@ -963,10 +964,11 @@ Public Class frmArchivio
 
             ' CloseConnection hands oConn to the reader: whoever consumes e.DataReader must close
             ' it, and that also closes the connection. On any failure the load is cancelled with
-            ' no reader.
+            ' no reader, and the connection is closed here.
             e.DataReader = oCom.ExecuteReader(System.Data.CommandBehavior.CloseConnection)
             e.Cancel = False
         Catch ex As Exception
+            If Not oConn Is Nothing Then oConn.Dispose()
             e.DataReader = Nothing
             e.Cancel = True
         End Try
