@@ -270,6 +270,7 @@ Public Class frmCheckList
         ' "*", Nothing or an empty string also trigger a reload.
         If sOggetto = "Norma" Or sOggetto = "*" Or String.IsNullOrEmpty(sOggetto) Then
             ReloadTree()
+            Return True
         Else
             Return False
         End If

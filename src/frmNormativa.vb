@@ -343,6 +343,7 @@ Public Class frmNormativa
         ' tree unchanged.
         If sOggetto = "Norma" Or sOggetto = "*" Or String.IsNullOrEmpty(sOggetto) Then
             Me.ReloadTree()
+            Return True
         Else
             Return False
         End If
