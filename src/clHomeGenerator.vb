@@ -429,8 +429,11 @@ Public Class clHomeGenerator
             End If
 
             qObj.Update(ds, cmd)
+            b = True
 
         Catch ex As Exception
+            BaseApp.Current.EventMan.Generate(ex)
+            BaseApp.Current.EventMan.Display()
         End Try
 
         Return b

@@ -497,9 +497,11 @@ Public Class clHomeGeneratorClassic
             End If
 
             oData.Update(ds, oCommand)
+            boResult = True
 
         Catch ex As Exception
-            'Non carica nulla
+            BaseApp.Current.EventMan.Generate(ex)
+            BaseApp.Current.EventMan.Display()
         End Try
 
         Return boResult

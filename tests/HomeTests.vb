@@ -131,8 +131,8 @@ Public Class HomeTests
     End Class
 
     ''' <summary>
-    ''' A machine's home: its data, its standards (chosen with frmToolNorme and saved), its technical
-    ''' file index without the hidden sections.
+    ''' A machine's home: its data, its standards (chosen with frmToolNorme and saved; a choice the
+    ''' database cannot take is reported), its technical file index without the hidden sections.
     ''' </summary>
     <Fact>
     Public Sub MachineHomeShowsDataStandardsAndTechnicalFile()
@@ -157,7 +157,7 @@ Public Class HomeTests
                                 t.Stop()
                                 Dim lis As CheckedListBox = fo.Controls.OfType(Of CheckedListBox).First
                                 For i As Integer = 0 To lis.Items.Count - 1
-                                    If lis.GetItemText(lis.Items(i)).StartsWith("EN " & sId) Then lis.SetItemChecked(i, True)
+                                    If lis.GetItemText(lis.Items(i)).StartsWith("EN " & sId) Then lis.SetItemChecked(i, Not lis.GetItemChecked(i))
                                 Next
                                 CType(fo.AcceptButton, Button).PerformClick()
                                 Exit For
@@ -172,6 +172,29 @@ Public Class HomeTests
                     cn.Open()
                     Assert.Equal(1, CInt(cmd.ExecuteScalar))
                 End Using
+
+                ' the standard taken off while the database drops every connection: the failure is reported
+                Dim iPorta As Integer = BaseApp.Current.ConnectionMan.Port
+                Dim srv As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+                srv.Start()
+                Call New Threading.Thread(
+                    Sub()
+                        Try
+                            Do
+                                srv.AcceptTcpClient.Close()
+                            Loop
+                        Catch ex As Exception
+                        End Try
+                    End Sub) With {.IsBackground = True}.Start()
+                BaseApp.Current.ConnectionMan.Port = CType(srv.LocalEndpoint, Net.IPEndPoint).Port
+                Try
+                    t.Start()
+                    Assert.True(g.Navigate(Link(g.TempFile, "Seleziona norme...")))
+                Finally
+                    BaseApp.Current.ConnectionMan.Port = iPorta
+                    srv.Stop()
+                End Try
+                Assert.Equal(1, BaseApp.Current.EventMan.LastID)
 
                 Assert.True(g.Navigate(Link(g.TempFile, "Fascicolo tecnico")))
                 Dim s As String = File.ReadAllText(g.TempFile)
