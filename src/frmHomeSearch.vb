@@ -188,6 +188,7 @@ Public Class frmHomeSearch
                             .Priority = ThreadPriority.Lowest
                             .Start()
                         End With
+                        timRefresh.Enabled = My.Settings.SearchTimerRefresh
                     End If
                 End If
             End If
@@ -291,12 +292,16 @@ Public Class frmHomeSearch
     Private Sub timRefresh_Tick( _
     ByVal sender As System.Object, _
     ByVal e As System.EventArgs) Handles timRefresh.Tick
+        Dim boRunning As Boolean
+
         ' The timer is stopped while the page is redrawn so that 50 ms ticks cannot pile up behind
-        ' a slow refresh. It is switched back on only while the search runs, so the tick after the
-        ' search ends draws the final results and then stops.
+        ' a slow refresh. It is switched back on only if the search thread lived before the redraw
+        ' (from its start, before the engine reports running), so the tick after it ends draws the
+        ' final results and then stops.
+        boRunning = thrBackgroundSearch.IsAlive
         timRefresh.Enabled = False
         RefreshPage()
-        timRefresh.Enabled = cEngine.Running
+        timRefresh.Enabled = boRunning
     End Sub
 #End Region
 

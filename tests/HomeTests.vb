@@ -298,6 +298,59 @@ Public Class HomeTests
         End Try
     End Sub
 
+    ' a search engine that starts searching only once let go
+    Private Class MotoreInAttesa
+        Inherits Framework.Data.Sql.clSQLSearchEngine
+        Public ReadOnly Via As New Threading.ManualResetEvent(False)
+        Public Overrides Sub Search()
+            Via.WaitOne()
+            MyBase.Search()
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' With the page redrawn by the timer (SearchTimerRefresh), a search whose thread starts after the
+    ''' first redraw shows its results, and so does the search started again.
+    ''' </summary>
+    <Fact>
+    Public Sub SearchRedrawnByTheTimerShowsTheResultsAlsoAfterARestart()
+        TestApp.Start()
+        Dim sId As String = Guid.NewGuid.ToString("N").Substring(0, 8)
+        Macchina("Pressa " & sId, "LAV")
+        Dim sIEMacchina As String = VersioneIE("9.0")
+        Dim oTimer As Object = MainWindow.Settings("SearchTimerRefresh")
+        MainWindow.Settings("SearchTimerRefresh") = True
+        Try
+            Using f As New frmHomeSearch
+                Dim c As New MotoreInAttesa
+                GetType(frmHomeSearch).GetProperty("cEngine", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(f, c, Nothing)
+                f.SearchedText = sId
+                f.Show()
+                Dim wb As Control = CType(MainWindow.Item(f, "webHome"), Control)
+                Dim tim As Timer = CType(MainWindow.Item(f, "timRefresh"), Timer)
+                ' the page redrawn before the search thread gets going
+                Dim dtVia As Date = Now.AddMilliseconds(300)
+                Attendi(Function() Now > dtVia)
+                c.Via.Set()
+                ' the search over, its page drawn for the last time
+                Attendi(Function() Righe(wb).Any(Function(s) s.Contains("Pressa " & sId)) AndAlso Not tim.Enabled)
+
+                Macchina("Piegatrice " & sId, "LAV")
+                BaseApp.Current.EventMan.AutoReply = clEvent.MsgBoxResult.Yes
+                Try
+                    Assert.True(Generatore(f).Navigate(New Uri("http://ctrl.cem/start")))
+                Finally
+                    BaseApp.Current.EventMan.AutoReply = clEvent.MsgBoxResult.Ok
+                End Try
+                Attendi(Function() Righe(wb).Any(Function(s) s.Contains("Piegatrice " & sId)))
+                f.Close()
+            End Using
+        Finally
+            MainWindow.Settings("SearchTimerRefresh") = oTimer
+            VersioneIE(sIEMacchina)
+        End Try
+    End Sub
+
     ' a generator showing the results of a search run on this thread
     Private Shared Function Ricerca(ByVal sTesto As String) As clHomeGenerator
         Dim c As New Framework.Data.Sql.clSQLSearchEngine
