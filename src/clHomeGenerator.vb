@@ -398,6 +398,7 @@ Public Class clHomeGenerator
             End If
 
             qObj.Fill(ds, cmd)
+            b = True
 
         Catch ex As Exception
         End Try
@@ -599,7 +600,7 @@ Public Class clHomeGenerator
                                         eC.Attributes("href").Value = "#inizio"
                                     End If
 
-                                    If Not eC.Attributes.HasAttribute("class") Then
+                                    If Not eP.Attributes.HasAttribute("class") Then
                                         'Aggiungo attributo classe vuoto
                                         Dim a As New DHtmlAttribute
                                         a.Name = "class"
@@ -1840,7 +1841,7 @@ Public Class clHomeGenerator
                                         If Not mSubs.TryGetValue("price", sPrice) Then
                                             fPrice = 0
                                         Else
-                                            fPrice = sPrice.Replace("."c, ","c)
+                                            fPrice = sPrice
                                         End If
                                         If Not mSubs.TryGetValue("description", sDescription) Then
                                             sDescription = String.Empty
@@ -1869,7 +1870,7 @@ Public Class clHomeGenerator
                                         If Not mSubs.TryGetValue("averageUserRating", sRating) Then
                                             fRating = 0
                                         Else
-                                            fRating = sRating.Replace("."c, ","c)
+                                            fRating = sRating
                                         End If
                                         If Not mSubs.TryGetValue("userRatingCount", iRatingCount) Then
                                             iRatingCount = 0
@@ -2056,7 +2057,7 @@ Public Class clHomeGenerator
                     sb.Append(String.Concat("<h2>", BaseApp.GetString("Dati tecnici della macchina"), "</h2>"))
                     sb.Append("<table class=""view""><tbody>")
 
-                    s = "<tr><td style=""width: 30%""><b>{0}</b>:<td><td style=""width: 70%"">{1}<td></tr>"
+                    s = "<tr><td style=""width: 30%""><b>{0}</b>:</td><td style=""width: 70%"">{1}</td></tr>"
                     With rowM
                         If Not .IsCINull Then
                             sb.AppendFormat(s, BaseApp.GetString("Nome"), .CI)
@@ -2278,6 +2279,12 @@ Public Class clHomeGenerator
 
                     Next
 
+                    'Chiudo le liste dei nodi rimasti aperti
+                    For Each r As cemfuDataSet.FascicoloTecnicoRow In stack
+                        If If(r.IsStatoNull, String.Empty, r.Stato) <> "HID" AndAlso If(r.IsNodoDXNull, 0, r.NodoDX) - If(r.IsNodoSXNull, 0, r.NodoSX) > 1 Then
+                            sb.AppendLine(" </ul> ")
+                        End If
+                    Next
                     sb.AppendLine("</ul>")
 
                 Else

@@ -469,6 +469,7 @@ Public Class clHomeGeneratorClassic
             End If
 
             oData.Fill(ds, oCommand)
+            boResult = True
 
         Catch ex As Exception
             'Non carica nulla
@@ -1471,7 +1472,7 @@ Public Class clHomeGeneratorClassic
 
                     sb.Append("<table><tbody>")
 
-                    sRigaTemp = "<tr><td style=""width: 30%""><b>{0}</b>:<td><td style=""width: 70%"">{1}<td></tr>"
+                    sRigaTemp = "<tr><td style=""width: 30%""><b>{0}</b>:</td><td style=""width: 70%"">{1}</td></tr>"
 
                     With oMacchina
                         If Not .IsCINull Then
@@ -1670,7 +1671,9 @@ Public Class clHomeGeneratorClassic
                             Loop Until boNonAdded = True
                         End If
                     Next
-                    sb.AppendLine("</ul>")
+                    For Each oCurrent In oStack
+                        sb.AppendLine("</ul>")
+                    Next
                     sb.Append("</p>")
                 Else
                     sb.Append("<p>Non è stato possibile generare l'indice del fascicolo tecnico.</p>")
