@@ -472,6 +472,7 @@ Public Class clHomeGeneratorClassic
             End If
 
             oData.Fill(ds, oCommand)
+            boResult = True
 
         Catch ex As Exception
             'Non carica nulla
@@ -500,9 +501,11 @@ Public Class clHomeGeneratorClassic
             End If
 
             oData.Update(ds, oCommand)
+            boResult = True
 
         Catch ex As Exception
-            'Non carica nulla
+            BaseApp.Current.EventMan.Generate(ex)
+            BaseApp.Current.EventMan.Display()
         End Try
 
         Return boResult
@@ -1483,7 +1486,7 @@ Public Class clHomeGeneratorClassic
 
                     sb.Append("<table><tbody>")
 
-                    sRigaTemp = "<tr><td style=""width: 30%""><b>{0}</b>:<td><td style=""width: 70%"">{1}<td></tr>"
+                    sRigaTemp = "<tr><td style=""width: 30%""><b>{0}</b>:</td><td style=""width: 70%"">{1}</td></tr>"
 
                     With oMacchina
                         If Not .IsCINull Then
@@ -1682,7 +1685,9 @@ Public Class clHomeGeneratorClassic
                             Loop Until boNonAdded = True
                         End If
                     Next
-                    sb.AppendLine("</ul>")
+                    For Each oCurrent In oStack
+                        sb.AppendLine("</ul>")
+                    Next
                     sb.Append("</p>")
                 Else
                     sb.Append("<p>Non è stato possibile generare l'indice del fascicolo tecnico.</p>")

@@ -131,8 +131,8 @@ Public Class HomeTests
     End Class
 
     ''' <summary>
-    ''' A machine's home: its data, its standards (chosen with frmToolNorme and saved), its technical
-    ''' file index without the hidden sections.
+    ''' A machine's home: its data, its standards (chosen with frmToolNorme and saved; a choice the
+    ''' database cannot take is reported), its technical file index without the hidden sections.
     ''' </summary>
     <Fact>
     Public Sub MachineHomeShowsDataStandardsAndTechnicalFile()
@@ -157,7 +157,7 @@ Public Class HomeTests
                                 t.Stop()
                                 Dim lis As CheckedListBox = fo.Controls.OfType(Of CheckedListBox).First
                                 For i As Integer = 0 To lis.Items.Count - 1
-                                    If lis.GetItemText(lis.Items(i)).StartsWith("EN " & sId) Then lis.SetItemChecked(i, True)
+                                    If lis.GetItemText(lis.Items(i)).StartsWith("EN " & sId) Then lis.SetItemChecked(i, Not lis.GetItemChecked(i))
                                 Next
                                 CType(fo.AcceptButton, Button).PerformClick()
                                 Exit For
@@ -172,6 +172,29 @@ Public Class HomeTests
                     cn.Open()
                     Assert.Equal(1, CInt(cmd.ExecuteScalar))
                 End Using
+
+                ' the standard taken off while the database drops every connection: the failure is reported
+                Dim iPorta As Integer = BaseApp.Current.ConnectionMan.Port
+                Dim srv As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+                srv.Start()
+                Call New Threading.Thread(
+                    Sub()
+                        Try
+                            Do
+                                srv.AcceptTcpClient.Close()
+                            Loop
+                        Catch ex As Exception
+                        End Try
+                    End Sub) With {.IsBackground = True}.Start()
+                BaseApp.Current.ConnectionMan.Port = CType(srv.LocalEndpoint, Net.IPEndPoint).Port
+                Try
+                    t.Start()
+                    Assert.True(g.Navigate(Link(g.TempFile, "Seleziona norme...")))
+                Finally
+                    BaseApp.Current.ConnectionMan.Port = iPorta
+                    srv.Stop()
+                End Try
+                Assert.Equal(1, BaseApp.Current.EventMan.LastID)
 
                 Assert.True(g.Navigate(Link(g.TempFile, "Fascicolo tecnico")))
                 Dim s As String = File.ReadAllText(g.TempFile)
@@ -271,6 +294,59 @@ Public Class HomeTests
                 f.Close()
             End Using
         Finally
+            VersioneIE(sIEMacchina)
+        End Try
+    End Sub
+
+    ' a search engine that starts searching only once let go
+    Private Class MotoreInAttesa
+        Inherits Framework.Data.Sql.clSQLSearchEngine
+        Public ReadOnly Via As New Threading.ManualResetEvent(False)
+        Public Overrides Sub Search()
+            Via.WaitOne()
+            MyBase.Search()
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' With the page redrawn by the timer (SearchTimerRefresh), a search whose thread starts after the
+    ''' first redraw shows its results, and so does the search started again.
+    ''' </summary>
+    <Fact>
+    Public Sub SearchRedrawnByTheTimerShowsTheResultsAlsoAfterARestart()
+        TestApp.Start()
+        Dim sId As String = Guid.NewGuid.ToString("N").Substring(0, 8)
+        Macchina("Pressa " & sId, "LAV")
+        Dim sIEMacchina As String = VersioneIE("9.0")
+        Dim oTimer As Object = MainWindow.Settings("SearchTimerRefresh")
+        MainWindow.Settings("SearchTimerRefresh") = True
+        Try
+            Using f As New frmHomeSearch
+                Dim c As New MotoreInAttesa
+                GetType(frmHomeSearch).GetProperty("cEngine", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(f, c, Nothing)
+                f.SearchedText = sId
+                f.Show()
+                Dim wb As Control = CType(MainWindow.Item(f, "webHome"), Control)
+                Dim tim As Timer = CType(MainWindow.Item(f, "timRefresh"), Timer)
+                ' the page redrawn before the search thread gets going
+                Dim dtVia As Date = Now.AddMilliseconds(300)
+                Attendi(Function() Now > dtVia)
+                c.Via.Set()
+                ' the search over, its page drawn for the last time
+                Attendi(Function() Righe(wb).Any(Function(s) s.Contains("Pressa " & sId)) AndAlso Not tim.Enabled)
+
+                Macchina("Piegatrice " & sId, "LAV")
+                BaseApp.Current.EventMan.AutoReply = clEvent.MsgBoxResult.Yes
+                Try
+                    Assert.True(Generatore(f).Navigate(New Uri("http://ctrl.cem/start")))
+                Finally
+                    BaseApp.Current.EventMan.AutoReply = clEvent.MsgBoxResult.Ok
+                End Try
+                Attendi(Function() Righe(wb).Any(Function(s) s.Contains("Piegatrice " & sId)))
+                f.Close()
+            End Using
+        Finally
+            MainWindow.Settings("SearchTimerRefresh") = oTimer
             VersioneIE(sIEMacchina)
         End Try
     End Sub
