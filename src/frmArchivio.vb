@@ -223,29 +223,29 @@ Public Class frmArchivio
     ''' refreshed here, so collapsed branches are not reloaded.
     ''' </summary>
     Private Sub priUpdateNodeEventHandler(ByVal sender As Object, ByVal e As Aga.Controls.Tree.ProcessNodeEventArgs)
-        Dim pb As Boolean = False
+        Dim boProcessDescendants As Boolean = False
         If (e.Node.IsExpanded Or boForceUpdate) AndAlso _
             Not e.Node.Tag Is Nothing AndAlso _
             TypeOf e.Node.Tag Is BaseNode Then
             Dim node As BaseNode = CType(e.Node.Tag, BaseNode)
-            Dim mod1 As ITreeModel = node.Model
+            Dim oModel As ITreeModel = node.Model
             Dim path As TreePath = TreePath.Empty
-            If Not mod1 Is Nothing Then
+            If Not oModel Is Nothing Then
                 ' Ordered FT models need their own GetPath overload. A model of another type keeps
                 ' the empty path and reloads from its root.
-                If TypeOf mod1 Is BaseTreeModel Then
-                    path = CType(mod1, BaseTreeModel).GetPath(node)
-                ElseIf TypeOf mod1 Is BaseOrderedTreeModel Then
-                    path = CType(mod1, BaseOrderedTreeModel).GetPath(node, False)
+                If TypeOf oModel Is BaseTreeModel Then
+                    path = CType(oModel, BaseTreeModel).GetPath(node)
+                ElseIf TypeOf oModel Is BaseOrderedTreeModel Then
+                    path = CType(oModel, BaseOrderedTreeModel).GetPath(node, False)
                 End If
 
-                With mod1
+                With oModel
                     .GetChildren(path)
                 End With
             End If
-            pb = True
+            boProcessDescendants = True
         End If
-        e.ProcessDescendants = pb
+        e.ProcessDescendants = boProcessDescendants
     End Sub
 
     ''' <summary>
@@ -583,7 +583,7 @@ Public Class frmArchivio
             If TypeOf nNode Is NodeOrderedFT Then
                 dicPara.Add("GUIDP", nNode.GUIDRoot)
             ElseIf TypeOf nNode Is NodeComponenti Then
-                dicPara.Add("GUIDP", CType(CType(nNode, NodeComponenti).Progetto, BaseNode).GUID)
+                dicPara.Add("GUIDP", CType(nNode, NodeComponenti).Progetto.GUID)
             Else
                 dicPara.Add("GUIDP", nNode.GUID)
             End If
@@ -645,10 +645,7 @@ Public Class frmArchivio
     ''' reloads.
     ''' </summary>
     Public Sub Nuovo(ByVal sOggetto As String, ByRef dicPara As Generic.Dictionary(Of String, Object))
-        Dim drClose As DialogResult = DialogResult.None
-
-        drClose = Me.OnOpenPRO(sOggetto, dicPara)
-        If drClose = DialogResult.OK Then Me.ReloadTree()
+        If Me.OnOpenPRO(sOggetto, dicPara) = DialogResult.OK Then Me.ReloadTree()
     End Sub
 
 
@@ -979,8 +976,7 @@ Public Class frmArchivio
     ''' selection also switches the text to the form's fore color.
     ''' </summary>
     Private Sub tvStruttura_DrawControl(ByVal sender As Object, ByVal e As Aga.Controls.Tree.NodeControls.DrawEventArgs) Handles tvStruttura.DrawControl
-        Dim dr As Aga.Controls.Tree.DrawContext = e.Context
-        If dr.DrawSelection = Aga.Controls.Tree.DrawSelectionMode.Active Or e.Context.DrawSelection = Aga.Controls.Tree.DrawSelectionMode.Inactive Then
+        If e.Context.DrawSelection = Aga.Controls.Tree.DrawSelectionMode.Active Or e.Context.DrawSelection = Aga.Controls.Tree.DrawSelectionMode.Inactive Then
             If e.Context.DrawSelection = Aga.Controls.Tree.DrawSelectionMode.Active Then
                 e.BackgroundBrush = New Drawing.SolidBrush(BaseApp.Current.BackColor)
                 e.TextColor = Me.ForeColor
@@ -1135,7 +1131,7 @@ Public Class frmArchivio
                     ' come from its parent line.
                     Dim sCond As String = " GUIDP_Macchina = '" & gGUID.ToString & "' AND flLinea = false "
 
-                    dicPara.Add("GUIDP", CType(nNodeLst.Progetto, BaseNode).GUID)
+                    dicPara.Add("GUIDP", nNodeLst.Progetto.GUID)
 
                     dicPara.Add("TitleWin", String.Format(BaseApp.GetString("Gestione componenti linea {0}"), nNodeLst.Parent.Text))
                     dicPara.Add("TitleBig", String.Format(BaseApp.GetString("Tutti i componenti della linea {0}"), nNodeLst.Parent.Text))
@@ -1246,7 +1242,7 @@ Public Class frmArchivio
             ' enabled state.
             Me.buNew.Enabled = (nNode.UserAllowedOperation = BaseNode.UserAllowedOperationEnum.WriteClose)
 
-            Select Case sTipo.ToString
+            Select Case sTipo
                 Case "frmManAzienda"
                     Me.buNew.Text = BaseApp.GetString("Nuova azienda")
                     Me.buManage.Text = BaseApp.GetString("Gestione aziende")
