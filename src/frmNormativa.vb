@@ -212,7 +212,7 @@ Public Class frmNormativa
     End Sub
 
     Private Sub buNew_ButtonClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles buNew.ButtonClick
-        Dim pr As Dictionary(Of String, Object)
+        Dim dicPara As Dictionary(Of String, Object)
         Dim dRes As DialogResult = Windows.Forms.DialogResult.None
         ' The split button itself has no Tag, so a click on it creates a norm with no type.
         ' Drop-down items carry their type code in Tag.
@@ -224,9 +224,9 @@ Public Class frmNormativa
                 sTipo = oTool.Tag.ToString.Trim
             End If
             If Not String.IsNullOrEmpty(sTipo) Then
-                pr = New Dictionary(Of String, Object)(1)
-                pr.Add("TIPO", sTipo)
-                dRes = Me.OnOpenPRO("Norma", pr)
+                dicPara = New Dictionary(Of String, Object)(1)
+                dicPara.Add("TIPO", sTipo)
+                dRes = Me.OnOpenPRO("Norma", dicPara)
             Else
                 dRes = Me.OnOpenPRO("Norma")
             End If
@@ -308,14 +308,14 @@ Public Class frmNormativa
         If sOggetto = "Norma" Then
             ' Only the folder level and the level beneath it are searched.
             For Each trn0 As TreeNode In Me.tvNormativa.Nodes
-                If trn0.Name.ToString() = gGUID.ToString Then
+                If trn0.Name = gGUID.ToString Then
                     'NODI PRIMO LIVELLO
                     trnFound = trn0
                     Exit For
                 ElseIf trn0.Nodes.Count > 0 Then
                     'NODI SECONDO LIVELLO
                     For Each trn1 As TreeNode In trn0.Nodes
-                        If trn1.Name.ToString() = gGUID.ToString Then
+                        If trn1.Name = gGUID.ToString Then
                             trnFound = trn1
                             Exit For
                         End If
@@ -361,7 +361,7 @@ Public Class frmNormativa
         Dim index As Integer
         Dim trnType As TreeNode
         Dim trnCls As TreeNode
-        Dim oBOj As IDataObject(Of DataSet)
+        Dim oNorma As IDataObject(Of DataSet)
         Dim cmd As DataObjectCommand
         Dim rwTipo As DataRow
         Dim sTextType As String
@@ -388,10 +388,10 @@ Public Class frmNormativa
             End If
         Next
         'CREO GLI OGGETTI
-        oBOj = CType(Me.factory.Create("Norma"), IDataObject(Of DataSet))
+        oNorma = Me.factory.Create("Norma")
         cmd = New DataObjectCommand("GetNormativa", Nothing, "Norma")
         'VADO A RECUPERARE I CAPITOLI
-        oBOj.Fill(Me.ds, cmd)
+        oNorma.Fill(Me.ds, cmd)
         'ESTRAGGO I CAPITOLI
         dtb = Me.ds.Norma
         'SELEZIONO I CAPITOLI
