@@ -196,7 +196,7 @@ Public Class frmCheckList
         OnOpenMAN("Norma", String.Empty, " Tipo = 'CKL' ", dicPar)
     End Sub
 
-    Private Sub tvNormativa_AfterSelect(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvCheckList.AfterSelect
+    Private Sub tvCheckList_AfterSelect(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvCheckList.AfterSelect
         If tvCheckList.Tag <> "!" Then
             If Not tvCheckList.SelectedNode Is Nothing Then
                 Dim sObject As String = tvCheckList.SelectedNode.Name
@@ -231,19 +231,19 @@ Public Class frmCheckList
 
     Public Overloads Function EnsureVisibleInTree(ByVal sOggetto As String, ByVal gGUID As System.Guid, ByVal boEventi As Boolean, ByVal boEspandi As Boolean) As Boolean Implements IWinManagerHelper.EnsureVisibleInTree
         Dim bResult As Boolean = False
-        Dim nNote As TreeNode = Nothing
+        Dim nNode As TreeNode = Nothing
 
         If sOggetto = "Norma" Then
             ' Only roots and their direct children are searched, matching the two levels
             ' ReloadTree builds.
             For Each nRoot As TreeNode In tvCheckList.Nodes
-                If nRoot.Name.ToString() = gGUID.ToString Then
-                    nNote = nRoot
+                If nRoot.Name = gGUID.ToString Then
+                    nNode = nRoot
                     Exit For
                 ElseIf nRoot.Nodes.Count > 0 Then
                     For Each nChild As TreeNode In nRoot.Nodes
-                        If nChild.Name.ToString() = gGUID.ToString Then
-                            nNote = nChild
+                        If nChild.Name = gGUID.ToString Then
+                            nNode = nChild
                             Exit For
                         End If
                     Next
@@ -251,13 +251,13 @@ Public Class frmCheckList
             Next
         End If
 
-        If Not nNote Is Nothing Then
+        If Not nNode Is Nothing Then
             ' When boEventi is True, the selection below opens nothing; the Tag is cleared
             ' afterwards whether or not a node was found.
             If boEventi Then tvCheckList.Tag = "!"
 
-            tvCheckList.SelectedNode = nNote
-            nNote.EnsureVisible()
+            tvCheckList.SelectedNode = nNode
+            nNode.EnsureVisible()
 
             bResult = True
         End If
@@ -324,9 +324,9 @@ Public Class frmCheckList
             Next
 
             'carico tutti le norme con tipo CHL
-            Dim t As IDataObject(Of DataSet) = factory.Create("Norma")
+            Dim oNorma As IDataObject(Of DataSet) = factory.Create("Norma")
             Dim cmd As New DataObjectCommand("GetNormativa", Nothing, New String() {"Norma"})
-            t.Fill(ds, cmd)
+            oNorma.Fill(ds, cmd)
 
             Dim dtNor As cemfuDataSet.NormaDataTable = ds.Norma
             ' Sorting by TipoCheckList then CI keeps each category's children in CI order as they
