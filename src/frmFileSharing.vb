@@ -186,10 +186,11 @@ Public Class frmFileSharing
             Me.buPlay.Visible = False
             Me.buPause.Visible = False
         Else
-            ' Play shows only for State 6 and Pause only for State 4; any other state hides both.
+            ' Play shows only for a paused transfer and Pause only for one in progress; any other
+            ' state hides both.
             Dim eState As Byte = oCurrent("State")
-            Me.buPlay.Visible = eState = 6
-            Me.buPause.Visible = eState = 4
+            Me.buPlay.Visible = eState = enStatoTrasferimento.InPausa
+            Me.buPause.Visible = eState = enStatoTrasferimento.InCorso
         End If
     End Sub
 
@@ -214,7 +215,7 @@ Public Class frmFileSharing
         ' Walks every Traffic row, uploads and downloads alike, whatever the tab filter shows.
         For Each oCurrent In Me.DataSource.Tables("Traffic").Rows
             eState = oCurrent("State")
-            If eState = 6 Then
+            If eState = enStatoTrasferimento.InPausa Then
                 ' Start works on Selected, so it is set before each call and given back to the
                 ' grid's selection after the loop.
                 clFileSharingConnectionManager.Traffic.Selected = oCurrent
