@@ -220,7 +220,7 @@ Public Class ArchivioTests
     Public Sub ACompanyShowsItsPlusAfterItsFirstProject()
         PanelTests.Seed()
         Dim gAz As Guid = Guid.NewGuid
-        PanelTests.Riga("Azienda", "GUID, RagioneSociale", gAz, "!Issue17 Gamma")
+        PanelTests.Riga("Azienda", "GUID, RagioneSociale", gAz, "!Gamma")
         Dim frm As New frmArchivio
         frm.Show()
         Dim tv As TreeViewAdv = CType(PanelTests.Ctl(frm, "tvStruttura"), TreeViewAdv)
