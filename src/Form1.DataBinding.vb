@@ -228,7 +228,7 @@ Partial Public Class Form1
                 If Not DataGridView4.Rows(e.RowIndex).Cells(e.ColumnIndex).Value Is Nothing Then
 
                     ' The value in column 1 is converted to Boolean and decides whether the check
-                    ' box in column 0 can be edited. A value that cannot be converted throws.
+                    ' box in column 2 can be edited. A value that cannot be converted throws.
                     p.ReadOnly = DataGridView4.Rows(e.RowIndex).Cells(e.ColumnIndex).Value
 
 
