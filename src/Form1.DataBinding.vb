@@ -324,10 +324,8 @@ Partial Public Class Form1
     Delegate Sub delTEST2(ByVal x As DataRowView, ByVal newGuid As Object)
     Public Function TEST1(ByVal x As DataRowView) As Guid
 
-        Dim b = x.Item("GUID")
-
         ' CType to Guid throws when the GUID column holds DBNull.
-        Return CType(b, Guid)
+        Return CType(x.Item("GUID"), Guid)
 
     End Function
     Public Sub TEST2(ByVal x As DataRowView, ByVal newGuid As Object)
