@@ -135,7 +135,7 @@ Partial Public Class Form1
         Dim nn As Integer
         Dim com As DataObjectCommand
         Dim do1 As IDataObject(Of DataSet)
-        Dim rowAzienda, rowAzienda2 As DataRow
+        Dim rowAzienda, rowParent As DataRow
         Dim nomeRelation
         nn = 0
         do1 = factory.Create("Azienda")
@@ -174,7 +174,7 @@ Partial Public Class Form1
                         If .ParentRelations.Contains(nomeRelation) Then
                             'se ci sono, recupera i parent
 
-                            For Each rowAzienda2 In rowAzienda.GetParentRows(nomeRelation)
+                            For Each rowParent In rowAzienda.GetParentRows(nomeRelation)
                             Next
                         End If
 
@@ -265,15 +265,15 @@ Partial Public Class Form1
 
     Private Sub buMostra_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles buMostra.Click
         Dim iRis As MsgBoxResult
-        Dim my As New frmMsgBox
+        Dim frm As New frmMsgBox
 
-        BaseApp.Current.ThreadSafeCalls.SetObjectProperty(my, my, "TitlePrompt", txtTitlePrompt.Text)
-        BaseApp.Current.ThreadSafeCalls.SetObjectProperty(my, my, "TitleWIN", txtTitleWIN.Text)
-        BaseApp.Current.ThreadSafeCalls.SetObjectProperty(my, my, "Buttons", CInt(txtButtons.Text))
-        BaseApp.Current.ThreadSafeCalls.SetObjectProperty(my, my, "Prompt", txtPrompt.Text)
+        BaseApp.Current.ThreadSafeCalls.SetObjectProperty(frm, frm, "TitlePrompt", txtTitlePrompt.Text)
+        BaseApp.Current.ThreadSafeCalls.SetObjectProperty(frm, frm, "TitleWIN", txtTitleWIN.Text)
+        BaseApp.Current.ThreadSafeCalls.SetObjectProperty(frm, frm, "Buttons", CInt(txtButtons.Text))
+        BaseApp.Current.ThreadSafeCalls.SetObjectProperty(frm, frm, "Prompt", txtPrompt.Text)
 
 
-        iRis = my.ShowDialog()
+        iRis = frm.ShowDialog()
         MsgBox("E' stato premuto il tasto " + iRis.ToString)
     End Sub
 
