@@ -7,16 +7,11 @@ Partial Public Class Form1
 #Region "Icone prodotto / pulsanti barra / menu"
     Private Sub buIconeGenera_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles buIconeGenera.Click
 
-        Dim prosegui As Boolean
-
-
         Dim fileBase As String = String.Empty
         ' fileMask and arg start empty and keep their values across passes, so each dialog
         ' preselects the file chosen on the previous pass.
-        Dim fileMask As String = fileBase
-        Dim arg As String = fileBase
-
-        prosegui = False
+        Dim fileMask As String = String.Empty
+        Dim arg As String = String.Empty
 
         diaOpen.Filter = "Formato PNG (*.PNG)|*.PNG|Tutti i file (*.*)|*.*"
         ' The save dialog offers the same PNG filter as the open dialog.
@@ -88,9 +83,7 @@ Partial Public Class Form1
                 immOUT.Dispose()
             End If
 
-            prosegui = (MessageBox.Show("Vuoi continuare?", "Conferma", MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes)
-
-        Loop While prosegui
+        Loop While MessageBox.Show("Vuoi continuare?", "Conferma", MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes
     End Sub
 
 #End Region
@@ -110,7 +103,7 @@ Partial Public Class Form1
     End Class
 #End Region
 
-#Region " XtraTreeList "
+#Region " Renderer ObjectListView "
     ''' <summary>
     ''' Draws one radio button per cell: checked when the row is selected, hot when the pointer is
     ''' inside the cell rectangle.
