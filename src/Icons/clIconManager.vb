@@ -4,7 +4,7 @@ Namespace Icons
 
     ''' <summary>
     ''' Le icone del programma: ogni nome che le finestre chiedono, nelle misure delle librerie.
-    ''' L'immagine di ogni icona è per ora il segnaposto vuoto IconaVuota.
+    ''' L'immagine di ogni icona è il segnaposto vuoto IconaVuota.
     ''' </summary>
     Public Class clIconManager
         Inherits absIconManager

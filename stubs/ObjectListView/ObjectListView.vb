@@ -114,10 +114,13 @@ Namespace BrightIdeasSoftware
         End Sub
 
         ''' <summary>
-        ''' Mostra le colonne date (tutte le AllColumns visibili) e riempie le righe con gli oggetti.
+        ''' Vero mentre BuildList riempie le righe.
         ''' </summary>
         Protected Building As Boolean
 
+        ''' <summary>
+        ''' Mostra le colonne date (tutte le AllColumns visibili) e riempie le righe con gli oggetti.
+        ''' </summary>
         Protected Sub BuildList(ByVal objects As IEnumerable)
             ' The rows checked before keep their check (by their DataRow, or by the object itself).
             Dim lisChecked As New HashSet(Of Object)
