@@ -97,8 +97,8 @@ Partial Public Class Form1
             Dim oProgetto As DataObjects.Library.IDataObject(Of DataSet) = factory.Create("Progetto")
 
             ' One command names the procedure and the three tables it fills, in this order.
-            Dim s = New DataObjects.Library.DataObjectCommand("GetProgetti", Nothing, "Progetto", "Macchina", "Statistiche")
-            oProgetto.Fill(dsCemFU, s)
+            Dim com = New DataObjects.Library.DataObjectCommand("GetProgetti", Nothing, "Progetto", "Macchina", "Statistiche")
+            oProgetto.Fill(dsCemFU, com)
         Catch ex As Exception
             MessageBox.Show(ex.Message, "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
@@ -112,8 +112,8 @@ Partial Public Class Form1
         Try
             Dim oProgetto As DataObjects.Library.IDataObject(Of DataSet) = factory.Create("Progetto")
 
-            Dim s = New DataObjects.Library.DataObjectCommand("UpdateProgetti", Nothing, "Progetto", "Macchina", "Statistiche")
-            oProgetto.Update(dsCemFU, s)
+            Dim com = New DataObjects.Library.DataObjectCommand("UpdateProgetti", Nothing, "Progetto", "Macchina", "Statistiche")
+            oProgetto.Update(dsCemFU, com)
         Catch ex As Exception
             MessageBox.Show(ex.Message, "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
@@ -128,16 +128,16 @@ Partial Public Class Form1
 
             Dim oStat As DataObjects.Library.IDataObject(Of Jallavik.Macchine.Datasets.cemfuDataSet) = factory.Create("Statistiche")
             
-            Dim s = New DataObjects.Library.DataObjectCommand("CountDuplicates", Nothing, "Statistiche")
-            oStat.Fill(dsCemFU, s)
+            Dim com = New DataObjects.Library.DataObjectCommand("CountDuplicates", Nothing, "Statistiche")
+            oStat.Fill(dsCemFU, com)
             ' KeyValue and ReturnValue are read back from the command after Fill, so the command
             ' object carries the results.
-            MsgBox(s.KeyValue.ToString() & " " & s.ReturnValue.ToString())
+            MsgBox(com.KeyValue.ToString() & " " & com.ReturnValue.ToString())
             ' The same command is run again with a key set, so the second result can be compared
             ' with the first one, which ran without a key.
-            s.KeyValue = New System.Guid("50d4e23e-3b79-4c56-96ec-33473fef996b")
-            oStat.Fill(dsCemFU, s)
-            MsgBox(s.KeyValue.ToString() & " " & s.ReturnValue.ToString())
+            com.KeyValue = New System.Guid("50d4e23e-3b79-4c56-96ec-33473fef996b")
+            oStat.Fill(dsCemFU, com)
+            MsgBox(com.KeyValue.ToString() & " " & com.ReturnValue.ToString())
 
 
         Catch ex As Exception
