@@ -42,7 +42,7 @@ Namespace Core.WinManager
             If Not boCaricato Then RaiseEvent eInitDockPanel(dp)
             lstHelpers.Clear()
             ' I pannelli stanno nelle aree che il DockPanel apre sul suo form
-            priFindHelpers(TryCast(CObj(dp), Control).FindForm)
+            priFindHelpers(dp.FindForm)
         End Sub
 
         Private Sub priFindHelpers(ByVal ctl As Control)
@@ -209,7 +209,7 @@ Namespace Core.WinManager
 
         Private Function priProprietario() As Form
             If dpMain Is Nothing Then Return Nothing
-            Return TryCast(CObj(dpMain), Control).FindForm
+            Return dpMain.FindForm
         End Function
 
         ''' <summary>

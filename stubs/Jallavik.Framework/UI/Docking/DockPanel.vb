@@ -265,7 +265,7 @@ Namespace Jallavik.Framework.UI.Docking
         Private Function AreaDi(ByVal lato As DockStyle) As DockArea
             Dim a As DockArea = Nothing
             If mAree.TryGetValue(lato, a) Then Return a
-            Dim ctlHost As Control = If(Me.Parent, CType(Me.FindForm(), Control))
+            Dim ctlHost As Control = If(Me.Parent, Me.FindForm())
             a = New DockArea(lato, Me)
             mAree(lato) = a
             ctlHost.Controls.Add(a)
@@ -345,7 +345,7 @@ Namespace Jallavik.Framework.UI.Docking
             Friend ReadOnly Divisore As New Splitter
 
             Public Sub New(ByVal lato As DockStyle, ByVal dp As DockPanel)
-                Dim ctlHost As Control = If(dp.Parent, CType(dp.FindForm(), Control))
+                Dim ctlHost As Control = If(dp.Parent, dp.FindForm())
                 Me.Dock = lato
                 Me.Divisore.Dock = lato
                 Me.Visible = False
