@@ -28,8 +28,8 @@ End Enum
 
 Public Class clSqlite
 
-    Private Shared priLock As New Object
-    Private Shared priAperti As New List(Of clSqlite)
+    Private Shared mLock As New Object
+    Private Shared mAperti As New List(Of clSqlite)
     Public Const FormatoData As String = "yyyy-MM-dd HH:mm:ss.fff"
 
     Public Database As String
@@ -37,8 +37,8 @@ Public Class clSqlite
 
     Public Sub New(ByVal sDatabase As String)
         Database = sDatabase
-        SyncLock priLock
-            priAperti.Add(Me)
+        SyncLock mLock
+            mAperti.Add(Me)
         End SyncLock
     End Sub
 
@@ -57,9 +57,9 @@ Public Class clSqlite
     End Function
 
     Public Sub Close()
-        SyncLock priLock
+        SyncLock mLock
             priChiudi()
-            priAperti.Remove(Me)
+            mAperti.Remove(Me)
         End SyncLock
     End Sub
 
@@ -94,7 +94,7 @@ Public Class clSqlite
     ''' <summary>Runs a batch (or the text of sp_executesql with its parameters); stops at the first error.</summary>
     Public Function Execute(ByVal sSql As String, ByVal dicPar As Dictionary(Of String, Object)) As List(Of clRisultato)
         Dim lis As New List(Of clRisultato)
-        SyncLock priLock
+        SyncLock mLock
             For Each s As String In SplitStatements(sSql)
                 Try
                     Dim r As clRisultato = priEsegui(s, dicPar)
@@ -111,7 +111,7 @@ Public Class clSqlite
 
     ''' <summary>BEGIN, COMMIT or ROLLBACK from the client's transaction requests.</summary>
     Public Sub Transazione(ByVal sComando As String)
-        SyncLock priLock
+        SyncLock mLock
             Using cmd As New SqliteCommand(sComando, Connessione())
                 cmd.ExecuteNonQuery()
             End Using
@@ -135,7 +135,7 @@ Public Class clSqlite
                     If Encoding.ASCII.GetString(br.ReadBytes(16)) <> "SQLite format 3" & vbNullChar Then Throw New InvalidDataException("The media family on device '" & sDisk & "' is incorrectly formed. SQL Server cannot process this media family.")
                 End Using
                 ' the restore closes every connection to the database first
-                For Each o As clSqlite In priAperti
+                For Each o As clSqlite In mAperti
                     If String.Equals(o.Database, sDb, StringComparison.OrdinalIgnoreCase) Then o.priChiudi()
                 Next
                 File.Copy(sDisk, sFile, True)

@@ -104,7 +104,7 @@ Public Class clTdsWriter
                 Case enTipoTds.Bit : [Byte](&H68) : [Byte](1)
                 Case enTipoTds.DateTime : [Byte](&H6F) : [Byte](8)
                 Case enTipoTds.Float : [Byte](&H6D) : [Byte](8)
-                Case enTipoTds.NVarChar : [Byte](&HE7) : [UShort](&HFFFF) : Bytes(New Byte() {&H9, &H4, &HD0, &H0, &H34})
+                Case enTipoTds.NVarChar : [Byte](&HE7) : [UShort](&HFFFF) : Bytes(clTdsSession.Collation)
                 Case enTipoTds.VarBinary : [Byte](&HA5) : [UShort](&HFFFF)
             End Select
             BVarChar(r.Colonne(i))

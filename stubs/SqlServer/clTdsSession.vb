@@ -12,7 +12,7 @@ Public Class clTdsSession
     Private db As clSqlite
     Private lTransazione As Long
     ' Latin1_General_CI_AS
-    Private Shared ReadOnly Collation As Byte() = {&H9, &H4, &HD0, &H0, &H34}
+    Friend Shared ReadOnly Collation As Byte() = {&H9, &H4, &HD0, &H0, &H34}
 
     Public Sub New(ByVal c As TcpClient)
         cli = c
