@@ -62,7 +62,7 @@ Namespace Jallavik.Framework.Users
             If mLibreria Is Nothing Then
                 Dim oLib As New Dictionary(Of Integer, clAutorizzazioneUtente)
                 For Each dr As DataRow In Leggi("SELECT ID, DS, Valore FROM fraAutorizzazione").Rows
-                    oLib(CInt(dr("ID"))) = New clAutorizzazioneUtente(CInt(dr("ID")), dr("DS").ToString(), CType(If(dr.IsNull("Valore"), 0, dr("Valore")), enValoreAutorizzazione))
+                    oLib(CInt(dr("ID"))) = New clAutorizzazioneUtente(CInt(dr("ID")), dr("DS").ToString(), CType(If(dr.IsNull("Valore"), enValoreAutorizzazione.Mai, dr("Valore")), enValoreAutorizzazione))
                 Next
                 mLibreria = oLib
             End If
@@ -176,7 +176,7 @@ Namespace Jallavik.Framework.Users
                     a = New clAutorizzazioneUtente(iID, String.Empty, enValoreAutorizzazione.Mai)
                     mAutorizzazioni(iID) = a
                 End If
-                Dim iValore As enValoreAutorizzazione = CType(If(dr.IsNull("Valore"), 0, dr("Valore")), enValoreAutorizzazione)
+                Dim iValore As enValoreAutorizzazione = CType(If(dr.IsNull("Valore"), enValoreAutorizzazione.Mai, dr("Valore")), enValoreAutorizzazione)
                 If dr.IsNull("GUIDOggetto") Then a.Valore = iValore Else a.AddGUID(New Guid(dr("GUIDOggetto").ToString()), iValore)
             Next
             mIsLogged = True
