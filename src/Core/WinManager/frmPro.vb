@@ -15,7 +15,7 @@ Namespace Core.WinManager
         Private boNuova As Boolean
         Private dicCampi As New Dictionary(Of String, Control)
         ' Le colonne impostate dai Parameters
-        Private lstDate As New List(Of String)
+        Private lstImpostate As New List(Of String)
         Private tlpCampi As New TableLayoutPanel
         Private WithEvents buOk As New Button
         Private WithEvents buCancel As New Button
@@ -58,7 +58,7 @@ Namespace Core.WinManager
                 ' DataColumnCollection cerca i nomi senza distinguere le maiuscole: TIPO imposta Tipo
                 If sColonna IsNot Nothing AndAlso dati.Righe.Columns.Contains(sColonna) AndAlso sColonna <> "GUID" Then
                     drRiga(sColonna) = If(kv.Value, DBNull.Value)
-                    lstDate.Add(dati.Righe.Columns(sColonna).ColumnName)
+                    lstImpostate.Add(dati.Righe.Columns(sColonna).ColumnName)
                 End If
             Next
         End Sub
@@ -82,7 +82,7 @@ Namespace Core.WinManager
             For Each c As DataColumn In dati.Righe.Columns
                 ' Le chiavi (GUID e GUIDP_) non si scrivono a mano: vengono dai Parameters; il padre che non ne viene si
                 ' sceglie tra le righe della sua tabella
-                Dim sPadre As String = If(c.ColumnName.StartsWith("GUIDP_") AndAlso Not lstDate.Contains(c.ColumnName), c.ColumnName.Substring(6), String.Empty)
+                Dim sPadre As String = If(c.ColumnName.StartsWith("GUIDP_") AndAlso Not lstImpostate.Contains(c.ColumnName), c.ColumnName.Substring(6), String.Empty)
                 If (c.DataType Is GetType(Guid) AndAlso Not dati.ds.Tables.Contains(sPadre)) OrElse c.DataType Is GetType(Byte()) Then Continue For
                 Dim ctl As Control
                 If sPadre <> String.Empty Then
