@@ -48,7 +48,7 @@ Namespace Jallavik.Framework.UI
                 Case Keys.LMenu, Keys.RMenu, Keys.Menu : boGiu = (Control.ModifierKeys And Keys.Alt) <> 0
                 Case Else : boGiu = mTasti.Contains(vKey)
             End Select
-            Return If(boGiu, CShort(&H8000S), 0S)
+            Return If(boGiu, &H8000S, 0S)
         End Function
 
         Private Sub Aggiorna(ByVal sender As Object, ByVal e As EventArgs)
