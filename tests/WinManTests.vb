@@ -12,24 +12,20 @@ Imports Jallavik.Macchine.Core.UI.Tree
 ''' </summary>
 Public Class WinManTests
 
-    Private Shared Function Sql(ByVal sSQL As String, ByVal ParamArray args() As Object) As Object
-        Return MainWindow.Scalar(sSQL, args)
-    End Function
-
     ''' <summary>
     ''' A company with its Statistiche row, as the program saves them.
     ''' </summary>
     Private Shared Function NuovaAzienda() As Guid
         Dim g As Guid = Guid.NewGuid
-        Sql("INSERT INTO Azienda (GUID, RagioneSociale) VALUES (@p0, @p1)", g, "Az " & g.ToString)
-        Sql("INSERT INTO Statistiche (GUID, Tabella) VALUES (@p0, 'Azienda')", g)
+        MainWindow.Sql("INSERT INTO Azienda (GUID, RagioneSociale) VALUES (@p0, @p1)", g, "Az " & g.ToString)
+        MainWindow.Sql("INSERT INTO Statistiche (GUID, Tabella) VALUES (@p0, 'Azienda')", g)
         Return g
     End Function
 
     Private Shared Function NuovoProgetto(ByVal gAzienda As Guid, ByVal sCI As String) As Guid
         Dim g As Guid = Guid.NewGuid
-        Sql("INSERT INTO Progetto (GUID, GUIDP_Azienda, CI, flLinea) VALUES (@p0, @p1, @p2, 0)", g, gAzienda, sCI)
-        Sql("INSERT INTO Statistiche (GUID, Tabella) VALUES (@p0, 'Progetto')", g)
+        MainWindow.Sql("INSERT INTO Progetto (GUID, GUIDP_Azienda, CI, flLinea) VALUES (@p0, @p1, @p2, 0)", g, gAzienda, sCI)
+        MainWindow.Sql("INSERT INTO Statistiche (GUID, Tabella) VALUES (@p0, 'Progetto')", g)
         Return g
     End Function
 
@@ -45,18 +41,18 @@ Public Class WinManTests
                 Dim gProgetto As Guid = NuovoProgetto(NuovaAzienda(), "PRJ")
                 Dim dicPara As New Dictionary(Of String, Object) From {{"GUIDP", gProgetto}}
                 Dim sCI As String = "MAC " & Guid.NewGuid.ToString
-                Dim iStatistiche As Integer = CInt(Sql("SELECT COUNT(*) FROM Statistiche"))
+                Dim iStatistiche As Integer = CInt(MainWindow.Scalar("SELECT COUNT(*) FROM Statistiche"))
 
                 Compila("CI", Sub(c) c.Text = sCI, False)
                 panArchivio.Nuovo("Macchina", dicPara)
-                Assert.Equal(0, CInt(Sql("SELECT COUNT(*) FROM Macchina WHERE GUIDP_Progetto = @p0", gProgetto)))
-                Assert.Equal(iStatistiche, CInt(Sql("SELECT COUNT(*) FROM Statistiche")))
+                Assert.Equal(0, CInt(MainWindow.Scalar("SELECT COUNT(*) FROM Macchina WHERE GUIDP_Progetto = @p0", gProgetto)))
+                Assert.Equal(iStatistiche, CInt(MainWindow.Scalar("SELECT COUNT(*) FROM Statistiche")))
 
                 Compila("CI", Sub(c) c.Text = sCI, True)
                 panArchivio.Nuovo("Macchina", dicPara)
-                Dim gMacchina As Guid = CType(Sql("SELECT GUID FROM Macchina WHERE GUIDP_Progetto = @p0 AND CI = @p1", gProgetto, sCI), Guid)
-                Assert.Equal("Macchina", Sql("SELECT Tabella FROM Statistiche WHERE GUID = @p0", gMacchina))
-                Assert.Equal("admin", Sql("SELECT UtenteCreazioneCI FROM Statistiche WHERE GUID = @p0", gMacchina))
+                Dim gMacchina As Guid = CType(MainWindow.Scalar("SELECT GUID FROM Macchina WHERE GUIDP_Progetto = @p0 AND CI = @p1", gProgetto, sCI), Guid)
+                Assert.Equal("Macchina", MainWindow.Scalar("SELECT Tabella FROM Statistiche WHERE GUID = @p0", gMacchina))
+                Assert.Equal("admin", MainWindow.Scalar("SELECT UtenteCreazioneCI FROM Statistiche WHERE GUID = @p0", gMacchina))
             Finally
                 f.Close()
             End Try
@@ -108,7 +104,7 @@ Public Class WinManTests
         Dim sCI() As String = {"PA " & gPericolo.ToString, "PB " & gPericolo.ToString}
         Using f As mdiMain = MainWindow.Open()
             Try
-                Sql("INSERT INTO norPericolo (GUID, CI, DS) VALUES (@p0, 'PER', 'prima')", gPericolo)
+                MainWindow.Sql("INSERT INTO norPericolo (GUID, CI, DS) VALUES (@p0, 'PER', 'prima')", gPericolo)
                 MainWindow.Click(f, "mnuToolManPericoli")
                 Dim frm As frmDoc = f.MdiChildren.OfType(Of frmDoc)().Single(Function(d) d.Oggetto = "norPericolo")
                 Assert.False(frm.isModi)
@@ -122,11 +118,11 @@ Public Class WinManTests
                     MainWindow.Click(f, "mnuFileSaveAll")
                     Assert.False(frm.isModi)
                 Next
-                Assert.Equal("dopo", Sql("SELECT DS FROM norPericolo WHERE GUID = @p0", gPericolo))
+                Assert.Equal("dopo", MainWindow.Scalar("SELECT DS FROM norPericolo WHERE GUID = @p0", gPericolo))
                 For Each s As String In sCI
-                    Assert.Equal(1, CInt(Sql("SELECT COUNT(*) FROM Statistiche WHERE Tabella = 'norPericolo' AND GUID IN (SELECT GUID FROM norPericolo WHERE CI = @p0)", s)))
+                    Assert.Equal(1, CInt(MainWindow.Scalar("SELECT COUNT(*) FROM Statistiche WHERE Tabella = 'norPericolo' AND GUID IN (SELECT GUID FROM norPericolo WHERE CI = @p0)", s)))
                 Next
-                Assert.Equal(0, CInt(Sql("SELECT COUNT(*) FROM norPericolo WHERE CI IS NULL")))
+                Assert.Equal(0, CInt(MainWindow.Scalar("SELECT COUNT(*) FROM norPericolo WHERE CI IS NULL")))
             Finally
                 f.Close()
             End Try
@@ -143,7 +139,7 @@ Public Class WinManTests
         Using f As mdiMain = MainWindow.Open()
             Try
                 For Each gP As Guid In g
-                    Sql("INSERT INTO norPericolo (GUID, CI) VALUES (@p0, 'ELIMINA')", gP)
+                    MainWindow.Sql("INSERT INTO norPericolo (GUID, CI) VALUES (@p0, 'ELIMINA')", gP)
                 Next
                 MainWindow.Click(f, "mnuToolManPericoli")
                 Dim frm As frmDoc = f.MdiChildren.OfType(Of frmDoc)().Single(Function(d) d.Oggetto = "norPericolo")
@@ -153,8 +149,8 @@ Public Class WinManTests
                 MainWindow.ClickCell(grd, -1, grd.CurrentRow.Index)
                 MainWindow.Click(frm, "tbrDel")
                 MainWindow.Click(frm, "tbrSave")
-                Assert.Equal(1, CInt(Sql("SELECT COUNT(*) FROM norPericolo WHERE GUID = @p0", g(0))))
-                Assert.Equal(0, CInt(Sql("SELECT COUNT(*) FROM norPericolo WHERE GUID = @p0", g(1))))
+                Assert.Equal(1, CInt(MainWindow.Scalar("SELECT COUNT(*) FROM norPericolo WHERE GUID = @p0", g(0))))
+                Assert.Equal(0, CInt(MainWindow.Scalar("SELECT COUNT(*) FROM norPericolo WHERE GUID = @p0", g(1))))
                 ' the grid rebuilt hides its keys and takes the keys typed, as the first one does
                 grd = CType(MainWindow.Item(frm, "grdRighe"), DataGridView)
                 Assert.DoesNotContain(grd.Columns.Cast(Of DataGridViewColumn), Function(c) c.Visible AndAlso c.ValueType Is GetType(Guid))
@@ -173,13 +169,13 @@ Public Class WinManTests
     Public Sub DocFormSavesNoBlankRowOfATechnicalFileAndTheArchiveShowsItsNewSection()
         Using f As mdiMain = MainWindow.Open()
             Try
-                Dim gMacchina As Guid = CType(Sql("SELECT GUIDP_Macchina FROM FascicoloTecnico WHERE GUID = @p0", GruppoS10()), Guid)
+                Dim gMacchina As Guid = CType(MainWindow.Scalar("SELECT GUIDP_Macchina FROM FascicoloTecnico WHERE GUID = @p0", GruppoS10()), Guid)
                 WinMan.Current.EnsureVisibleInTree("Macchina", gMacchina, False, True)
                 WinMan.Current.OpenDOC(New OpenDocFormEventArgs("FascicoloTecnico", gMacchina))
                 Dim frm As frmDoc = f.MdiChildren.OfType(Of frmDoc)().Single(Function(d) d.Oggetto = "FascicoloTecnico")
                 ClickNewRow(frm, "CI")
                 MainWindow.Click(frm, "tbrSave")
-                Assert.Equal(1, CInt(Sql("SELECT COUNT(*) FROM FascicoloTecnico WHERE GUIDP_Macchina = @p0", gMacchina)))
+                Assert.Equal(1, CInt(MainWindow.Scalar("SELECT COUNT(*) FROM FascicoloTecnico WHERE GUIDP_Macchina = @p0", gMacchina)))
                 Dim dr As DataRow = frm.Righe.NewRow
                 dr("Tipo") = "S20" : dr("CI") = "Sezione 20" : dr("NodoSX") = 3 : dr("NodoDX") = 4
                 frm.Righe.Rows.Add(dr)
@@ -201,7 +197,7 @@ Public Class WinManTests
         TestApp.Start()
         Dim gProgetto As Guid = NuovoProgetto(NuovaAzienda(), "PRJ")
         Dim gOspite As Guid = Guid.NewGuid
-        Sql("INSERT INTO Utente (GUID, CI, Password, Ruolo) VALUES (@p0, @p1, @p2, 1)", gOspite, "guest" & gOspite.ToString, clUtente.HashPassword("guest"))
+        MainWindow.Sql("INSERT INTO Utente (GUID, CI, Password, Ruolo) VALUES (@p0, @p1, @p2, 1)", gOspite, "guest" & gOspite.ToString, clUtente.HashPassword("guest"))
         Dim dt As New DataTable
         Using da As New SqlDataAdapter("SELECT * FROM Utente WHERE GUID = @p0", BaseApp.Current.ConnectionMan.MyConnection("Tests"))
             da.SelectCommand.Parameters.AddWithValue("@p0", gOspite)
@@ -235,8 +231,8 @@ Public Class WinManTests
                 ' the standards panel reloads only when shown
                 CType(MainWindow.Item(f, "panNormativa"), frmNormativa).Activate()
                 Dim gNorma As Guid = Guid.NewGuid
-                Sql("INSERT INTO Norma (GUID, CI, Tipo) VALUES (@p0, 'EN WinMan', 'ARM')", gNorma)
-                Sql("INSERT INTO Statistiche (GUID, Tabella) VALUES (@p0, 'Norma')", gNorma)
+                MainWindow.Sql("INSERT INTO Norma (GUID, CI, Tipo) VALUES (@p0, 'EN WinMan', 'ARM')", gNorma)
+                MainWindow.Sql("INSERT INTO Statistiche (GUID, Tabella) VALUES (@p0, 'Norma')", gNorma)
 
                 Assert.False(WinMan.Current.EnsureVisibleInTree("Norma", gNorma, True, False))
                 WinMan.Current.ReloadTree()
