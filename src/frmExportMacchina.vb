@@ -170,7 +170,7 @@ Public Class frmExportMacchina
     ''' </summary>
     Private Sub priCreateCommand(ByVal dsExternal As DataSet)
 
-        Dim bIsjunkCert As Boolean = False
+        Dim bFullExport As Boolean = False
 
         If command Is Nothing Then
 
@@ -227,7 +227,7 @@ Public Class frmExportMacchina
 
                         ' The e-book export always includes every optional table and FullExport,
                         ' whatever was chosen in frmSubExpImp.
-                        bIsjunkCert = True
+                        bFullExport = True
 
                         If Not dicExportConfig Is Nothing AndAlso dicExportConfig.Count > 0 Then
                             For Each d As String In dicExportConfig.Keys
@@ -247,7 +247,7 @@ Public Class frmExportMacchina
             lisChild.Add("Progetto")
 
             lisChild.Add("Azienda")
-            If lisSubTabelle.Contains("AziendaLogo") Or bIsjunkCert = True Then
+            If lisSubTabelle.Contains("AziendaLogo") Or bFullExport Then
                 lisChild.Add("AziendaLogo")
             End If
 
@@ -260,12 +260,12 @@ Public Class frmExportMacchina
 
             'carico tutte le rel della vr
             lisChild.Add("relVRCartello")
-            If lisSubTabelle.Contains("norCartello") Or bIsjunkCert = True Then
+            If lisSubTabelle.Contains("norCartello") Or bFullExport Then
                 lisChild.Add("norCartello")
             End If
 
             lisChild.Add("relVRPericolo")
-            If lisSubTabelle.Contains("norPericolo") Or bIsjunkCert = True Then
+            If lisSubTabelle.Contains("norPericolo") Or bFullExport Then
                 lisChild.Add("norPericolo")
             End If
 
@@ -279,17 +279,17 @@ Public Class frmExportMacchina
             lisChild.Add("docFTEsterno")
 
             '-- per il fraBlob
-            If lisSubTabelle.Contains("fraBLOB") Or bIsjunkCert = True Then
+            If lisSubTabelle.Contains("fraBLOB") Or bFullExport Then
                 lisChild.Add("fraBLOB")
                 lisChild.Add("relRTFAllegato")
             End If
 
-            If lisSubTabelle.Contains("Norma") Or bIsjunkCert = True Then
+            If lisSubTabelle.Contains("Norma") Or bFullExport Then
                 lisChild.Add("Norma")
                 lisChild.Add("Requisito")
             End If
 
-            If bIsjunkCert = True Then
+            If bFullExport Then
                 lisChild.Add("FullExport")
             End If
 
