@@ -131,7 +131,7 @@ Public Class frmExportMacchina
             'Disabilito.
             buOk.Enabled = False
             'Istanzio il dataobject.
-            dataObject = CType(factory.Create(sOggetto), IDataObject(Of DataSet))
+            dataObject = factory.Create(sOggetto)
             dsCEMExternal = New cemfuDataSet
             ' ModifiedCurrent returns only the rows marked by SetModified when a machine was
             ' ticked; unticked rows were set back by RejectChanges.
@@ -202,7 +202,7 @@ Public Class frmExportMacchina
                         ' count only if picked before the first export.
                         If Not dicExportConfig Is Nothing AndAlso dicExportConfig.Count > 0 Then
                             For Each d As String In dicExportConfig.Keys
-                                .ExportConfig(d) = CStr(dicExportConfig.Item(d))
+                                .ExportConfig(d) = dicExportConfig.Item(d)
                             Next
                         End If
                     End With
@@ -232,7 +232,7 @@ Public Class frmExportMacchina
                         If Not dicExportConfig Is Nothing AndAlso dicExportConfig.Count > 0 Then
                             For Each d As String In dicExportConfig.Keys
 
-                                .ExportConfig(d) = CStr(dicExportConfig.Item(d))
+                                .ExportConfig(d) = dicExportConfig.Item(d)
 
                             Next
                         End If
@@ -317,7 +317,7 @@ Public Class frmExportMacchina
 
             ' Machines are loaded only if the grid layout loads; otherwise the list stays empty.
             If grdPreview.LoadLayout("DOC.PRO.MAC", True) Then
-                Dim fact As IDataObject(Of DataSet) = CType(factory.Create("FascicoloTecnico"), IDataObject(Of DataSet))
+                Dim fact As IDataObject(Of DataSet) = factory.Create("FascicoloTecnico")
                 Dim comando As New DataObjectCommand("GetMacchine")
                 fact.Execute(dsCEM, comando)
                 grdPreview.SetDataSource(dsCEM, "MacchinaProgettoView")

@@ -45,7 +45,7 @@ Public Class frmExportRaccolta
         command.FileName = txtFileName.Text
         command.dsExternal = New cemfuDataSet
         command.isCompress = diaSave.FilterIndex = 1
-        CType(factory.Create("norCartello"), IDataObject(Of DataSet)).Execute(command.dsExternal, command)
+        factory.Create("norCartello").Execute(command.dsExternal, command)
         If command.OperationState <> enImpExpOperationState.Aborted AndAlso BaseApp.Current.EventMan.Generate(2601, txtFileName.Text) Then
             BaseApp.Current.EventMan.Display()
         End If

@@ -117,9 +117,9 @@ Public Class frmImportMacchina
         If InternalCommand.OperationState = enImpExpOperationState.Working Then
             ' sStatus holds a {0}% placeholder, so a GlobalProgress of 42 is shown as "(42%)". The
             ' text changes only while Working; the bar is updated in every state.
-            labProgresso.Text = String.Format(sStatus, DirectCast(InternalCommand, DataObjectCommand).Progress.GlobalProgress)
+            labProgresso.Text = String.Format(sStatus, InternalCommand.Progress.GlobalProgress)
         End If
-        proProgresso.Value = DirectCast(InternalCommand, DataObjectCommand).Progress.GlobalProgress
+        proProgresso.Value = InternalCommand.Progress.GlobalProgress
         System.Windows.Forms.Application.DoEvents()
     End Sub
 
@@ -212,7 +212,7 @@ Public Class frmImportMacchina
                     ' label comes from Progress.ItemCount.
                     If grdPreview.Items.Count > 0 Then
                         grdPreview.Enabled = True
-                        labPreview.Text = String.Format(BaseApp.GetString("Scegliere le macchine da importare. In totale il file contiene {0} elementi."), DirectCast(InternalCommand, DataObjectCommand).Progress.ItemCount)
+                        labPreview.Text = String.Format(BaseApp.GetString("Scegliere le macchine da importare. In totale il file contiene {0} elementi."), InternalCommand.Progress.ItemCount)
                         labFileError.Text = BaseApp.GetString("Il file è valido.")
                         labProgresso.Text = BaseApp.GetString("Scegliere le macchine dall'elenco per iniziare l'importazione.")
                         buAll.Enabled = True

@@ -87,7 +87,7 @@ Public Class frmImportRaccolta
         InternalCommand.IsSimulation = cheSimulation.Checked
         InternalCommand.KeyValue = Nothing
         Using ds As New cemfuDataSet
-            CType(factory.Create("norCartello"), IDataObject(Of DataSet)).Execute(ds, InternalCommand)
+            factory.Create("norCartello").Execute(ds, InternalCommand)
         End Using
         If InternalCommand.OperationState <> enImpExpOperationState.Failed AndAlso BaseApp.Current.EventMan.Generate(2701) Then
             BaseApp.Current.EventMan.Display()
