@@ -569,7 +569,6 @@ Public Class frmImportMacchina
             If Not String.IsNullOrEmpty(sAllConfig) Then
 
                 Dim sExpConfigKeys() As String = sAllConfig.Split(New Char() {","c})
-                Dim ii As Int32 = 1
                 Dim sSingleKey As String
                 For Each sSingleKey In sExpConfigKeys
                     If Not String.IsNullOrEmpty(sSingleKey) Then

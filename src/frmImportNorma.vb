@@ -440,7 +440,6 @@ Public Class frmImportNorma
         'def. opzione preimpostate definite nel system.config
         If Not String.IsNullOrEmpty(sImportConfig) Then
             Dim Keys() As String = sImportConfig.Split(CChar(","))
-            Dim cont As Integer = 1
             For Each key As String In Keys
                 If Not String.IsNullOrEmpty(key) Then
                     Dim value As String = InternalCommand.ImportConfig(key)

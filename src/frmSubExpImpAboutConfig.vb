@@ -136,8 +136,7 @@ Public Class frmSubExpImpAboutConfig
         'leggo i check settati
         For i As Integer = 0 To lisConfig.Items.Count - 1
             Dim key As String = lisConfig.Items.Item(i).ToString
-            Dim boCheck As Boolean = lisConfig.GetItemChecked(i)
-            If Not boCheck Then
+            If Not lisConfig.GetItemChecked(i) Then
                 If SetUnCheckAsStringEmpty Then
                     scope.Item(key) = String.Empty
                 Else
