@@ -162,7 +162,7 @@ Public Class frmExportNorma
             If gGUID <> Guid.Empty Then
 
                 ' Crea oggetto ed esegui fill sincronizzazione norme
-                Dim obj As Library.IDataObject(Of DataSet) = factory.Create(sOggetto)
+                Dim dataObject As Library.IDataObject(Of DataSet) = factory.Create(sOggetto)
 
                 ' Crea comando
                 Dim ds As New Datasets.cemfuDataSet
@@ -170,7 +170,7 @@ Public Class frmExportNorma
                 priCreateCommand(gGUID, ds)
 
                 ' Esegui export
-                obj.Execute(ds, command)
+                dataObject.Execute(ds, command)
 
             End If
 

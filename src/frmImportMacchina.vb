@@ -313,18 +313,18 @@ Public Class frmImportMacchina
                 InternalCommand.ChildTables.Clear()
                 InternalCommand.ChildTables.Add(sOggetto)
                 InternalCommand.ChildTables.Add("Statistiche")
-                Dim ids As Guid
+                Dim idMacchina As Guid
                 ' The list order is the import order. Project machines (flLinea true) are inserted
                 ' at the front and single machines appended, so every project is imported before
                 ' any single machine. Among projects the last one checked comes first. Canceled is
                 ' tested before each machine, so a cancel during one machine stops the rest.
-                For Each ids In lisMacchineSel
+                For Each idMacchina In lisMacchineSel
                     If InternalCommand.Canceled Then
                         Exit For
                     End If
                     ' Each Execute call imports only the machine whose GUID is in KeyValue, so the
                     ' same importer object is reused for the whole selection.
-                    InternalCommand.KeyValue = ids
+                    InternalCommand.KeyValue = idMacchina
                     'import esplicitato sul foglipo descrittivo
                     oDao.Execute(DataSource, InternalCommand)
 
@@ -572,8 +572,8 @@ Public Class frmImportMacchina
                 Dim sSingleKey As String
                 For Each sSingleKey In sExpConfigKeys
                     If Not String.IsNullOrEmpty(sSingleKey) Then
-                        Dim nValue As String = InternalCommand.ImportConfig(sSingleKey)
-                        If Not String.IsNullOrEmpty(nValue) Then oForm.GlobalScope.Add(sSingleKey, nValue)
+                        Dim sValue As String = InternalCommand.ImportConfig(sSingleKey)
+                        If Not String.IsNullOrEmpty(sValue) Then oForm.GlobalScope.Add(sSingleKey, sValue)
                     End If
                 Next
             End If
