@@ -131,7 +131,7 @@ Public Class frmExportMacchina
             'Disabilito.
             buOk.Enabled = False
             'Istanzio il dataobject.
-            dataObject = CType(factory.Create(sOggetto), IDataObject(Of DataSet))
+            dataObject = factory.Create(sOggetto)
             dsCEMExternal = New cemfuDataSet
             ' ModifiedCurrent returns only the rows marked by SetModified when a machine was
             ' ticked; unticked rows were set back by RejectChanges.
@@ -170,7 +170,7 @@ Public Class frmExportMacchina
     ''' </summary>
     Private Sub priCreateCommand(ByVal dsExternal As DataSet)
 
-        Dim bIsjunkCert As Boolean = False
+        Dim bFullExport As Boolean = False
 
         If command Is Nothing Then
 
@@ -202,7 +202,7 @@ Public Class frmExportMacchina
                         ' count only if picked before the first export.
                         If Not dicExportConfig Is Nothing AndAlso dicExportConfig.Count > 0 Then
                             For Each d As String In dicExportConfig.Keys
-                                .ExportConfig(d) = CStr(dicExportConfig.Item(d))
+                                .ExportConfig(d) = dicExportConfig.Item(d)
                             Next
                         End If
                     End With
@@ -227,12 +227,12 @@ Public Class frmExportMacchina
 
                         ' The e-book export always includes every optional table and FullExport,
                         ' whatever was chosen in frmSubExpImp.
-                        bIsjunkCert = True
+                        bFullExport = True
 
                         If Not dicExportConfig Is Nothing AndAlso dicExportConfig.Count > 0 Then
                             For Each d As String In dicExportConfig.Keys
 
-                                .ExportConfig(d) = CStr(dicExportConfig.Item(d))
+                                .ExportConfig(d) = dicExportConfig.Item(d)
 
                             Next
                         End If
@@ -247,7 +247,7 @@ Public Class frmExportMacchina
             lisChild.Add("Progetto")
 
             lisChild.Add("Azienda")
-            If lisSubTabelle.Contains("AziendaLogo") Or bIsjunkCert = True Then
+            If lisSubTabelle.Contains("AziendaLogo") Or bFullExport Then
                 lisChild.Add("AziendaLogo")
             End If
 
@@ -260,12 +260,12 @@ Public Class frmExportMacchina
 
             'carico tutte le rel della vr
             lisChild.Add("relVRCartello")
-            If lisSubTabelle.Contains("norCartello") Or bIsjunkCert = True Then
+            If lisSubTabelle.Contains("norCartello") Or bFullExport Then
                 lisChild.Add("norCartello")
             End If
 
             lisChild.Add("relVRPericolo")
-            If lisSubTabelle.Contains("norPericolo") Or bIsjunkCert = True Then
+            If lisSubTabelle.Contains("norPericolo") Or bFullExport Then
                 lisChild.Add("norPericolo")
             End If
 
@@ -279,17 +279,17 @@ Public Class frmExportMacchina
             lisChild.Add("docFTEsterno")
 
             '-- per il fraBlob
-            If lisSubTabelle.Contains("fraBLOB") Or bIsjunkCert = True Then
+            If lisSubTabelle.Contains("fraBLOB") Or bFullExport Then
                 lisChild.Add("fraBLOB")
                 lisChild.Add("relRTFAllegato")
             End If
 
-            If lisSubTabelle.Contains("Norma") Or bIsjunkCert = True Then
+            If lisSubTabelle.Contains("Norma") Or bFullExport Then
                 lisChild.Add("Norma")
                 lisChild.Add("Requisito")
             End If
 
-            If bIsjunkCert = True Then
+            If bFullExport Then
                 lisChild.Add("FullExport")
             End If
 
@@ -317,7 +317,7 @@ Public Class frmExportMacchina
 
             ' Machines are loaded only if the grid layout loads; otherwise the list stays empty.
             If grdPreview.LoadLayout("DOC.PRO.MAC", True) Then
-                Dim fact As IDataObject(Of DataSet) = CType(factory.Create("FascicoloTecnico"), IDataObject(Of DataSet))
+                Dim fact As IDataObject(Of DataSet) = factory.Create("FascicoloTecnico")
                 Dim comando As New DataObjectCommand("GetMacchine")
                 fact.Execute(dsCEM, comando)
                 grdPreview.SetDataSource(dsCEM, "MacchinaProgettoView")

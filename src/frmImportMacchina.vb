@@ -117,9 +117,9 @@ Public Class frmImportMacchina
         If InternalCommand.OperationState = enImpExpOperationState.Working Then
             ' sStatus holds a {0}% placeholder, so a GlobalProgress of 42 is shown as "(42%)". The
             ' text changes only while Working; the bar is updated in every state.
-            labProgresso.Text = String.Format(sStatus, DirectCast(InternalCommand, DataObjectCommand).Progress.GlobalProgress)
+            labProgresso.Text = String.Format(sStatus, InternalCommand.Progress.GlobalProgress)
         End If
-        proProgresso.Value = DirectCast(InternalCommand, DataObjectCommand).Progress.GlobalProgress
+        proProgresso.Value = InternalCommand.Progress.GlobalProgress
         System.Windows.Forms.Application.DoEvents()
     End Sub
 
@@ -212,7 +212,7 @@ Public Class frmImportMacchina
                     ' label comes from Progress.ItemCount.
                     If grdPreview.Items.Count > 0 Then
                         grdPreview.Enabled = True
-                        labPreview.Text = String.Format(BaseApp.GetString("Scegliere le macchine da importare. In totale il file contiene {0} elementi."), DirectCast(InternalCommand, DataObjectCommand).Progress.ItemCount)
+                        labPreview.Text = String.Format(BaseApp.GetString("Scegliere le macchine da importare. In totale il file contiene {0} elementi."), InternalCommand.Progress.ItemCount)
                         labFileError.Text = BaseApp.GetString("Il file è valido.")
                         labProgresso.Text = BaseApp.GetString("Scegliere le macchine dall'elenco per iniziare l'importazione.")
                         buAll.Enabled = True
@@ -313,18 +313,18 @@ Public Class frmImportMacchina
                 InternalCommand.ChildTables.Clear()
                 InternalCommand.ChildTables.Add(sOggetto)
                 InternalCommand.ChildTables.Add("Statistiche")
-                Dim ids As Guid
+                Dim idMacchina As Guid
                 ' The list order is the import order. Project machines (flLinea true) are inserted
                 ' at the front and single machines appended, so every project is imported before
                 ' any single machine. Among projects the last one checked comes first. Canceled is
                 ' tested before each machine, so a cancel during one machine stops the rest.
-                For Each ids In lisMacchineSel
+                For Each idMacchina In lisMacchineSel
                     If InternalCommand.Canceled Then
                         Exit For
                     End If
                     ' Each Execute call imports only the machine whose GUID is in KeyValue, so the
                     ' same importer object is reused for the whole selection.
-                    InternalCommand.KeyValue = ids
+                    InternalCommand.KeyValue = idMacchina
                     'import esplicitato sul foglipo descrittivo
                     oDao.Execute(DataSource, InternalCommand)
 
@@ -569,12 +569,11 @@ Public Class frmImportMacchina
             If Not String.IsNullOrEmpty(sAllConfig) Then
 
                 Dim sExpConfigKeys() As String = sAllConfig.Split(New Char() {","c})
-                Dim ii As Int32 = 1
                 Dim sSingleKey As String
                 For Each sSingleKey In sExpConfigKeys
                     If Not String.IsNullOrEmpty(sSingleKey) Then
-                        Dim nValue As String = InternalCommand.ImportConfig(sSingleKey)
-                        If Not String.IsNullOrEmpty(nValue) Then oForm.GlobalScope.Add(sSingleKey, nValue)
+                        Dim sValue As String = InternalCommand.ImportConfig(sSingleKey)
+                        If Not String.IsNullOrEmpty(sValue) Then oForm.GlobalScope.Add(sSingleKey, sValue)
                     End If
                 Next
             End If
