@@ -2210,9 +2210,9 @@ Public Class clHomeGenerator
                     Dim iSX As Integer
                     Dim sC As String
                     Dim sS As String
-                    Dim sC2 As String
-                    Dim i2 As Integer
-                    Dim i3 As Integer
+                    Dim sS2 As String
+                    Dim iDX2 As Integer
+                    Dim iSX2 As Integer
                     Dim stack As New System.Collections.Generic.Stack(Of cemfuDataSet.FascicoloTecnicoRow)
 
                     sb.AppendLine("<ul> ")
@@ -2255,19 +2255,19 @@ Public Class clHomeGenerator
                                     'Se non vuoto, allora carico ultimo elemento
                                     Dim rr As cemfuDataSet.FascicoloTecnicoRow
                                     rr = stack.Peek()
-                                    sC2 = If(rr.IsStatoNull, String.Empty, rr.Stato)
-                                    i2 = If(rr.IsNodoDXNull, 0, rr.NodoDX)
-                                    i3 = If(rr.IsNodoSXNull, 0, rr.NodoSX)
+                                    sS2 = If(rr.IsStatoNull, String.Empty, rr.Stato)
+                                    iDX2 = If(rr.IsNodoDXNull, 0, rr.NodoDX)
+                                    iSX2 = If(rr.IsNodoSXNull, 0, rr.NodoSX)
 
                                     'Controllo del nodo DX con confronto semplice
-                                    If iDX >= i2 Then
+                                    If iDX >= iDX2 Then
                                         'Se minore allora aggiusto l'HTML e ripeto la comparazione
                                         stack.Pop()
 
                                         'Se GERARCHIASPECIALE non lo scrive
-                                        If sC2 <> "HID" Then
+                                        If sS2 <> "HID" Then
                                             'Aggiungo elemento a lista
-                                            If i2 - i3 > 1 Then
+                                            If iDX2 - iSX2 > 1 Then
                                                 sb.AppendLine(" </ul> ")
                                             End If
                                         End If
@@ -2275,13 +2275,13 @@ Public Class clHomeGenerator
                                         'Non ho ancora utilizzato la stringa, popolo al prossimo giro
                                     Else
                                         'Se maggiore infilo in coda il mio elemento e ok
-                                        If sC2 = "HID" Then
+                                        If sS2 = "HID" Then
                                             r.Stato = "HID"
                                         End If
                                         stack.Push(r)
 
                                         'Se GERARCHIASPECIALE non lo scrive
-                                        If Not (sC2 = "HID") And Not (sS = "HID") Then
+                                        If Not (sS2 = "HID") And Not (sS = "HID") Then
                                             'Aggiungo elemento a lista
                                             sb.AppendFormat(" <li>{0}</li> ", sC)
 
