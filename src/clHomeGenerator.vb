@@ -549,7 +549,7 @@ Public Class clHomeGenerator
                                     FavouriteNodes(String.Concat("class", i, "top")) = eC
                                     FavouriteNodes(String.Concat(i, "top")) = eP
                                     'Aggiorno il contatore
-                                    i += +1
+                                    i += 1
                                 End If
                             End If
                         Next
@@ -624,7 +624,7 @@ Public Class clHomeGenerator
                                     FavouriteNodes(String.Concat("class", i)) = eP
                                     FavouriteNodes(String.Concat(i)) = eC
                                     'Aggiorno il contatore
-                                    i += +1
+                                    i += 1
                                 End If
                             End If
                         Next
