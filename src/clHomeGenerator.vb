@@ -1346,9 +1346,9 @@ Public Class clHomeGenerator
                 End If
 
                 'Change Page Buttons
-                sb.AppendFormat(String.Concat("<p><a href=""{0}"">", BaseApp.GetString("Ultime"), " 10</a> - "), CreateURL(iPagina, CType(10, String)))
-                sb.AppendFormat(String.Concat("<a href=""{0}"">", BaseApp.GetString("Ultime"), " 20</a> - "), CreateURL(iPagina, RESULTS_PER_PAGE))
-                sb.AppendFormat(String.Concat("<a href=""{0}"">", BaseApp.GetString("Tutte"), "</a></p>"), CreateURL(iPagina, CType(0, String)))
+                sb.AppendFormat(String.Concat("<p><a href=""{0}"">", BaseApp.GetString("Ultime"), " 10</a> - "), CreateURL(iPagina, "10"))
+                sb.AppendFormat(String.Concat("<a href=""{0}"">", BaseApp.GetString("Ultime"), " 20</a> - "), CreateURL(iPagina, "20"))
+                sb.AppendFormat(String.Concat("<a href=""{0}"">", BaseApp.GetString("Tutte"), "</a></p>"), CreateURL(iPagina, "0"))
 
                 qObj = factory.Create("Macchina")
 
@@ -1423,9 +1423,9 @@ Public Class clHomeGenerator
                 End If
 
                 'Change Page Buttons
-                sb.AppendFormat(String.Concat("<p><a href=""{0}"">", BaseApp.GetString("Prime"), " 10</a> - "), CreateURL(iPagina, CType(10, String)))
-                sb.AppendFormat(String.Concat("<a href=""{0}"">", BaseApp.GetString("Prime"), " 20</a> - "), CreateURL(iPagina, RESULTS_PER_PAGE))
-                sb.AppendFormat(String.Concat("<a href=""{0}"">", BaseApp.GetString("Tutte"), "</a></p>"), CreateURL(iPagina, CType(0, String)))
+                sb.AppendFormat(String.Concat("<p><a href=""{0}"">", BaseApp.GetString("Prime"), " 10</a> - "), CreateURL(iPagina, "10"))
+                sb.AppendFormat(String.Concat("<a href=""{0}"">", BaseApp.GetString("Prime"), " 20</a> - "), CreateURL(iPagina, "20"))
+                sb.AppendFormat(String.Concat("<a href=""{0}"">", BaseApp.GetString("Tutte"), "</a></p>"), CreateURL(iPagina, "0"))
 
                 qObj = factory.Create("Macchina")
 

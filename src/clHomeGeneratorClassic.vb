@@ -1139,9 +1139,9 @@ Public Class clHomeGeneratorClassic
                     sb.Append("<h3>Macchine modificate</h3>")
                 End If
 
-                sb.AppendFormat("<p><a href=""{0}"">Ultime 10</a> - ", CreateURL(iPagina, CType(10, String)))
-                sb.AppendFormat("<a href=""{0}"">Ultime 20</a> - ", CreateURL(iPagina, CType(RESULTS_PER_PAGE, String)))
-                sb.AppendFormat("<a href=""{0}"">Tutte</a></p>", CreateURL(iPagina, CType(0, String)))
+                sb.AppendFormat("<p><a href=""{0}"">Ultime 10</a> - ", CreateURL(iPagina, "10"))
+                sb.AppendFormat("<a href=""{0}"">Ultime 20</a> - ", CreateURL(iPagina, "20"))
+                sb.AppendFormat("<a href=""{0}"">Tutte</a></p>", CreateURL(iPagina, "0"))
 
                 Dim oData As IDataObject(Of DataSet)
                 Dim oCommand As DataObjectCommand
@@ -1196,9 +1196,9 @@ Public Class clHomeGeneratorClassic
                     sb.Append("<h3>Tutte le macchine da terminare</h3>")
                 End If
 
-                sb.AppendFormat("<p><a href=""{0}"">Prime 10</a> - ", CreateURL(iPagina, CType(10, String)))
-                sb.AppendFormat("<a href=""{0}"">Prime 20</a> - ", CreateURL(iPagina, CType(RESULTS_PER_PAGE, String)))
-                sb.AppendFormat("<a href=""{0}"">Tutte</a></p>", CreateURL(iPagina, CType(0, String)))
+                sb.AppendFormat("<p><a href=""{0}"">Prime 10</a> - ", CreateURL(iPagina, "10"))
+                sb.AppendFormat("<a href=""{0}"">Prime 20</a> - ", CreateURL(iPagina, "20"))
+                sb.AppendFormat("<a href=""{0}"">Tutte</a></p>", CreateURL(iPagina, "0"))
 
                 Dim oData As IDataObject(Of DataSet)
                 Dim oCommand As DataObjectCommand
