@@ -1625,11 +1625,11 @@ Public Class clHomeGeneratorClassic
                 oData.Fill(ds, oCommand)
 
                 If ds.FascicoloTecnico.Rows.Count > 0 Then
-                    Dim boNonAdded As Boolean, oStack As New System.Collections.Generic.Stack(Of cemfuDataSet.FascicoloTecnicoRow), sItem As String
+                    Dim boAdded As Boolean, oStack As New System.Collections.Generic.Stack(Of cemfuDataSet.FascicoloTecnicoRow), sItem As String
                     Dim iPrevLevel As Integer, iCurrentLevel As Integer
                     Dim oCurrent As cemfuDataSet.FascicoloTecnicoRow
 
-                    boNonAdded = False
+                    boAdded = False
                     sb.Append("<p>")
                     For Each oRow As cemfuDataSet.FascicoloTecnicoRow In ds.FascicoloTecnico.Rows
                         sItem = ""
@@ -1652,13 +1652,13 @@ Public Class clHomeGeneratorClassic
                         End If
 
                         If sItem <> "" Then
-                            boNonAdded = False
+                            boAdded = False
                             Do
                                 If oStack.Count = 0 Then
                                     oStack.Push(oRow)
                                     sb.AppendLine("<ul>")
                                     sb.AppendFormat("<li>{0}</li>", sItem)
-                                    boNonAdded = True
+                                    boAdded = True
                                 Else
                                     oCurrent = oStack.Peek()
 
@@ -1679,10 +1679,10 @@ Public Class clHomeGeneratorClassic
                                         oStack.Push(oRow)
                                         sb.AppendLine("<ul>")
                                         sb.AppendFormat("<li>{0}</li>", sItem)
-                                        boNonAdded = True
+                                        boAdded = True
                                     End If
                                 End If
-                            Loop Until boNonAdded = True
+                            Loop Until boAdded = True
                         End If
                     Next
                     For Each oCurrent In oStack
