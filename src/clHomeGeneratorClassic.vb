@@ -337,40 +337,40 @@ Public Class clHomeGeneratorClassic
 
     Private Sub cEngine_eAppendResult(ByVal rowResult As DataRow)
 
-        Dim iGUID As Guid
+        Dim gGUID As Guid
         Dim iIndex As Integer
         Dim sBox As String
 
         sBox = ""
         iIndex = Me.cEngine.ResultsTable.Rows.Count
-        iGUID = CType(rowResult("Chiave"), Guid)
+        gGUID = CType(rowResult("Chiave"), Guid)
         Dim sTableName As String
         Dim sURL As String = ""
         sTableName = rowResult("Tabella").ToString
         Select Case sTableName.ToLower
             Case "azienda", "progetto", "norma"
-                sURL = CreateURL(sTableName, iGUID, enTipoFinestraLink.Gestione)
+                sURL = CreateURL(sTableName, gGUID, enTipoFinestraLink.Gestione)
 
             Case "macchina"
-                sURL = CreateURL(sTableName, iGUID, enTipoFinestraLink.Home)
+                sURL = CreateURL(sTableName, gGUID, enTipoFinestraLink.Home)
 
             Case "fascicolotecnico"
-                Dim iGUIDFT As Guid
+                Dim gGUIDFT As Guid
 
-                iGUIDFT = CType(rowResult("ChiaveParent"), Guid)
-                sURL = CreateURL("FascicoloTecnico", iGUIDFT, iGUID, enTipoFinestraLink.Documento)
+                gGUIDFT = CType(rowResult("ChiaveParent"), Guid)
+                sURL = CreateURL("FascicoloTecnico", gGUIDFT, gGUID, enTipoFinestraLink.Documento)
 
             Case "docftmcdato"
-                Dim iGUIDMC As Guid
+                Dim gGUIDMC As Guid
 
-                iGUIDMC = CType(rowResult("ChiaveParent"), Guid)
-                sURL = CreateURL("docFTMC", iGUIDMC, iGUID, enTipoFinestraLink.Documento)
+                gGUIDMC = CType(rowResult("ChiaveParent"), Guid)
+                sURL = CreateURL("docFTMC", gGUIDMC, gGUID, enTipoFinestraLink.Documento)
 
             Case "docftasscheda"
                 Dim gGUIDAS As Guid
 
                 gGUIDAS = CType(rowResult("ChiaveParent"), Guid)
-                sURL = CreateURL("docFTAS", gGUIDAS, iGUID, enTipoFinestraLink.Documento)
+                sURL = CreateURL("docFTAS", gGUIDAS, gGUID, enTipoFinestraLink.Documento)
 
             Case "docftasschedavr"
                 Dim gGUIDVR As Guid
@@ -381,22 +381,22 @@ Public Class clHomeGeneratorClassic
                 sURL = CreateURL("docFTAS", gGUIDAS, gGUIDVR, enTipoFinestraLink.Documento)
 
             Case "requisito"
-                Dim iGUIDNO As Guid
+                Dim gGUIDNO As Guid
 
-                iGUIDNO = CType(rowResult("ChiaveParent"), Guid)
-                sURL = CreateURL("Norma", iGUIDNO, iGUID, enTipoFinestraLink.Documento)
+                gGUIDNO = CType(rowResult("ChiaveParent"), Guid)
+                sURL = CreateURL("Norma", gGUIDNO, gGUID, enTipoFinestraLink.Documento)
 
             Case "frablob", "docftesterno"
                 sURL = "#inizio"
 
             Case "docftdc", "docftdf", "docftmc", "docftas"
-                sURL = CreateURL(sTableName, iGUID, enTipoFinestraLink.Documento)
+                sURL = CreateURL(sTableName, gGUID, enTipoFinestraLink.Documento)
 
             Case "norcartello", "norpericolo"
-                Dim iGUIDNO As Guid
+                Dim gGUIDNO As Guid
 
-                iGUIDNO = System.Guid.Empty
-                sURL = CreateURL(sTableName, iGUIDNO, iGUID, enTipoFinestraLink.Documento)
+                gGUIDNO = System.Guid.Empty
+                sURL = CreateURL(sTableName, gGUIDNO, gGUID, enTipoFinestraLink.Documento)
 
             Case Else
                 sURL = "#inizio"
