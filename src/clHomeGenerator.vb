@@ -389,7 +389,6 @@ Public Class clHomeGenerator
         Dim qObj As IDataObject(Of DataSet)
         Dim cmdNorme As DataObjectCommand
         Dim qObjNorme As IDataObject(Of DataSet)
-        Dim sKey As String
 
         Try
             qObj = factory.Create("Macchina")
@@ -404,8 +403,7 @@ Public Class clHomeGenerator
 
                 'Sincronizzo anche le norme
                 qObjNorme = factory.Create("Norma")
-                sKey = "SyncNorme"
-                cmdNorme = New DataObjectCommand(sKey, Nothing, "Norma", "Statistiche")
+                cmdNorme = New DataObjectCommand("SyncNorme", Nothing, "Norma", "Statistiche")
                 qObjNorme.Fill(ds, cmdNorme)
             End If
 
@@ -845,9 +843,8 @@ Public Class clHomeGenerator
                             OnOpenWIN(sO, gG.ToString, ds, r)
 
                         Case enTipoFinestraLink.Proprieta
-                            Dim r As DialogResult
                             'Se ID Record vuoto, lancia finestra per assegnare nuovo ID
-                            r = OnOpenPRO(sO, gG)
+                            OnOpenPRO(sO, gG)
                     End Select
                 End If
             End If
@@ -1354,11 +1351,7 @@ Public Class clHomeGenerator
 
                 'Eseguo la sincronizzazione di macchine, prelevando anche Statistiche
                 'Infine visualizzo le ultime macchine modificate
-                Dim sKey As String
-
-                sKey = "SyncMacchine"
-
-                cmd = New DataObjectCommand(sKey, Nothing, _
+                cmd = New DataObjectCommand("SyncMacchine", Nothing, _
                     "Macchina", "Statistiche")
                 qObj.Fill(ds, cmd)
 
@@ -1431,11 +1424,7 @@ Public Class clHomeGenerator
 
                 'Eseguo la sincronizzazione di macchine, prelevando anche Statistiche
                 'Infine visualizzo le ultime macchine modificate
-                Dim sKey As String
-
-                sKey = "SyncMacchine"
-
-                cmd = New DataObjectCommand(sKey, Nothing, "Macchina", "Statistiche")
+                cmd = New DataObjectCommand("SyncMacchine", Nothing, "Macchina", "Statistiche")
                 qObj.Fill(ds, cmd)
 
                 'Reperimento informazioni
@@ -1506,12 +1495,8 @@ Public Class clHomeGenerator
                 qObj = factory.Create("Norma")
 
                 'Eseguo la sincronizzazione delle norme, prelevando anche Statistiche
-                Dim sKey As String
-
-                sKey = "SyncNorme"
-
                 cmd = New DataObjectCommand( _
-                   sKey, Nothing, _
+                   "SyncNorme", Nothing, _
                    "Norma", "Statistiche")
 
                 qObj.Fill(ds, cmd)

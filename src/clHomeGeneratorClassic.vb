@@ -393,10 +393,7 @@ Public Class clHomeGeneratorClassic
                 sURL = CreateURL(sTableName, gGUID, enTipoFinestraLink.Documento)
 
             Case "norcartello", "norpericolo"
-                Dim gGUIDNO As Guid
-
-                gGUIDNO = System.Guid.Empty
-                sURL = CreateURL(sTableName, gGUIDNO, gGUID, enTipoFinestraLink.Documento)
+                sURL = CreateURL(sTableName, Guid.Empty, gGUID, enTipoFinestraLink.Documento)
 
             Case Else
                 sURL = "#inizio"
@@ -465,8 +462,7 @@ Public Class clHomeGeneratorClassic
                 oCommand = New DataObjectCommand("GetMacchine", GUIDMacchina, "Macchina", "relMacchinaNorma", "FascicoloTecnico", "ReportHeaderViewer", "Statistiche")
 
                 Dim oDataNorma As IDataObject(Of DataSet) = factory.Create("Norma")
-                Dim sCommand = "SyncNorme"
-                Dim oCommandNorma = New DataObjectCommand(sCommand, Nothing, "Norma", "Statistiche")
+                Dim oCommandNorma = New DataObjectCommand("SyncNorme", Nothing, "Norma", "Statistiche")
                 oDataNorma.Fill(ds, oCommandNorma)
 
             End If
@@ -708,9 +704,7 @@ Public Class clHomeGeneratorClassic
                                 OnOpenWIN(sOggetto, gGUID.ToString, ds, dlgResult)
 
                             Case enTipoFinestraLink.Proprieta
-                                Dim dlgResult As System.Windows.Forms.DialogResult
-
-                                dlgResult = OnOpenPRO(sOggetto, gGUID)
+                                OnOpenPRO(sOggetto, gGUID)
 
                         End Select
 
@@ -1145,11 +1139,9 @@ Public Class clHomeGeneratorClassic
 
                 Dim oData As IDataObject(Of DataSet)
                 Dim oCommand As DataObjectCommand
-                Dim sCommand As String
 
                 oData = factory.Create("Macchina")
-                sCommand = "SyncMacchine"
-                oCommand = New DataObjectCommand(sCommand, Nothing, "Macchina", "Statistiche")
+                oCommand = New DataObjectCommand("SyncMacchine", Nothing, "Macchina", "Statistiche")
                 oData.Fill(ds, oCommand)
 
                 ds.Statistiche.DefaultView.Sort = "dtModifica DESC, dtCreazione DESC"
@@ -1202,11 +1194,9 @@ Public Class clHomeGeneratorClassic
 
                 Dim oData As IDataObject(Of DataSet)
                 Dim oCommand As DataObjectCommand
-                Dim sCommand As String
 
                 oData = factory.Create("Macchina")
-                sCommand = "SyncMacchine"
-                oCommand = New DataObjectCommand(sCommand, Nothing, "Macchina", "Statistiche")
+                oCommand = New DataObjectCommand("SyncMacchine", Nothing, "Macchina", "Statistiche")
                 oData.Fill(ds, oCommand)
 
                 ds.Statistiche.DefaultView.Sort = "dtModifica ASC, dtCreazione ASC"
@@ -1250,11 +1240,9 @@ Public Class clHomeGeneratorClassic
 
                 Dim oData As IDataObject(Of DataSet)
                 Dim oCommand As DataObjectCommand
-                Dim sCommand As String
 
                 oData = factory.Create("Norma")
-                sCommand = "SyncNorme"
-                oCommand = New DataObjectCommand(sCommand, Nothing, "Norma", "Statistiche")
+                oCommand = New DataObjectCommand("SyncNorme", Nothing, "Norma", "Statistiche")
                 oData.Fill(ds, oCommand)
 
                 If ds.Norma.Rows.Count > 0 Then
@@ -1614,14 +1602,12 @@ Public Class clHomeGeneratorClassic
             Case enHomeMacchina.FascicoloTecnico
                 Dim oData As IDataObject(Of DataSet)
                 Dim oCommand As DataObjectCommand
-                Dim sCommand As String
 
                 sb.Append("<h3>Indice del fascicolo tecnico</h3>")
                 sb.AppendFormat("<p><a href=""{0}"">Modifica</a></p>", CreateURL("FascicoloTecnico", Me.GUIDMacchina, enTipoFinestraLink.Documento))
 
                 oData = factory.Create("FascicoloTecnico")
-                sCommand = "SyncFascicolo"
-                oCommand = New DataObjectCommand(sCommand, Me.GUIDMacchina, "FascicoloTecnico", "Macchina", "Statistiche")
+                oCommand = New DataObjectCommand("SyncFascicolo", Me.GUIDMacchina, "FascicoloTecnico", "Macchina", "Statistiche")
                 oData.Fill(ds, oCommand)
 
                 If ds.FascicoloTecnico.Rows.Count > 0 Then
@@ -1785,11 +1771,9 @@ Public Class clHomeGeneratorClassic
             If oScheda Is Nothing Then
                 Dim oData As IDataObject(Of DataSet)
                 Dim oCommand As DataObjectCommand
-                Dim sCommand As String
 
                 oData = factory.Create("docFTASScheda")
-                sCommand = "GetScheda"
-                oCommand = New DataObjectCommand(sCommand, gGUIDScheda, "docFTASScheda", "Statistiche") : oCommand.LoadParameters("docFTASScheda").ClearBeforeFill = False
+                oCommand = New DataObjectCommand("GetScheda", gGUIDScheda, "docFTASScheda", "Statistiche") : oCommand.LoadParameters("docFTASScheda").ClearBeforeFill = False
                 oData.Fill(ds, oCommand)
 
                 oScheda = ds.docFTASScheda.FindByGUID(gGUIDScheda)
