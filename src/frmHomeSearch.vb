@@ -89,7 +89,7 @@ Public Class frmHomeSearch
         End If
     End Sub
 
-    Private Sub frmHome_Load( _
+    Private Sub frmHomeSearch_Load( _
       ByVal sender As Object, _
       ByVal e As EventArgs) _
       Handles Me.Load
