@@ -895,13 +895,13 @@ Public Class clHomeGenerator
             If GUIDMacchina = Guid.Empty Then
 
                 'Se sono in stato iniziale allora genero elenco coi recenti etc.
-                Dim sHomeMenu As enHomeMenu = iPagina
+                Dim enPagina As enHomeMenu = iPagina
 
                 'Genero la pagina in base alle scelte dell'utente
                 sbDocumentText.AppendLine("<div class='width75 floatRight'>")
                 sbDocumentText.AppendLine("<div class='gradient'>")
 
-                Select Case sHomeMenu
+                Select Case enPagina
                     Case enHomeMenu.Home
                         sbDocumentText.AppendLine( _
                         String.Concat("<h1>", BaseApp.GetString("Pagina iniziale"), "</h1>"))
@@ -929,7 +929,7 @@ Public Class clHomeGenerator
                 End Select
 
                 'GEnerazione pagina
-                priGeneraHTMLPagina(sbDocumentText, sHomeMenu, sPara)
+                priGeneraHTMLPagina(sbDocumentText, enPagina, sPara)
 
                 'Chiudo DIV principali
                 sbDocumentText.AppendLine("</div></div>")
@@ -942,12 +942,12 @@ Public Class clHomeGenerator
 
                 'Se sono in stato macchina allora genero
                 'qualcosa di decisamente diverso...
-                Dim sHomeMacchina As enHomeMacchina = iPagina
+                Dim enPagina As enHomeMacchina = iPagina
 
                 'Genero la pagina in base alle scelte dell'utente
                 sbDocumentText.AppendLine("<div class='width75 floatRight'>")
                 sbDocumentText.AppendLine("<div class='gradient'>")
-                Select Case sHomeMacchina
+                Select Case enPagina
                     Case enHomeMacchina.Home
                         sbDocumentText.AppendLine( _
                         String.Concat("<h1>", BaseApp.GetString("Dati macchina"), "</h1>"))
@@ -970,7 +970,7 @@ Public Class clHomeGenerator
                         sbDocumentText.AppendLine( _
                         String.Concat("<h1>", BaseApp.GetString("Link esterni"), "</h1>"))
                 End Select
-                priGeneraHTMLPaginaMacchina(sbDocumentText, sHomeMacchina, sPara)
+                priGeneraHTMLPaginaMacchina(sbDocumentText, enPagina, sPara)
 
                 'Chiudo DIV principali
                 sbDocumentText.AppendLine("</div></div>")
