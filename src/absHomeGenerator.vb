@@ -255,7 +255,7 @@ Public MustInherit Class absHomeGenerator
     Protected Overridable Function OnAbortBackgroundThread() As Boolean
         ' This returns True only when handlers exist and none of them leaves Cancel set. With
         ' no handler it returns False.
-        If Events.Item("eAbortBackgroundThread") Is Nothing = False Then
+        If Events.Item("eAbortBackgroundThread") IsNot Nothing Then
             Dim e As New System.ComponentModel.CancelEventArgs
             e.Cancel = False
             RaiseEvent eAbortBackgroundThread(Me, e)
