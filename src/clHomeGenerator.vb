@@ -2459,7 +2459,7 @@ Public Class clHomeGenerator
                 If e.Attributes.HasAttribute("id") Then
                     sId = e.Attributes("id").Value
                     sKey = String.Concat(If(String.IsNullOrEmpty(sParentKey), "content", sParentKey), ".", sId)
-                    FavouriteNodes(sKey) = CType(n, DHtmlElement)
+                    FavouriteNodes(sKey) = e
 
                     If Not dicRitorno.ContainsKey(sKey) Then
                         If e.Attributes.HasAttribute("class") Then

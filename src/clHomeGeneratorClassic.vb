@@ -431,7 +431,7 @@ Public Class clHomeGeneratorClassic
     Private iResultsInPage As Integer = 0
     Protected Property ResultsInPage() As Integer
         Get
-            If iResultsInPage >= clHomeGeneratorClassic.RESULTS_PER_PAGE Then iResultsInPage = 0
+            If iResultsInPage >= RESULTS_PER_PAGE Then iResultsInPage = 0
             Return Me.iResultsInPage
 
         End Get
@@ -859,7 +859,6 @@ Public Class clHomeGeneratorClassic
     End Function
 
     Public Overrides Sub Reset()
-        Return
 
     End Sub
 
