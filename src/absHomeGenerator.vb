@@ -57,7 +57,6 @@ Public MustInherit Class absHomeGenerator
         MacchineDaTerminare
         Normativa
         Amministrazione
-        Store
         News
         LinkEsterni
     End Enum

@@ -763,10 +763,10 @@ Public Class clHomeGeneratorClassic
                     Case enHomeMenu.Amministrazione
                         sbDocumentText.Append("<h2>Amministrazione</h2>")
 
-                    Case enHomeMenu.Store
+                    Case enHomeMenu.News
                         sbDocumentText.Append("<h2>News</h2>")
 
-                    Case enHomeMenu.News
+                    Case enHomeMenu.LinkEsterni
                         sbDocumentText.Append("<h2>Link esterni</h2>")
 
                 End Select
@@ -1002,11 +1002,11 @@ Public Class clHomeGeneratorClassic
                     parTesto(0) = "Admin"
                     parTesto(1) = "Amministrazioni"
 
-                Case enHomeMenu.Store
+                Case enHomeMenu.News
                     parTesto(0) = "News"
                     parTesto(1) = "Notizie online"
 
-                Case enHomeMenu.News
+                Case enHomeMenu.LinkEsterni
                     parTesto(0) = "Link"
                     parTesto(1) = "Collegamenti"
 
@@ -1289,7 +1289,7 @@ Public Class clHomeGeneratorClassic
                 sb.AppendLine("<br>")
                 sb.Append("</p>")
 
-            Case enHomeMenu.Store
+            Case enHomeMenu.News
                 If sLoadedNews <> String.Empty Then
                     sb.Append(sLoadedNews)
 
@@ -1312,7 +1312,7 @@ Public Class clHomeGeneratorClassic
 
                 End If
 
-            Case enHomeMenu.News
+            Case enHomeMenu.LinkEsterni
                 sb.Append("<h3>Collegamenti esterni</h3>")
 
                 sb.AppendLine("<a href=""http://www.portale-sicurezza.example"">")
@@ -1442,7 +1442,7 @@ Public Class clHomeGeneratorClassic
 
         Finally
             ' La pagina si rigenera sul thread della finestra, e solo se e' ancora quella delle news
-            If clThreadSafeCalls.MainForm IsNot Nothing Then clThreadSafeCalls.MainForm.BeginInvoke(New MethodInvoker(Sub() If iPaginaVista = enHomeMenu.Store Then Me.GoToPage(enHomeMenu.Store)))
+            If clThreadSafeCalls.MainForm IsNot Nothing Then clThreadSafeCalls.MainForm.BeginInvoke(New MethodInvoker(Sub() If iPaginaVista = enHomeMenu.News Then Me.GoToPage(enHomeMenu.News)))
 
         End Try
 
@@ -1691,7 +1691,7 @@ Public Class clHomeGeneratorClassic
                 sb.Append("<p>Lo stato di avanzamento non è al momento disponibile.</p>")
 
             Case enHomeMacchina.LinkEsterni
-                boResult = priGeneraHTMLPagina(sb, enHomeMenu.News, sPara)
+                boResult = priGeneraHTMLPagina(sb, enHomeMenu.LinkEsterni, sPara)
 
             Case Else
                 sb.Append("<h3>Pagina in costruzione</h3>")
