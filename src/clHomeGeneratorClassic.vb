@@ -1,7 +1,6 @@
 Imports DOL.DHtml.DHtmlParser
 Imports DOL.DHtml.DHtmlParser.Node
 Imports Jallavik.Macchine.Datasets
-Imports Jallavik.Macchine.clHomeGenerator
 Imports Jallavik.DataObjects.Library
 Imports System.Threading
 Imports System.Text
