@@ -101,7 +101,7 @@ Public Class frmHomeMacchina
     WinMan.Current.EnsureVisibleInTree("Macchina", New System.Guid(sGUID), True, True)
   End Sub
 
-  Private Sub htmGen_eOpenWIN(ByVal sWIN As String, ByVal sGUID As String, ByRef ds As jallavik.Macchine.Datasets.cemfuDataSet, ByRef iRitorno As System.Windows.Forms.DialogResult) Handles htmGen.eOpenWIN
+  Private Sub htmGen_eOpenWIN(ByVal sWIN As String, ByVal sGUID As String, ByRef ds As Jallavik.Macchine.Datasets.cemfuDataSet, ByRef iRitorno As System.Windows.Forms.DialogResult) Handles htmGen.eOpenWIN
 
     ' Only frmToolNorme is handled. For any other name iRitorno is left as the caller passed it.
     If sWIN.ToLower = "frmtoolnorme" Then
@@ -277,7 +277,7 @@ Public Class frmHomeMacchina
         Dim boFilterCap As Boolean = sReportClassName.Contains(".cap")
 
         Dim record_formule As System.Text.StringBuilder = Nothing
-        Dim rowFT As jallavik.Macchine.Datasets.cemfuDataSet.FascicoloTecnicoRow
+        Dim rowFT As Jallavik.Macchine.Datasets.cemfuDataSet.FascicoloTecnicoRow
         For Each rowFT In dsMacchFT.FascicoloTecnico.Rows
           ' Rows in state HID never enter the filter.
           If Not rowFT.IsStatoNull AndAlso rowFT.Stato = "HID" Then
