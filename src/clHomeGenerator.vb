@@ -318,22 +318,22 @@ Public Class clHomeGenerator
                         End If
                     Next
 
-                    Dim m As DHtmlText
-                    Dim qn() As DHtmlElement = _
+                    Dim pT As DHtmlText
+                    Dim dEl() As DHtmlElement = _
                         {FavouriteNodes("title"), FavouriteNodes("h2")}
 
-                    For Each el As DHtmlElement In qn
+                    For Each el As DHtmlElement In dEl
                         If el.Nodes(0) IsNot Nothing AndAlso _
                             TypeOf (el.Nodes(0)) Is DHtmlText Then
 
-                            m = el.Nodes(0)
+                            pT = el.Nodes(0)
 
                             If el.Name = "title" Then
-                                m.Text = _
+                                pT.Text = _
                                     String.Concat(BaseApp.GetString("Cerca"), " '", cEngine.SearchedText, "' ")
 
                             ElseIf el.Name = "h2" Then
-                                m.Text = _
+                                pT.Text = _
                                     String.Concat(BaseApp.GetString("Cerca"), " '", cEngine.SearchedText, "' ")
                             End If
                         End If
