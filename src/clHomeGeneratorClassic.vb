@@ -1610,7 +1610,7 @@ Public Class clHomeGeneratorClassic
 
                 If ds.FascicoloTecnico.Rows.Count > 0 Then
                     Dim boAdded As Boolean, oStack As New System.Collections.Generic.Stack(Of cemfuDataSet.FascicoloTecnicoRow), sItem As String
-                    Dim iPrevLevel As Integer, iCurrentLevel As Integer
+                    Dim iPrevDX As Integer, iCurrentDX As Integer
                     Dim oCurrent As cemfuDataSet.FascicoloTecnicoRow
 
                     boAdded = False
@@ -1646,17 +1646,17 @@ Public Class clHomeGeneratorClassic
                                 Else
                                     oCurrent = oStack.Peek()
 
-                                    iPrevLevel = 0
-                                    iCurrentLevel = 0
+                                    iPrevDX = 0
+                                    iCurrentDX = 0
                                     If oCurrent.IsNodoDXNull = False Then
-                                        iPrevLevel = oCurrent.NodoDX
+                                        iPrevDX = oCurrent.NodoDX
 
                                     End If
                                     If oRow.IsNodoDXNull = False Then
-                                        iCurrentLevel = oRow.NodoDX
+                                        iCurrentDX = oRow.NodoDX
 
                                     End If
-                                    If iCurrentLevel >= iPrevLevel Then
+                                    If iCurrentDX >= iPrevDX Then
                                         oStack.Pop()
                                         sb.AppendLine("</ul>")
                                     Else
