@@ -57,7 +57,6 @@ Public MustInherit Class absHomeGenerator
         MacchineDaTerminare
         Normativa
         Amministrazione
-        Store
         News
         LinkEsterni
     End Enum
@@ -255,7 +254,7 @@ Public MustInherit Class absHomeGenerator
     Protected Overridable Function OnAbortBackgroundThread() As Boolean
         ' This returns True only when handlers exist and none of them leaves Cancel set. With
         ' no handler it returns False.
-        If Events.Item("eAbortBackgroundThread") Is Nothing = False Then
+        If Events.Item("eAbortBackgroundThread") IsNot Nothing Then
             Dim e As New System.ComponentModel.CancelEventArgs
             e.Cancel = False
             RaiseEvent eAbortBackgroundThread(Me, e)

@@ -318,22 +318,22 @@ Public Class clHomeGenerator
                         End If
                     Next
 
-                    Dim m As DHtmlText
-                    Dim qn() As DHtmlElement = _
+                    Dim pT As DHtmlText
+                    Dim dEl() As DHtmlElement = _
                         {FavouriteNodes("title"), FavouriteNodes("h2")}
 
-                    For Each el As DHtmlElement In qn
+                    For Each el As DHtmlElement In dEl
                         If el.Nodes(0) IsNot Nothing AndAlso _
                             TypeOf (el.Nodes(0)) Is DHtmlText Then
 
-                            m = el.Nodes(0)
+                            pT = el.Nodes(0)
 
                             If el.Name = "title" Then
-                                m.Text = _
+                                pT.Text = _
                                     String.Concat(BaseApp.GetString("Cerca"), " '", cEngine.SearchedText, "' ")
 
                             ElseIf el.Name = "h2" Then
-                                m.Text = _
+                                pT.Text = _
                                     String.Concat(BaseApp.GetString("Cerca"), " '", cEngine.SearchedText, "' ")
                             End If
                         End If
@@ -389,7 +389,6 @@ Public Class clHomeGenerator
         Dim qObj As IDataObject(Of DataSet)
         Dim cmdNorme As DataObjectCommand
         Dim qObjNorme As IDataObject(Of DataSet)
-        Dim sKey As String
 
         Try
             qObj = factory.Create("Macchina")
@@ -404,8 +403,7 @@ Public Class clHomeGenerator
 
                 'Sincronizzo anche le norme
                 qObjNorme = factory.Create("Norma")
-                sKey = "SyncNorme"
-                cmdNorme = New DataObjectCommand(sKey, Nothing, "Norma", "Statistiche")
+                cmdNorme = New DataObjectCommand("SyncNorme", Nothing, "Norma", "Statistiche")
                 qObjNorme.Fill(ds, cmdNorme)
             End If
 
@@ -549,7 +547,7 @@ Public Class clHomeGenerator
                                     FavouriteNodes(String.Concat("class", i, "top")) = eC
                                     FavouriteNodes(String.Concat(i, "top")) = eP
                                     'Aggiorno il contatore
-                                    i += +1
+                                    i += 1
                                 End If
                             End If
                         Next
@@ -624,7 +622,7 @@ Public Class clHomeGenerator
                                     FavouriteNodes(String.Concat("class", i)) = eP
                                     FavouriteNodes(String.Concat(i)) = eC
                                     'Aggiorno il contatore
-                                    i += +1
+                                    i += 1
                                 End If
                             End If
                         Next
@@ -845,9 +843,8 @@ Public Class clHomeGenerator
                             OnOpenWIN(sO, gG.ToString, ds, r)
 
                         Case enTipoFinestraLink.Proprieta
-                            Dim r As DialogResult
                             'Se ID Record vuoto, lancia finestra per assegnare nuovo ID
-                            r = OnOpenPRO(sO, gG)
+                            OnOpenPRO(sO, gG)
                     End Select
                 End If
             End If
@@ -898,13 +895,13 @@ Public Class clHomeGenerator
             If GUIDMacchina = Guid.Empty Then
 
                 'Se sono in stato iniziale allora genero elenco coi recenti etc.
-                Dim sHomeMenu As enHomeMenu = iPagina
+                Dim enPagina As enHomeMenu = iPagina
 
                 'Genero la pagina in base alle scelte dell'utente
                 sbDocumentText.AppendLine("<div class='width75 floatRight'>")
                 sbDocumentText.AppendLine("<div class='gradient'>")
 
-                Select Case sHomeMenu
+                Select Case enPagina
                     Case enHomeMenu.Home
                         sbDocumentText.AppendLine( _
                         String.Concat("<h1>", BaseApp.GetString("Pagina iniziale"), "</h1>"))
@@ -932,7 +929,7 @@ Public Class clHomeGenerator
                 End Select
 
                 'GEnerazione pagina
-                priGeneraHTMLPagina(sbDocumentText, sHomeMenu, sPara)
+                priGeneraHTMLPagina(sbDocumentText, enPagina, sPara)
 
                 'Chiudo DIV principali
                 sbDocumentText.AppendLine("</div></div>")
@@ -945,12 +942,12 @@ Public Class clHomeGenerator
 
                 'Se sono in stato macchina allora genero
                 'qualcosa di decisamente diverso...
-                Dim sHomeMacchina As enHomeMacchina = iPagina
+                Dim enPagina As enHomeMacchina = iPagina
 
                 'Genero la pagina in base alle scelte dell'utente
                 sbDocumentText.AppendLine("<div class='width75 floatRight'>")
                 sbDocumentText.AppendLine("<div class='gradient'>")
-                Select Case sHomeMacchina
+                Select Case enPagina
                     Case enHomeMacchina.Home
                         sbDocumentText.AppendLine( _
                         String.Concat("<h1>", BaseApp.GetString("Dati macchina"), "</h1>"))
@@ -973,7 +970,7 @@ Public Class clHomeGenerator
                         sbDocumentText.AppendLine( _
                         String.Concat("<h1>", BaseApp.GetString("Link esterni"), "</h1>"))
                 End Select
-                priGeneraHTMLPaginaMacchina(sbDocumentText, sHomeMacchina, sPara)
+                priGeneraHTMLPaginaMacchina(sbDocumentText, enPagina, sPara)
 
                 'Chiudo DIV principali
                 sbDocumentText.AppendLine("</div></div>")
@@ -1346,19 +1343,15 @@ Public Class clHomeGenerator
                 End If
 
                 'Change Page Buttons
-                sb.AppendFormat(String.Concat("<p><a href=""{0}"">", BaseApp.GetString("Ultime"), " 10</a> - "), CreateURL(iPagina, CType(10, String)))
-                sb.AppendFormat(String.Concat("<a href=""{0}"">", BaseApp.GetString("Ultime"), " 20</a> - "), CreateURL(iPagina, RESULTS_PER_PAGE))
-                sb.AppendFormat(String.Concat("<a href=""{0}"">", BaseApp.GetString("Tutte"), "</a></p>"), CreateURL(iPagina, CType(0, String)))
+                sb.AppendFormat(String.Concat("<p><a href=""{0}"">", BaseApp.GetString("Ultime"), " 10</a> - "), CreateURL(iPagina, "10"))
+                sb.AppendFormat(String.Concat("<a href=""{0}"">", BaseApp.GetString("Ultime"), " 20</a> - "), CreateURL(iPagina, "20"))
+                sb.AppendFormat(String.Concat("<a href=""{0}"">", BaseApp.GetString("Tutte"), "</a></p>"), CreateURL(iPagina, "0"))
 
                 qObj = factory.Create("Macchina")
 
                 'Eseguo la sincronizzazione di macchine, prelevando anche Statistiche
                 'Infine visualizzo le ultime macchine modificate
-                Dim sKey As String
-
-                sKey = "SyncMacchine"
-
-                cmd = New DataObjectCommand(sKey, Nothing, _
+                cmd = New DataObjectCommand("SyncMacchine", Nothing, _
                     "Macchina", "Statistiche")
                 qObj.Fill(ds, cmd)
 
@@ -1423,19 +1416,15 @@ Public Class clHomeGenerator
                 End If
 
                 'Change Page Buttons
-                sb.AppendFormat(String.Concat("<p><a href=""{0}"">", BaseApp.GetString("Prime"), " 10</a> - "), CreateURL(iPagina, CType(10, String)))
-                sb.AppendFormat(String.Concat("<a href=""{0}"">", BaseApp.GetString("Prime"), " 20</a> - "), CreateURL(iPagina, RESULTS_PER_PAGE))
-                sb.AppendFormat(String.Concat("<a href=""{0}"">", BaseApp.GetString("Tutte"), "</a></p>"), CreateURL(iPagina, CType(0, String)))
+                sb.AppendFormat(String.Concat("<p><a href=""{0}"">", BaseApp.GetString("Prime"), " 10</a> - "), CreateURL(iPagina, "10"))
+                sb.AppendFormat(String.Concat("<a href=""{0}"">", BaseApp.GetString("Prime"), " 20</a> - "), CreateURL(iPagina, "20"))
+                sb.AppendFormat(String.Concat("<a href=""{0}"">", BaseApp.GetString("Tutte"), "</a></p>"), CreateURL(iPagina, "0"))
 
                 qObj = factory.Create("Macchina")
 
                 'Eseguo la sincronizzazione di macchine, prelevando anche Statistiche
                 'Infine visualizzo le ultime macchine modificate
-                Dim sKey As String
-
-                sKey = "SyncMacchine"
-
-                cmd = New DataObjectCommand(sKey, Nothing, "Macchina", "Statistiche")
+                cmd = New DataObjectCommand("SyncMacchine", Nothing, "Macchina", "Statistiche")
                 qObj.Fill(ds, cmd)
 
                 'Reperimento informazioni
@@ -1506,12 +1495,8 @@ Public Class clHomeGenerator
                 qObj = factory.Create("Norma")
 
                 'Eseguo la sincronizzazione delle norme, prelevando anche Statistiche
-                Dim sKey As String
-
-                sKey = "SyncNorme"
-
                 cmd = New DataObjectCommand( _
-                   sKey, Nothing, _
+                   "SyncNorme", Nothing, _
                    "Norma", "Statistiche")
 
                 qObj.Fill(ds, cmd)
@@ -2210,9 +2195,9 @@ Public Class clHomeGenerator
                     Dim iSX As Integer
                     Dim sC As String
                     Dim sS As String
-                    Dim sC2 As String
-                    Dim i2 As Integer
-                    Dim i3 As Integer
+                    Dim sS2 As String
+                    Dim iDX2 As Integer
+                    Dim iSX2 As Integer
                     Dim stack As New System.Collections.Generic.Stack(Of cemfuDataSet.FascicoloTecnicoRow)
 
                     sb.AppendLine("<ul> ")
@@ -2255,19 +2240,19 @@ Public Class clHomeGenerator
                                     'Se non vuoto, allora carico ultimo elemento
                                     Dim rr As cemfuDataSet.FascicoloTecnicoRow
                                     rr = stack.Peek()
-                                    sC2 = If(rr.IsStatoNull, String.Empty, rr.Stato)
-                                    i2 = If(rr.IsNodoDXNull, 0, rr.NodoDX)
-                                    i3 = If(rr.IsNodoSXNull, 0, rr.NodoSX)
+                                    sS2 = If(rr.IsStatoNull, String.Empty, rr.Stato)
+                                    iDX2 = If(rr.IsNodoDXNull, 0, rr.NodoDX)
+                                    iSX2 = If(rr.IsNodoSXNull, 0, rr.NodoSX)
 
                                     'Controllo del nodo DX con confronto semplice
-                                    If iDX >= i2 Then
+                                    If iDX >= iDX2 Then
                                         'Se minore allora aggiusto l'HTML e ripeto la comparazione
                                         stack.Pop()
 
                                         'Se GERARCHIASPECIALE non lo scrive
-                                        If sC2 <> "HID" Then
+                                        If sS2 <> "HID" Then
                                             'Aggiungo elemento a lista
-                                            If i2 - i3 > 1 Then
+                                            If iDX2 - iSX2 > 1 Then
                                                 sb.AppendLine(" </ul> ")
                                             End If
                                         End If
@@ -2275,13 +2260,13 @@ Public Class clHomeGenerator
                                         'Non ho ancora utilizzato la stringa, popolo al prossimo giro
                                     Else
                                         'Se maggiore infilo in coda il mio elemento e ok
-                                        If sC2 = "HID" Then
+                                        If sS2 = "HID" Then
                                             r.Stato = "HID"
                                         End If
                                         stack.Push(r)
 
                                         'Se GERARCHIASPECIALE non lo scrive
-                                        If Not (sC2 = "HID") And Not (sS = "HID") Then
+                                        If Not (sS2 = "HID") And Not (sS = "HID") Then
                                             'Aggiungo elemento a lista
                                             sb.AppendFormat(" <li>{0}</li> ", sC)
 
@@ -2474,7 +2459,7 @@ Public Class clHomeGenerator
                 If e.Attributes.HasAttribute("id") Then
                     sId = e.Attributes("id").Value
                     sKey = String.Concat(If(String.IsNullOrEmpty(sParentKey), "content", sParentKey), ".", sId)
-                    FavouriteNodes(sKey) = CType(n, DHtmlElement)
+                    FavouriteNodes(sKey) = e
 
                     If Not dicRitorno.ContainsKey(sKey) Then
                         If e.Attributes.HasAttribute("class") Then

@@ -1,7 +1,6 @@
 Imports DOL.DHtml.DHtmlParser
 Imports DOL.DHtml.DHtmlParser.Node
 Imports Jallavik.Macchine.Datasets
-Imports Jallavik.Macchine.clHomeGenerator
 Imports Jallavik.DataObjects.Library
 Imports System.Threading
 Imports System.Text
@@ -337,40 +336,40 @@ Public Class clHomeGeneratorClassic
 
     Private Sub cEngine_eAppendResult(ByVal rowResult As DataRow)
 
-        Dim iGUID As Guid
+        Dim gGUID As Guid
         Dim iIndex As Integer
         Dim sBox As String
 
         sBox = ""
         iIndex = Me.cEngine.ResultsTable.Rows.Count
-        iGUID = CType(rowResult("Chiave"), Guid)
+        gGUID = CType(rowResult("Chiave"), Guid)
         Dim sTableName As String
         Dim sURL As String = ""
         sTableName = rowResult("Tabella").ToString
         Select Case sTableName.ToLower
             Case "azienda", "progetto", "norma"
-                sURL = CreateURL(sTableName, iGUID, enTipoFinestraLink.Gestione)
+                sURL = CreateURL(sTableName, gGUID, enTipoFinestraLink.Gestione)
 
             Case "macchina"
-                sURL = CreateURL(sTableName, iGUID, enTipoFinestraLink.Home)
+                sURL = CreateURL(sTableName, gGUID, enTipoFinestraLink.Home)
 
             Case "fascicolotecnico"
-                Dim iGUIDFT As Guid
+                Dim gGUIDFT As Guid
 
-                iGUIDFT = CType(rowResult("ChiaveParent"), Guid)
-                sURL = CreateURL("FascicoloTecnico", iGUIDFT, iGUID, enTipoFinestraLink.Documento)
+                gGUIDFT = CType(rowResult("ChiaveParent"), Guid)
+                sURL = CreateURL("FascicoloTecnico", gGUIDFT, gGUID, enTipoFinestraLink.Documento)
 
             Case "docftmcdato"
-                Dim iGUIDMC As Guid
+                Dim gGUIDMC As Guid
 
-                iGUIDMC = CType(rowResult("ChiaveParent"), Guid)
-                sURL = CreateURL("docFTMC", iGUIDMC, iGUID, enTipoFinestraLink.Documento)
+                gGUIDMC = CType(rowResult("ChiaveParent"), Guid)
+                sURL = CreateURL("docFTMC", gGUIDMC, gGUID, enTipoFinestraLink.Documento)
 
             Case "docftasscheda"
                 Dim gGUIDAS As Guid
 
                 gGUIDAS = CType(rowResult("ChiaveParent"), Guid)
-                sURL = CreateURL("docFTAS", gGUIDAS, iGUID, enTipoFinestraLink.Documento)
+                sURL = CreateURL("docFTAS", gGUIDAS, gGUID, enTipoFinestraLink.Documento)
 
             Case "docftasschedavr"
                 Dim gGUIDVR As Guid
@@ -381,22 +380,19 @@ Public Class clHomeGeneratorClassic
                 sURL = CreateURL("docFTAS", gGUIDAS, gGUIDVR, enTipoFinestraLink.Documento)
 
             Case "requisito"
-                Dim iGUIDNO As Guid
+                Dim gGUIDNO As Guid
 
-                iGUIDNO = CType(rowResult("ChiaveParent"), Guid)
-                sURL = CreateURL("Norma", iGUIDNO, iGUID, enTipoFinestraLink.Documento)
+                gGUIDNO = CType(rowResult("ChiaveParent"), Guid)
+                sURL = CreateURL("Norma", gGUIDNO, gGUID, enTipoFinestraLink.Documento)
 
             Case "frablob", "docftesterno"
                 sURL = "#inizio"
 
             Case "docftdc", "docftdf", "docftmc", "docftas"
-                sURL = CreateURL(sTableName, iGUID, enTipoFinestraLink.Documento)
+                sURL = CreateURL(sTableName, gGUID, enTipoFinestraLink.Documento)
 
             Case "norcartello", "norpericolo"
-                Dim iGUIDNO As Guid
-
-                iGUIDNO = System.Guid.Empty
-                sURL = CreateURL(sTableName, iGUIDNO, iGUID, enTipoFinestraLink.Documento)
+                sURL = CreateURL(sTableName, Guid.Empty, gGUID, enTipoFinestraLink.Documento)
 
             Case Else
                 sURL = "#inizio"
@@ -434,7 +430,7 @@ Public Class clHomeGeneratorClassic
     Private iResultsInPage As Integer = 0
     Protected Property ResultsInPage() As Integer
         Get
-            If iResultsInPage >= clHomeGeneratorClassic.RESULTS_PER_PAGE Then iResultsInPage = 0
+            If iResultsInPage >= RESULTS_PER_PAGE Then iResultsInPage = 0
             Return Me.iResultsInPage
 
         End Get
@@ -465,8 +461,7 @@ Public Class clHomeGeneratorClassic
                 oCommand = New DataObjectCommand("GetMacchine", GUIDMacchina, "Macchina", "relMacchinaNorma", "FascicoloTecnico", "ReportHeaderViewer", "Statistiche")
 
                 Dim oDataNorma As IDataObject(Of DataSet) = factory.Create("Norma")
-                Dim sCommand = "SyncNorme"
-                Dim oCommandNorma = New DataObjectCommand(sCommand, Nothing, "Norma", "Statistiche")
+                Dim oCommandNorma = New DataObjectCommand("SyncNorme", Nothing, "Norma", "Statistiche")
                 oDataNorma.Fill(ds, oCommandNorma)
 
             End If
@@ -708,9 +703,7 @@ Public Class clHomeGeneratorClassic
                                 OnOpenWIN(sOggetto, gGUID.ToString, ds, dlgResult)
 
                             Case enTipoFinestraLink.Proprieta
-                                Dim dlgResult As System.Windows.Forms.DialogResult
-
-                                dlgResult = OnOpenPRO(sOggetto, gGUID)
+                                OnOpenPRO(sOggetto, gGUID)
 
                         End Select
 
@@ -769,10 +762,10 @@ Public Class clHomeGeneratorClassic
                     Case enHomeMenu.Amministrazione
                         sbDocumentText.Append("<h2>Amministrazione</h2>")
 
-                    Case enHomeMenu.Store
+                    Case enHomeMenu.News
                         sbDocumentText.Append("<h2>News</h2>")
 
-                    Case enHomeMenu.News
+                    Case enHomeMenu.LinkEsterni
                         sbDocumentText.Append("<h2>Link esterni</h2>")
 
                 End Select
@@ -865,7 +858,6 @@ Public Class clHomeGeneratorClassic
     End Function
 
     Public Overrides Sub Reset()
-        Return
 
     End Sub
 
@@ -1009,11 +1001,11 @@ Public Class clHomeGeneratorClassic
                     parTesto(0) = "Admin"
                     parTesto(1) = "Amministrazioni"
 
-                Case enHomeMenu.Store
+                Case enHomeMenu.News
                     parTesto(0) = "News"
                     parTesto(1) = "Notizie online"
 
-                Case enHomeMenu.News
+                Case enHomeMenu.LinkEsterni
                     parTesto(0) = "Link"
                     parTesto(1) = "Collegamenti"
 
@@ -1139,17 +1131,15 @@ Public Class clHomeGeneratorClassic
                     sb.Append("<h3>Macchine modificate</h3>")
                 End If
 
-                sb.AppendFormat("<p><a href=""{0}"">Ultime 10</a> - ", CreateURL(iPagina, CType(10, String)))
-                sb.AppendFormat("<a href=""{0}"">Ultime 20</a> - ", CreateURL(iPagina, CType(RESULTS_PER_PAGE, String)))
-                sb.AppendFormat("<a href=""{0}"">Tutte</a></p>", CreateURL(iPagina, CType(0, String)))
+                sb.AppendFormat("<p><a href=""{0}"">Ultime 10</a> - ", CreateURL(iPagina, "10"))
+                sb.AppendFormat("<a href=""{0}"">Ultime 20</a> - ", CreateURL(iPagina, "20"))
+                sb.AppendFormat("<a href=""{0}"">Tutte</a></p>", CreateURL(iPagina, "0"))
 
                 Dim oData As IDataObject(Of DataSet)
                 Dim oCommand As DataObjectCommand
-                Dim sCommand As String
 
                 oData = factory.Create("Macchina")
-                sCommand = "SyncMacchine"
-                oCommand = New DataObjectCommand(sCommand, Nothing, "Macchina", "Statistiche")
+                oCommand = New DataObjectCommand("SyncMacchine", Nothing, "Macchina", "Statistiche")
                 oData.Fill(ds, oCommand)
 
                 ds.Statistiche.DefaultView.Sort = "dtModifica DESC, dtCreazione DESC"
@@ -1196,17 +1186,15 @@ Public Class clHomeGeneratorClassic
                     sb.Append("<h3>Tutte le macchine da terminare</h3>")
                 End If
 
-                sb.AppendFormat("<p><a href=""{0}"">Prime 10</a> - ", CreateURL(iPagina, CType(10, String)))
-                sb.AppendFormat("<a href=""{0}"">Prime 20</a> - ", CreateURL(iPagina, CType(RESULTS_PER_PAGE, String)))
-                sb.AppendFormat("<a href=""{0}"">Tutte</a></p>", CreateURL(iPagina, CType(0, String)))
+                sb.AppendFormat("<p><a href=""{0}"">Prime 10</a> - ", CreateURL(iPagina, "10"))
+                sb.AppendFormat("<a href=""{0}"">Prime 20</a> - ", CreateURL(iPagina, "20"))
+                sb.AppendFormat("<a href=""{0}"">Tutte</a></p>", CreateURL(iPagina, "0"))
 
                 Dim oData As IDataObject(Of DataSet)
                 Dim oCommand As DataObjectCommand
-                Dim sCommand As String
 
                 oData = factory.Create("Macchina")
-                sCommand = "SyncMacchine"
-                oCommand = New DataObjectCommand(sCommand, Nothing, "Macchina", "Statistiche")
+                oCommand = New DataObjectCommand("SyncMacchine", Nothing, "Macchina", "Statistiche")
                 oData.Fill(ds, oCommand)
 
                 ds.Statistiche.DefaultView.Sort = "dtModifica ASC, dtCreazione ASC"
@@ -1250,11 +1238,9 @@ Public Class clHomeGeneratorClassic
 
                 Dim oData As IDataObject(Of DataSet)
                 Dim oCommand As DataObjectCommand
-                Dim sCommand As String
 
                 oData = factory.Create("Norma")
-                sCommand = "SyncNorme"
-                oCommand = New DataObjectCommand(sCommand, Nothing, "Norma", "Statistiche")
+                oCommand = New DataObjectCommand("SyncNorme", Nothing, "Norma", "Statistiche")
                 oData.Fill(ds, oCommand)
 
                 If ds.Norma.Rows.Count > 0 Then
@@ -1302,7 +1288,7 @@ Public Class clHomeGeneratorClassic
                 sb.AppendLine("<br>")
                 sb.Append("</p>")
 
-            Case enHomeMenu.Store
+            Case enHomeMenu.News
                 If sLoadedNews <> String.Empty Then
                     sb.Append(sLoadedNews)
 
@@ -1325,7 +1311,7 @@ Public Class clHomeGeneratorClassic
 
                 End If
 
-            Case enHomeMenu.News
+            Case enHomeMenu.LinkEsterni
                 sb.Append("<h3>Collegamenti esterni</h3>")
 
                 sb.AppendLine("<a href=""http://www.portale-sicurezza.example"">")
@@ -1455,7 +1441,7 @@ Public Class clHomeGeneratorClassic
 
         Finally
             ' La pagina si rigenera sul thread della finestra, e solo se e' ancora quella delle news
-            If clThreadSafeCalls.MainForm IsNot Nothing Then clThreadSafeCalls.MainForm.BeginInvoke(New MethodInvoker(Sub() If iPaginaVista = enHomeMenu.Store Then Me.GoToPage(enHomeMenu.Store)))
+            If clThreadSafeCalls.MainForm IsNot Nothing Then clThreadSafeCalls.MainForm.BeginInvoke(New MethodInvoker(Sub() If iPaginaVista = enHomeMenu.News Then Me.GoToPage(enHomeMenu.News)))
 
         End Try
 
@@ -1614,22 +1600,20 @@ Public Class clHomeGeneratorClassic
             Case enHomeMacchina.FascicoloTecnico
                 Dim oData As IDataObject(Of DataSet)
                 Dim oCommand As DataObjectCommand
-                Dim sCommand As String
 
                 sb.Append("<h3>Indice del fascicolo tecnico</h3>")
                 sb.AppendFormat("<p><a href=""{0}"">Modifica</a></p>", CreateURL("FascicoloTecnico", Me.GUIDMacchina, enTipoFinestraLink.Documento))
 
                 oData = factory.Create("FascicoloTecnico")
-                sCommand = "SyncFascicolo"
-                oCommand = New DataObjectCommand(sCommand, Me.GUIDMacchina, "FascicoloTecnico", "Macchina", "Statistiche")
+                oCommand = New DataObjectCommand("SyncFascicolo", Me.GUIDMacchina, "FascicoloTecnico", "Macchina", "Statistiche")
                 oData.Fill(ds, oCommand)
 
                 If ds.FascicoloTecnico.Rows.Count > 0 Then
-                    Dim boNonAdded As Boolean, oStack As New System.Collections.Generic.Stack(Of cemfuDataSet.FascicoloTecnicoRow), sItem As String
-                    Dim iPrevLevel As Integer, iCurrentLevel As Integer
+                    Dim boAdded As Boolean, oStack As New System.Collections.Generic.Stack(Of cemfuDataSet.FascicoloTecnicoRow), sItem As String
+                    Dim iPrevDX As Integer, iCurrentDX As Integer
                     Dim oCurrent As cemfuDataSet.FascicoloTecnicoRow
 
-                    boNonAdded = False
+                    boAdded = False
                     sb.Append("<p>")
                     For Each oRow As cemfuDataSet.FascicoloTecnicoRow In ds.FascicoloTecnico.Rows
                         sItem = ""
@@ -1652,37 +1636,37 @@ Public Class clHomeGeneratorClassic
                         End If
 
                         If sItem <> "" Then
-                            boNonAdded = False
+                            boAdded = False
                             Do
                                 If oStack.Count = 0 Then
                                     oStack.Push(oRow)
                                     sb.AppendLine("<ul>")
                                     sb.AppendFormat("<li>{0}</li>", sItem)
-                                    boNonAdded = True
+                                    boAdded = True
                                 Else
                                     oCurrent = oStack.Peek()
 
-                                    iPrevLevel = 0
-                                    iCurrentLevel = 0
+                                    iPrevDX = 0
+                                    iCurrentDX = 0
                                     If oCurrent.IsNodoDXNull = False Then
-                                        iPrevLevel = oCurrent.NodoDX
+                                        iPrevDX = oCurrent.NodoDX
 
                                     End If
                                     If oRow.IsNodoDXNull = False Then
-                                        iCurrentLevel = oRow.NodoDX
+                                        iCurrentDX = oRow.NodoDX
 
                                     End If
-                                    If iCurrentLevel >= iPrevLevel Then
+                                    If iCurrentDX >= iPrevDX Then
                                         oStack.Pop()
                                         sb.AppendLine("</ul>")
                                     Else
                                         oStack.Push(oRow)
                                         sb.AppendLine("<ul>")
                                         sb.AppendFormat("<li>{0}</li>", sItem)
-                                        boNonAdded = True
+                                        boAdded = True
                                     End If
                                 End If
-                            Loop Until boNonAdded = True
+                            Loop Until boAdded = True
                         End If
                     Next
                     For Each oCurrent In oStack
@@ -1706,7 +1690,7 @@ Public Class clHomeGeneratorClassic
                 sb.Append("<p>Lo stato di avanzamento non è al momento disponibile.</p>")
 
             Case enHomeMacchina.LinkEsterni
-                boResult = priGeneraHTMLPagina(sb, enHomeMenu.News, sPara)
+                boResult = priGeneraHTMLPagina(sb, enHomeMenu.LinkEsterni, sPara)
 
             Case Else
                 sb.Append("<h3>Pagina in costruzione</h3>")
@@ -1785,11 +1769,9 @@ Public Class clHomeGeneratorClassic
             If oScheda Is Nothing Then
                 Dim oData As IDataObject(Of DataSet)
                 Dim oCommand As DataObjectCommand
-                Dim sCommand As String
 
                 oData = factory.Create("docFTASScheda")
-                sCommand = "GetScheda"
-                oCommand = New DataObjectCommand(sCommand, gGUIDScheda, "docFTASScheda", "Statistiche") : oCommand.LoadParameters("docFTASScheda").ClearBeforeFill = False
+                oCommand = New DataObjectCommand("GetScheda", gGUIDScheda, "docFTASScheda", "Statistiche") : oCommand.LoadParameters("docFTASScheda").ClearBeforeFill = False
                 oData.Fill(ds, oCommand)
 
                 oScheda = ds.docFTASScheda.FindByGUID(gGUIDScheda)
