@@ -133,7 +133,7 @@ Public Class MainWindowDataTests
     End Sub
 
     ''' <summary>
-    ''' Another user's authorization (mdiMain.4.vb): a user whose grant is Mai refuses with message 9614,
+    ''' Another user's authorization (mdiMain.Users.vb): a user whose grant is Mai refuses with message 9614,
     ''' the administrator overrides Mai, and 9616 answered Yes passes this time only.
     ''' </summary>
     <Fact>
