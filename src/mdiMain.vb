@@ -89,8 +89,7 @@ Partial Public Class mdiMain
         End If
     End Sub
     Public Sub GoHomeMacchina(ByVal gGUID As Guid)
-        ' Page 0 is passed as the first value of enHomeMacchina.
-        GoHomeMacchina(gGUID, 0)
+        GoHomeMacchina(gGUID, absHomeGenerator.enHomeMacchina.Home)
     End Sub
 
     Public Function BackupDB(Optional ByVal sNomeFile As String = "") As Boolean
@@ -266,13 +265,13 @@ Partial Public Class mdiMain
             Next
         End If
 
-        Dim xsphe As New frmAnimatedForm(lstImages)
-        xsphe.Icon = My.Resources.frmPig
-        xsphe.Left = Pt.X
-        xsphe.Top = Pt.Y
-        xsphe.IncrementX = stepX
-        xsphe.IncrementY = stepY
-        xsphe.Show()
+        Dim frmPig As New frmAnimatedForm(lstImages)
+        frmPig.Icon = My.Resources.frmPig
+        frmPig.Left = Pt.X
+        frmPig.Top = Pt.Y
+        frmPig.IncrementX = stepX
+        frmPig.IncrementY = stepY
+        frmPig.Show()
 
         txtSearch.Focus()
     End Sub
