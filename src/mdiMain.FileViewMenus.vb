@@ -103,8 +103,7 @@ Partial Public Class mdiMain
 
     Private Sub mnuFileBackupDB_Click(sender As System.Object, e As System.EventArgs) Handles mnuFileBackupDB.Click
 
-        Dim bll As Boolean
-        Dim isBLL As Boolean
+        Dim boAutorizzato As Boolean
 
         ' Access rule shared by every guarded File command, keyed here by 145. If the library has
         ' no entry for the id, access is granted without further checks. Otherwise the current
@@ -112,37 +111,36 @@ Partial Public Class mdiMain
         ' global "Admin" GUID. Any other value, or no entry for the user, falls through to the
         ' request below.
         Dim clAuth As clAutorizzazioneUtente = clUtente.LibreriaAutorizzazioni(145)
-        isBLL = clAuth Is Nothing
-        If Not isBLL Then
+        If clAuth IsNot Nothing Then
             Dim clUserAuth As clAutorizzazioneUtente = clUtente.CurrentUser.Autorizzazioni(145)
             If Not clUserAuth Is Nothing Then
                 If clUserAuth.Valore = &HFF Then
-                    bll = True
+                    boAutorizzato = True
                 Else
                     If clUserAuth.Valore = 0 AndAlso clUtente.CurrentUser.UserGUID = BaseApp.Current.GlobalGUID("Admin") Then
-                        bll = True
+                        boAutorizzato = True
                     End If
                 End If
             End If
         Else
-            bll = True
+            boAutorizzato = True
         End If
-        If bll = False Then
+        If Not boAutorizzato Then
             ' Asks for another user's authorization. Both Autorizzato and NecessitaPassword grant
-            ' access. There is no Case Else, so any other result leaves bll False and the command
-            ' does nothing.
+            ' access. There is no Case Else, so any other result leaves boAutorizzato False and the
+            ' command does nothing.
             Dim iAuth As enAutorizzazioneElevata = clUtente.CurrentUser.GetAuthorizationFromAnotherUser(145, clAuth, clUtente.CurrentUser.ToString)
             Select Case iAuth
                 Case enAutorizzazioneElevata.Autorizzato
-                    bll = True
+                    boAutorizzato = True
                 Case enAutorizzazioneElevata.NecessitaPassword
-                    bll = True
+                    boAutorizzato = True
                 Case enAutorizzazioneElevata.NonAutorizzato
-                    bll = False
+                    boAutorizzato = False
             End Select
         End If
 
-        If bll Then
+        If boAutorizzato Then
             ' The first attempt passes an empty path. Only if it fails is a default name with
             ' prefix AUTO and extension BAK built and shown through event 142. The second backup
             ' to that file runs only when Display returns 6.
@@ -159,76 +157,72 @@ Partial Public Class mdiMain
     End Sub
 
     Private Sub mnuFileRestoreDB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileRestoreDB.Click
-        Dim bll As Boolean
-        Dim isBLL As Boolean
+        Dim boAutorizzato As Boolean
 
         Dim clAuth As clAutorizzazioneUtente = clUtente.LibreriaAutorizzazioni(155)
-        isBLL = clAuth Is Nothing
-        If Not isBLL Then
+        If clAuth IsNot Nothing Then
             Dim clUserAuth As clAutorizzazioneUtente = clUtente.CurrentUser.Autorizzazioni(155)
             If Not clUserAuth Is Nothing Then
                 If clUserAuth.Valore = &HFF Then
-                    bll = True
+                    boAutorizzato = True
                 Else
                     If clUserAuth.Valore = 0 AndAlso clUtente.CurrentUser.UserGUID = BaseApp.Current.GlobalGUID("Admin") Then
-                        bll = True
+                        boAutorizzato = True
                     End If
                 End If
             End If
         Else
-            bll = True
+            boAutorizzato = True
         End If
-        If bll = False Then
+        If Not boAutorizzato Then
             Dim iAuth As enAutorizzazioneElevata = clUtente.CurrentUser.GetAuthorizationFromAnotherUser(155, clAuth, clUtente.CurrentUser.ToString)
             Select Case iAuth
                 Case enAutorizzazioneElevata.Autorizzato
-                    bll = True
+                    boAutorizzato = True
                 Case enAutorizzazioneElevata.NecessitaPassword
-                    bll = True
+                    boAutorizzato = True
                 Case enAutorizzazioneElevata.NonAutorizzato
-                    bll = False
+                    boAutorizzato = False
             End Select
         End If
 
-        If bll Then
+        If boAutorizzato Then
             RestoreDB()
         End If
 
     End Sub
 
     Private Sub mnuFileExportMacchina_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileExportMacchina.Click
-        Dim bll As Boolean
-        Dim isBLL As Boolean
+        Dim boAutorizzato As Boolean
 
         Dim clAuth As clAutorizzazioneUtente = clUtente.LibreriaAutorizzazioni(2655)
-        isBLL = clAuth Is Nothing
-        If Not isBLL Then
+        If clAuth IsNot Nothing Then
             Dim clUserAuth As clAutorizzazioneUtente = clUtente.CurrentUser.Autorizzazioni(2655)
             If Not clUserAuth Is Nothing Then
                 If clUserAuth.Valore = &HFF Then
-                    bll = True
+                    boAutorizzato = True
                 Else
                     If clUserAuth.Valore = 0 AndAlso clUtente.CurrentUser.UserGUID = BaseApp.Current.GlobalGUID("Admin") Then
-                        bll = True
+                        boAutorizzato = True
                     End If
                 End If
             End If
         Else
-            bll = True
+            boAutorizzato = True
         End If
-        If bll = False Then
+        If Not boAutorizzato Then
             Dim iAuth As enAutorizzazioneElevata = clUtente.CurrentUser.GetAuthorizationFromAnotherUser(2655, clAuth, clUtente.CurrentUser.ToString)
             Select Case iAuth
                 Case enAutorizzazioneElevata.Autorizzato
-                    bll = True
+                    boAutorizzato = True
                 Case enAutorizzazioneElevata.NecessitaPassword
-                    bll = True
+                    boAutorizzato = True
                 Case enAutorizzazioneElevata.NonAutorizzato
-                    bll = False
+                    boAutorizzato = False
             End Select
         End If
 
-        If bll Then
+        If boAutorizzato Then
             Dim frm As New frmExportMacchina
             Call frm.ShowDialog(Me)
         End If
@@ -236,38 +230,36 @@ Partial Public Class mdiMain
     End Sub
 
     Private Sub mnuFileExportNorma_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileExportNorma.Click
-        Dim bll As Boolean
-        Dim isBLL As Boolean
+        Dim boAutorizzato As Boolean
 
         Dim clAuth As clAutorizzazioneUtente = clUtente.LibreriaAutorizzazioni(2665)
-        isBLL = clAuth Is Nothing
-        If Not isBLL Then
+        If clAuth IsNot Nothing Then
             Dim clUserAuth As clAutorizzazioneUtente = clUtente.CurrentUser.Autorizzazioni(2665)
             If Not clUserAuth Is Nothing Then
                 If clUserAuth.Valore = &HFF Then
-                    bll = True
+                    boAutorizzato = True
                 Else
                     If clUserAuth.Valore = 0 AndAlso clUtente.CurrentUser.UserGUID = BaseApp.Current.GlobalGUID("Admin") Then
-                        bll = True
+                        boAutorizzato = True
                     End If
                 End If
             End If
         Else
-            bll = True
+            boAutorizzato = True
         End If
-        If bll = False Then
+        If Not boAutorizzato Then
             Dim iAuth As enAutorizzazioneElevata = clUtente.CurrentUser.GetAuthorizationFromAnotherUser(2665, clAuth, clUtente.CurrentUser.ToString)
             Select Case iAuth
                 Case enAutorizzazioneElevata.Autorizzato
-                    bll = True
+                    boAutorizzato = True
                 Case enAutorizzazioneElevata.NecessitaPassword
-                    bll = True
+                    boAutorizzato = True
                 Case enAutorizzazioneElevata.NonAutorizzato
-                    bll = False
+                    boAutorizzato = False
             End Select
         End If
 
-        If bll Then
+        If boAutorizzato Then
             Dim frm As New frmExportNorma
             Call frm.ShowDialog(Me)
         End If
@@ -275,38 +267,36 @@ Partial Public Class mdiMain
     End Sub
 
     Private Sub mnuFileExportCollection_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileExportCollection.Click
-        Dim bll As Boolean
-        Dim isBLL As Boolean
+        Dim boAutorizzato As Boolean
 
         Dim clAuth As clAutorizzazioneUtente = clUtente.LibreriaAutorizzazioni(12975)
-        isBLL = clAuth Is Nothing
-        If Not isBLL Then
+        If clAuth IsNot Nothing Then
             Dim clUserAuth As clAutorizzazioneUtente = clUtente.CurrentUser.Autorizzazioni(12975)
             If Not clUserAuth Is Nothing Then
                 If clUserAuth.Valore = &HFF Then
-                    bll = True
+                    boAutorizzato = True
                 Else
                     If clUserAuth.Valore = 0 AndAlso clUtente.CurrentUser.UserGUID = BaseApp.Current.GlobalGUID("Admin") Then
-                        bll = True
+                        boAutorizzato = True
                     End If
                 End If
             End If
         Else
-            bll = True
+            boAutorizzato = True
         End If
-        If bll = False Then
+        If Not boAutorizzato Then
             Dim iAuth As enAutorizzazioneElevata = clUtente.CurrentUser.GetAuthorizationFromAnotherUser(12975, clAuth, clUtente.CurrentUser.ToString)
             Select Case iAuth
                 Case enAutorizzazioneElevata.Autorizzato
-                    bll = True
+                    boAutorizzato = True
                 Case enAutorizzazioneElevata.NecessitaPassword
-                    bll = True
+                    boAutorizzato = True
                 Case enAutorizzazioneElevata.NonAutorizzato
-                    bll = False
+                    boAutorizzato = False
             End Select
         End If
 
-        If bll Then
+        If boAutorizzato Then
             Dim frm As New frmExportRaccolta
             Call frm.ShowDialog(Me)
         End If
@@ -314,40 +304,38 @@ Partial Public Class mdiMain
     End Sub
 
     Private Sub mnuFileImportMacchina_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileImportMacchina.Click
-        Dim bll As Boolean
-        Dim isBLL As Boolean
+        Dim boAutorizzato As Boolean
 
         Dim frm2 As System.Windows.Forms.Form
 
         Dim clAuth As clAutorizzazioneUtente = clUtente.LibreriaAutorizzazioni(2755)
-        isBLL = clAuth Is Nothing
-        If Not isBLL Then
+        If clAuth IsNot Nothing Then
             Dim clUserAuth As clAutorizzazioneUtente = clUtente.CurrentUser.Autorizzazioni(2755)
             If Not clUserAuth Is Nothing Then
                 If clUserAuth.Valore = &HFF Then
-                    bll = True
+                    boAutorizzato = True
                 Else
                     If clUserAuth.Valore = 0 AndAlso clUtente.CurrentUser.UserGUID = BaseApp.Current.GlobalGUID("Admin") Then
-                        bll = True
+                        boAutorizzato = True
                     End If
                 End If
             End If
         Else
-            bll = True
+            boAutorizzato = True
         End If
-        If bll = False Then
+        If Not boAutorizzato Then
             Dim iAuth As enAutorizzazioneElevata = clUtente.CurrentUser.GetAuthorizationFromAnotherUser(2755, clAuth, clUtente.CurrentUser.ToString)
             Select Case iAuth
                 Case enAutorizzazioneElevata.Autorizzato
-                    bll = True
+                    boAutorizzato = True
                 Case enAutorizzazioneElevata.NecessitaPassword
-                    bll = True
+                    boAutorizzato = True
                 Case enAutorizzazioneElevata.NonAutorizzato
-                    bll = False
+                    boAutorizzato = False
             End Select
         End If
 
-        If bll Then
+        If boAutorizzato Then
             ' Import runs only with no MDI children open. If event 2703 is not generated or not
             ' confirmed with 1, the children stay open and the check below skips the import
             ' without further notice.
@@ -395,40 +383,38 @@ Partial Public Class mdiMain
     End Sub
 
     Private Sub mnuFileImportNorma_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileImportNorma.Click
-        Dim bll As Boolean
-        Dim isBLL As Boolean
+        Dim boAutorizzato As Boolean
 
         Dim frm2 As System.Windows.Forms.Form
 
         Dim clAuth As clAutorizzazioneUtente = clUtente.LibreriaAutorizzazioni(2765)
-        isBLL = clAuth Is Nothing
-        If Not isBLL Then
+        If clAuth IsNot Nothing Then
             Dim clUserAuth As clAutorizzazioneUtente = clUtente.CurrentUser.Autorizzazioni(2765)
             If Not clUserAuth Is Nothing Then
                 If clUserAuth.Valore = &HFF Then
-                    bll = True
+                    boAutorizzato = True
                 Else
                     If clUserAuth.Valore = 0 AndAlso clUtente.CurrentUser.UserGUID = BaseApp.Current.GlobalGUID("Admin") Then
-                        bll = True
+                        boAutorizzato = True
                     End If
                 End If
             End If
         Else
-            bll = True
+            boAutorizzato = True
         End If
-        If bll = False Then
+        If Not boAutorizzato Then
             Dim iAuth As enAutorizzazioneElevata = clUtente.CurrentUser.GetAuthorizationFromAnotherUser(2765, clAuth, clUtente.CurrentUser.ToString)
             Select Case iAuth
                 Case enAutorizzazioneElevata.Autorizzato
-                    bll = True
+                    boAutorizzato = True
                 Case enAutorizzazioneElevata.NecessitaPassword
-                    bll = True
+                    boAutorizzato = True
                 Case enAutorizzazioneElevata.NonAutorizzato
-                    bll = False
+                    boAutorizzato = False
             End Select
         End If
 
-        If bll Then
+        If boAutorizzato Then
             If MdiChildren.Length > 0 Then
                 'una norma è aperta e può essere modificata,
                 'scelgo se procedere alla importazione e permettere la chiusura automatica
@@ -469,42 +455,40 @@ Partial Public Class mdiMain
     End Sub
 
     Private Sub mnuFileImportCollection_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileImportCollection.Click
-        Dim bll As Boolean
-        Dim isBLL As Boolean
+        Dim boAutorizzato As Boolean
 
         Dim frm2 As System.Windows.Forms.Form
 
         ' Guarded by the same id, 12975, as the collection export, so one permission covers both
         ' directions.
         Dim clAuth As clAutorizzazioneUtente = clUtente.LibreriaAutorizzazioni(12975)
-        isBLL = clAuth Is Nothing
-        If Not isBLL Then
+        If clAuth IsNot Nothing Then
             Dim clUserAuth As clAutorizzazioneUtente = clUtente.CurrentUser.Autorizzazioni(12975)
             If Not clUserAuth Is Nothing Then
                 If clUserAuth.Valore = &HFF Then
-                    bll = True
+                    boAutorizzato = True
                 Else
                     If clUserAuth.Valore = 0 AndAlso clUtente.CurrentUser.UserGUID = BaseApp.Current.GlobalGUID("Admin") Then
-                        bll = True
+                        boAutorizzato = True
                     End If
                 End If
             End If
         Else
-            bll = True
+            boAutorizzato = True
         End If
-        If bll = False Then
+        If Not boAutorizzato Then
             Dim iAuth As enAutorizzazioneElevata = clUtente.CurrentUser.GetAuthorizationFromAnotherUser(12975, clAuth, clUtente.CurrentUser.ToString)
             Select Case iAuth
                 Case enAutorizzazioneElevata.Autorizzato
-                    bll = True
+                    boAutorizzato = True
                 Case enAutorizzazioneElevata.NecessitaPassword
-                    bll = True
+                    boAutorizzato = True
                 Case enAutorizzazioneElevata.NonAutorizzato
-                    bll = False
+                    boAutorizzato = False
             End Select
         End If
 
-        If bll Then
+        If boAutorizzato Then
             If MdiChildren.Length > 0 Then
                 'una norma è aperta e può essere modificata,
                 'scelgo se procedere alla importazione e permettere la chiusura automatica
