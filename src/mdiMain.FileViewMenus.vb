@@ -143,13 +143,13 @@ Partial Public Class mdiMain
         If boAutorizzato Then
             ' The first attempt passes an empty path. Only if it fails is a default name with
             ' prefix AUTO and extension BAK built and shown through event 142. The second backup
-            ' to that file runs only when Display returns 6.
+            ' to that file runs only when Display returns Yes.
             If BackupDB("") Then
                 'tutto ok
             Else
                 Dim sFile As String = BaseApp.GetDefaultFileName("AUTO", "BAK")
                 App.BaseApp.Current.EventMan.Generate(142, {sFile})
-                If (App.BaseApp.Current.EventMan.Display = 6) Then BackupDB(sFile)
+                If (App.BaseApp.Current.EventMan.Display = clEvent.MsgBoxResult.Yes) Then BackupDB(sFile)
             End If
         End If
 
@@ -337,7 +337,7 @@ Partial Public Class mdiMain
 
         If boAutorizzato Then
             ' Import runs only with no MDI children open. If event 2703 is not generated or not
-            ' confirmed with 1, the children stay open and the check below skips the import
+            ' confirmed with Ok, the children stay open and the check below skips the import
             ' without further notice.
             If MdiChildren.Length > 0 Then
                 'una macchina è aperta e può essere modificata,
@@ -345,7 +345,7 @@ Partial Public Class mdiMain
                 '  ATTENZIONE: ISTANZA ESISTENTE
                 If App.BaseApp.Current.EventMan.Generate(2703) Then
                     'chiede conferma sulla chiusura
-                    If App.BaseApp.Current.EventMan.Display = 1 Then
+                    If App.BaseApp.Current.EventMan.Display = clEvent.MsgBoxResult.Ok Then
                         ' MdiChildren returns a new array on each read, so closing forms inside
                         ' the loop does not disturb the iteration. A child that cancels its own
                         ' closing stays open and still blocks the import.
@@ -421,7 +421,7 @@ Partial Public Class mdiMain
                 '  ATTENZIONE: ISTANZA ESISTENTE
                 If App.BaseApp.Current.EventMan.Generate(2703) Then
                     'chiede conferma sulla chiusura
-                    If App.BaseApp.Current.EventMan.Display = 1 Then
+                    If App.BaseApp.Current.EventMan.Display = clEvent.MsgBoxResult.Ok Then
                         For Each frm2 In MdiChildren
                             frm2.Close()
                         Next
@@ -495,7 +495,7 @@ Partial Public Class mdiMain
                 '  ATTENZIONE: ISTANZA ESISTENTE
                 If App.BaseApp.Current.EventMan.Generate(2703) Then
                     'chiede conferma sulla chiusura
-                    If App.BaseApp.Current.EventMan.Display = 1 Then
+                    If App.BaseApp.Current.EventMan.Display = clEvent.MsgBoxResult.Ok Then
                         For Each frm2 In MdiChildren
                             frm2.Close()
                         Next
