@@ -39,10 +39,10 @@ Partial Public Class mdiMain
             If ActiveMdiChild IsNot Nothing Then
                 ' A child's strips are found by having the same Name as the main bars. A child
                 ' without such a control simply gets no merge for that bar.
-                Dim nIndex As Integer = ActiveMdiChild.Controls.IndexOfKey(Me.barMain.Name)
-                Dim nIndex2 As Integer = ActiveMdiChild.Controls.IndexOfKey(Me.barStatus.Name)
-                If nIndex >= 0 Then ToolStripManager.Merge(CType(ActiveMdiChild.Controls(nIndex), ToolStrip), Me.barMain)
-                If nIndex2 >= 0 Then ToolStripManager.Merge(CType(ActiveMdiChild.Controls(nIndex2), ToolStrip), Me.barStatus)
+                Dim nIndexMain As Integer = ActiveMdiChild.Controls.IndexOfKey(Me.barMain.Name)
+                Dim nIndexStatus As Integer = ActiveMdiChild.Controls.IndexOfKey(Me.barStatus.Name)
+                If nIndexMain >= 0 Then ToolStripManager.Merge(CType(ActiveMdiChild.Controls(nIndexMain), ToolStrip), Me.barMain)
+                If nIndexStatus >= 0 Then ToolStripManager.Merge(CType(ActiveMdiChild.Controls(nIndexStatus), ToolStrip), Me.barStatus)
             End If
             ' Clears the status text on every activation, so a message from the previous child
             ' does not remain.
@@ -83,11 +83,11 @@ Partial Public Class mdiMain
 
         ' Only frmDoc children marked as modified are saved. A failed UpdateItem shows the pending
         ' event. An exception is shown per form, and the remaining forms are still saved.
-        For Each Form As System.Windows.Forms.Form In Me.MdiChildren
-            If TypeOf Form Is frmDoc Then
+        For Each frmChild As System.Windows.Forms.Form In Me.MdiChildren
+            If TypeOf frmChild Is frmDoc Then
                 Try
                     'sono sicuro del cast
-                    With CType(Form, frmDoc)
+                    With CType(frmChild, frmDoc)
                         If .isModi Then
                             If Not (.UpdateItem) Then App.BaseApp.Current.EventMan.Display()
                         End If
@@ -306,7 +306,7 @@ Partial Public Class mdiMain
     Private Sub mnuFileImportMacchina_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileImportMacchina.Click
         Dim boAutorizzato As Boolean
 
-        Dim frm2 As System.Windows.Forms.Form
+        Dim frmChild As System.Windows.Forms.Form
 
         Dim clAuth As clAutorizzazioneUtente = clUtente.LibreriaAutorizzazioni(2755)
         If clAuth IsNot Nothing Then
@@ -349,8 +349,8 @@ Partial Public Class mdiMain
                         ' MdiChildren returns a new array on each read, so closing forms inside
                         ' the loop does not disturb the iteration. A child that cancels its own
                         ' closing stays open and still blocks the import.
-                        For Each frm2 In MdiChildren
-                            frm2.Close()
+                        For Each frmChild In MdiChildren
+                            frmChild.Close()
                         Next
                     End If
                 End If
@@ -385,7 +385,7 @@ Partial Public Class mdiMain
     Private Sub mnuFileImportNorma_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileImportNorma.Click
         Dim boAutorizzato As Boolean
 
-        Dim frm2 As System.Windows.Forms.Form
+        Dim frmChild As System.Windows.Forms.Form
 
         Dim clAuth As clAutorizzazioneUtente = clUtente.LibreriaAutorizzazioni(2765)
         If clAuth IsNot Nothing Then
@@ -422,8 +422,8 @@ Partial Public Class mdiMain
                 If App.BaseApp.Current.EventMan.Generate(2703) Then
                     'chiede conferma sulla chiusura
                     If App.BaseApp.Current.EventMan.Display = clEvent.MsgBoxResult.Ok Then
-                        For Each frm2 In MdiChildren
-                            frm2.Close()
+                        For Each frmChild In MdiChildren
+                            frmChild.Close()
                         Next
                     End If
                 End If
@@ -457,7 +457,7 @@ Partial Public Class mdiMain
     Private Sub mnuFileImportCollection_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileImportCollection.Click
         Dim boAutorizzato As Boolean
 
-        Dim frm2 As System.Windows.Forms.Form
+        Dim frmChild As System.Windows.Forms.Form
 
         ' Guarded by the same id, 12975, as the collection export, so one permission covers both
         ' directions.
@@ -496,8 +496,8 @@ Partial Public Class mdiMain
                 If App.BaseApp.Current.EventMan.Generate(2703) Then
                     'chiede conferma sulla chiusura
                     If App.BaseApp.Current.EventMan.Display = clEvent.MsgBoxResult.Ok Then
-                        For Each frm2 In MdiChildren
-                            frm2.Close()
+                        For Each frmChild In MdiChildren
+                            frmChild.Close()
                         Next
                     End If
                 End If
@@ -661,7 +661,7 @@ Partial Public Class mdiMain
 
 
         'Lista Temi da Config.Temi.xml dei temi disponibili
-        Dim m_oList As List(Of String) = CType(App.BaseApp.Current.ThemeMan.GetThemeList, List(Of String))
+        Dim lstTemi As List(Of String) = App.BaseApp.Current.ThemeMan.GetThemeList
 
         'Temi caricato dalle impostazioni REG dell'utente 
         sThemePref = clUtente.CurrentUser.Configurazione("CEM447.ThemeManager.Custom.Theme")
@@ -686,27 +686,27 @@ Partial Public Class mdiMain
                     ' An item without a Tag stands for the default theme. It is checked only when
                     ' neither a user preference nor a framework setting exists.
                     Dim sTag As String = If(.Tag Is Nothing, String.Empty, .Tag.ToString)
-                    Dim b As Boolean = False
+                    Dim boChecked As Boolean = False
                     If String.IsNullOrEmpty(sTag) Then
-                        b = String.IsNullOrEmpty(sThemePref)
+                        boChecked = String.IsNullOrEmpty(sThemePref)
                     Else
                         ' Removing a matched name keeps the loop below from adding a second item
                         ' for a theme that already has one.
-                        If m_oList.Contains(sTag) Then
-                            m_oList.Remove(sTag)
-                            b = (sThemePref = sTag)
+                        If lstTemi.Contains(sTag) Then
+                            lstTemi.Remove(sTag)
+                            boChecked = (sThemePref = sTag)
                         Else
                             ' This tag stays visible even when the theme list does not contain it.
                             ' Any other tagged item missing from the list is hidden, not removed.
                             If sTag = "Redmond2007" Then
                                 'lascialo
-                                b = (sThemePref = sTag)
+                                boChecked = (sThemePref = sTag)
                             Else
                                 .Visible = False
                             End If
                         End If
                     End If
-                    .Checked = b
+                    .Checked = boChecked
                 End With
             End If
         Next
@@ -716,7 +716,7 @@ Partial Public Class mdiMain
         ' are each inserted at index 0, so they appear in reverse order above the existing items.
         ' Names after it are appended at the end. Example: A, B, -, C gives B, A, existing items,
         ' C.
-        For Each sName As String In m_oList
+        For Each sName As String In lstTemi
             If sName = "-" Then
                 bInserisciSeparatore = False
             Else
