@@ -124,11 +124,11 @@ Partial Public Class mdiMain
 #Region " Menu Utensili "
 
 	Private Sub mnuToolProSocieta_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuToolProSocieta.Click
-		Dim q As Guid = BaseApp.Current.GlobalGUID("Societa")
+		Dim gSocieta As Guid = BaseApp.Current.GlobalGUID("Societa")
 		' An empty Guid means no global company is set, so nothing is opened.
-		If q <> Guid.Empty Then
+		If gSocieta <> Guid.Empty Then
 
-			Dim aProArgs As New OpenProFormEventArgs("Societa", q)
+			Dim aProArgs As New OpenProFormEventArgs("Societa", gSocieta)
 			WinMan.Current.OpenPRO(aProArgs)
 		End If
 	End Sub
@@ -349,12 +349,12 @@ Partial Public Class mdiMain
 
 	Private Sub mnuSearchAll_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles mnuSearchAll.CheckedChanged
 		Dim ischecked As Boolean = mnuSearchAll.CheckState = CheckState.Checked
-		Dim o As ToolStripItem
-		For Each o In mnuSearchOptions.DropDownItems
+		Dim tsItem As ToolStripItem
+		For Each tsItem In mnuSearchOptions.DropDownItems
 			' Only items named mnuSearchIn... are touched; while "all" is checked they are
 			' disabled.
-			If o.Name.StartsWith("mnuSearchIn") Then
-				o.Enabled = Not ischecked
+			If tsItem.Name.StartsWith("mnuSearchIn") Then
+				tsItem.Enabled = Not ischecked
 			End If
 		Next
 	End Sub

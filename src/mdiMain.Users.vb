@@ -487,14 +487,14 @@ Partial Public Class mdiMain
                         End If
 
                         'Serve caso #1
-                        For Each mMicroWin As Form In Me.MdiChildren
+                        For Each mChild As Form In Me.MdiChildren
 
                             ' Children the new user may not open are closed. The wait window is
                             ' closed first.
-                            If Not WinMan.Current.CheckAuthorization(mMicroWin) Then
+                            If Not WinMan.Current.CheckAuthorization(mChild) Then
 
                                 Jallavik.Framework.App.frmLoadingWaitWin.CloseForm()
-                                If mMicroWin IsNot Nothing Then mMicroWin.Close()
+                                If mChild IsNot Nothing Then mChild.Close()
 
                             End If
 
