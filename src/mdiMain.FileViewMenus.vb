@@ -39,10 +39,10 @@ Partial Public Class mdiMain
             If ActiveMdiChild IsNot Nothing Then
                 ' A child's strips are found by having the same Name as the main bars. A child
                 ' without such a control simply gets no merge for that bar.
-                Dim nIndex As Integer = ActiveMdiChild.Controls.IndexOfKey(Me.barMain.Name)
-                Dim nIndex2 As Integer = ActiveMdiChild.Controls.IndexOfKey(Me.barStatus.Name)
-                If nIndex >= 0 Then ToolStripManager.Merge(CType(ActiveMdiChild.Controls(nIndex), ToolStrip), Me.barMain)
-                If nIndex2 >= 0 Then ToolStripManager.Merge(CType(ActiveMdiChild.Controls(nIndex2), ToolStrip), Me.barStatus)
+                Dim nIndexMain As Integer = ActiveMdiChild.Controls.IndexOfKey(Me.barMain.Name)
+                Dim nIndexStatus As Integer = ActiveMdiChild.Controls.IndexOfKey(Me.barStatus.Name)
+                If nIndexMain >= 0 Then ToolStripManager.Merge(CType(ActiveMdiChild.Controls(nIndexMain), ToolStrip), Me.barMain)
+                If nIndexStatus >= 0 Then ToolStripManager.Merge(CType(ActiveMdiChild.Controls(nIndexStatus), ToolStrip), Me.barStatus)
             End If
             ' Clears the status text on every activation, so a message from the previous child
             ' does not remain.
@@ -83,11 +83,11 @@ Partial Public Class mdiMain
 
         ' Only frmDoc children marked as modified are saved. A failed UpdateItem shows the pending
         ' event. An exception is shown per form, and the remaining forms are still saved.
-        For Each Form As System.Windows.Forms.Form In Me.MdiChildren
-            If TypeOf Form Is frmDoc Then
+        For Each frmChild As System.Windows.Forms.Form In Me.MdiChildren
+            If TypeOf frmChild Is frmDoc Then
                 Try
                     'sono sicuro del cast
-                    With CType(Form, frmDoc)
+                    With CType(frmChild, frmDoc)
                         If .isModi Then
                             If Not (.UpdateItem) Then App.BaseApp.Current.EventMan.Display()
                         End If
@@ -103,8 +103,7 @@ Partial Public Class mdiMain
 
     Private Sub mnuFileBackupDB_Click(sender As System.Object, e As System.EventArgs) Handles mnuFileBackupDB.Click
 
-        Dim bll As Boolean
-        Dim isBLL As Boolean
+        Dim boAutorizzato As Boolean
 
         ' Access rule shared by every guarded File command, keyed here by 145. If the library has
         ' no entry for the id, access is granted without further checks. Otherwise the current
@@ -112,46 +111,45 @@ Partial Public Class mdiMain
         ' global "Admin" GUID. Any other value, or no entry for the user, falls through to the
         ' request below.
         Dim clAuth As clAutorizzazioneUtente = clUtente.LibreriaAutorizzazioni(145)
-        isBLL = clAuth Is Nothing
-        If Not isBLL Then
+        If clAuth IsNot Nothing Then
             Dim clUserAuth As clAutorizzazioneUtente = clUtente.CurrentUser.Autorizzazioni(145)
             If Not clUserAuth Is Nothing Then
                 If clUserAuth.Valore = &HFF Then
-                    bll = True
+                    boAutorizzato = True
                 Else
                     If clUserAuth.Valore = 0 AndAlso clUtente.CurrentUser.UserGUID = BaseApp.Current.GlobalGUID("Admin") Then
-                        bll = True
+                        boAutorizzato = True
                     End If
                 End If
             End If
         Else
-            bll = True
+            boAutorizzato = True
         End If
-        If bll = False Then
+        If Not boAutorizzato Then
             ' Asks for another user's authorization. Both Autorizzato and NecessitaPassword grant
-            ' access. There is no Case Else, so any other result leaves bll False and the command
-            ' does nothing.
+            ' access. There is no Case Else, so any other result leaves boAutorizzato False and the
+            ' command does nothing.
             Dim iAuth As enAutorizzazioneElevata = clUtente.CurrentUser.GetAuthorizationFromAnotherUser(145, clAuth, clUtente.CurrentUser.ToString)
             Select Case iAuth
                 Case enAutorizzazioneElevata.Autorizzato
-                    bll = True
+                    boAutorizzato = True
                 Case enAutorizzazioneElevata.NecessitaPassword
-                    bll = True
+                    boAutorizzato = True
                 Case enAutorizzazioneElevata.NonAutorizzato
-                    bll = False
+                    boAutorizzato = False
             End Select
         End If
 
-        If bll Then
+        If boAutorizzato Then
             ' The first attempt passes an empty path. Only if it fails is a default name with
             ' prefix AUTO and extension BAK built and shown through event 142. The second backup
-            ' to that file runs only when Display returns 6.
+            ' to that file runs only when Display returns Yes.
             If BackupDB("") Then
                 'tutto ok
             Else
                 Dim sFile As String = BaseApp.GetDefaultFileName("AUTO", "BAK")
                 App.BaseApp.Current.EventMan.Generate(142, {sFile})
-                If (App.BaseApp.Current.EventMan.Display = 6) Then BackupDB(sFile)
+                If (App.BaseApp.Current.EventMan.Display = clEvent.MsgBoxResult.Yes) Then BackupDB(sFile)
             End If
         End If
 
@@ -159,76 +157,72 @@ Partial Public Class mdiMain
     End Sub
 
     Private Sub mnuFileRestoreDB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileRestoreDB.Click
-        Dim bll As Boolean
-        Dim isBLL As Boolean
+        Dim boAutorizzato As Boolean
 
         Dim clAuth As clAutorizzazioneUtente = clUtente.LibreriaAutorizzazioni(155)
-        isBLL = clAuth Is Nothing
-        If Not isBLL Then
+        If clAuth IsNot Nothing Then
             Dim clUserAuth As clAutorizzazioneUtente = clUtente.CurrentUser.Autorizzazioni(155)
             If Not clUserAuth Is Nothing Then
                 If clUserAuth.Valore = &HFF Then
-                    bll = True
+                    boAutorizzato = True
                 Else
                     If clUserAuth.Valore = 0 AndAlso clUtente.CurrentUser.UserGUID = BaseApp.Current.GlobalGUID("Admin") Then
-                        bll = True
+                        boAutorizzato = True
                     End If
                 End If
             End If
         Else
-            bll = True
+            boAutorizzato = True
         End If
-        If bll = False Then
+        If Not boAutorizzato Then
             Dim iAuth As enAutorizzazioneElevata = clUtente.CurrentUser.GetAuthorizationFromAnotherUser(155, clAuth, clUtente.CurrentUser.ToString)
             Select Case iAuth
                 Case enAutorizzazioneElevata.Autorizzato
-                    bll = True
+                    boAutorizzato = True
                 Case enAutorizzazioneElevata.NecessitaPassword
-                    bll = True
+                    boAutorizzato = True
                 Case enAutorizzazioneElevata.NonAutorizzato
-                    bll = False
+                    boAutorizzato = False
             End Select
         End If
 
-        If bll Then
+        If boAutorizzato Then
             RestoreDB()
         End If
 
     End Sub
 
     Private Sub mnuFileExportMacchina_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileExportMacchina.Click
-        Dim bll As Boolean
-        Dim isBLL As Boolean
+        Dim boAutorizzato As Boolean
 
         Dim clAuth As clAutorizzazioneUtente = clUtente.LibreriaAutorizzazioni(2655)
-        isBLL = clAuth Is Nothing
-        If Not isBLL Then
+        If clAuth IsNot Nothing Then
             Dim clUserAuth As clAutorizzazioneUtente = clUtente.CurrentUser.Autorizzazioni(2655)
             If Not clUserAuth Is Nothing Then
                 If clUserAuth.Valore = &HFF Then
-                    bll = True
+                    boAutorizzato = True
                 Else
                     If clUserAuth.Valore = 0 AndAlso clUtente.CurrentUser.UserGUID = BaseApp.Current.GlobalGUID("Admin") Then
-                        bll = True
+                        boAutorizzato = True
                     End If
                 End If
             End If
         Else
-            bll = True
+            boAutorizzato = True
         End If
-        If bll = False Then
+        If Not boAutorizzato Then
             Dim iAuth As enAutorizzazioneElevata = clUtente.CurrentUser.GetAuthorizationFromAnotherUser(2655, clAuth, clUtente.CurrentUser.ToString)
             Select Case iAuth
                 Case enAutorizzazioneElevata.Autorizzato
-                    bll = True
+                    boAutorizzato = True
                 Case enAutorizzazioneElevata.NecessitaPassword
-                    bll = True
+                    boAutorizzato = True
                 Case enAutorizzazioneElevata.NonAutorizzato
-                    bll = False
+                    boAutorizzato = False
             End Select
         End If
 
-        If bll Then
+        If boAutorizzato Then
             Dim frm As New frmExportMacchina
             Call frm.ShowDialog(Me)
         End If
@@ -236,38 +230,36 @@ Partial Public Class mdiMain
     End Sub
 
     Private Sub mnuFileExportNorma_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileExportNorma.Click
-        Dim bll As Boolean
-        Dim isBLL As Boolean
+        Dim boAutorizzato As Boolean
 
         Dim clAuth As clAutorizzazioneUtente = clUtente.LibreriaAutorizzazioni(2665)
-        isBLL = clAuth Is Nothing
-        If Not isBLL Then
+        If clAuth IsNot Nothing Then
             Dim clUserAuth As clAutorizzazioneUtente = clUtente.CurrentUser.Autorizzazioni(2665)
             If Not clUserAuth Is Nothing Then
                 If clUserAuth.Valore = &HFF Then
-                    bll = True
+                    boAutorizzato = True
                 Else
                     If clUserAuth.Valore = 0 AndAlso clUtente.CurrentUser.UserGUID = BaseApp.Current.GlobalGUID("Admin") Then
-                        bll = True
+                        boAutorizzato = True
                     End If
                 End If
             End If
         Else
-            bll = True
+            boAutorizzato = True
         End If
-        If bll = False Then
+        If Not boAutorizzato Then
             Dim iAuth As enAutorizzazioneElevata = clUtente.CurrentUser.GetAuthorizationFromAnotherUser(2665, clAuth, clUtente.CurrentUser.ToString)
             Select Case iAuth
                 Case enAutorizzazioneElevata.Autorizzato
-                    bll = True
+                    boAutorizzato = True
                 Case enAutorizzazioneElevata.NecessitaPassword
-                    bll = True
+                    boAutorizzato = True
                 Case enAutorizzazioneElevata.NonAutorizzato
-                    bll = False
+                    boAutorizzato = False
             End Select
         End If
 
-        If bll Then
+        If boAutorizzato Then
             Dim frm As New frmExportNorma
             Call frm.ShowDialog(Me)
         End If
@@ -275,38 +267,36 @@ Partial Public Class mdiMain
     End Sub
 
     Private Sub mnuFileExportCollection_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileExportCollection.Click
-        Dim bll As Boolean
-        Dim isBLL As Boolean
+        Dim boAutorizzato As Boolean
 
         Dim clAuth As clAutorizzazioneUtente = clUtente.LibreriaAutorizzazioni(12975)
-        isBLL = clAuth Is Nothing
-        If Not isBLL Then
+        If clAuth IsNot Nothing Then
             Dim clUserAuth As clAutorizzazioneUtente = clUtente.CurrentUser.Autorizzazioni(12975)
             If Not clUserAuth Is Nothing Then
                 If clUserAuth.Valore = &HFF Then
-                    bll = True
+                    boAutorizzato = True
                 Else
                     If clUserAuth.Valore = 0 AndAlso clUtente.CurrentUser.UserGUID = BaseApp.Current.GlobalGUID("Admin") Then
-                        bll = True
+                        boAutorizzato = True
                     End If
                 End If
             End If
         Else
-            bll = True
+            boAutorizzato = True
         End If
-        If bll = False Then
+        If Not boAutorizzato Then
             Dim iAuth As enAutorizzazioneElevata = clUtente.CurrentUser.GetAuthorizationFromAnotherUser(12975, clAuth, clUtente.CurrentUser.ToString)
             Select Case iAuth
                 Case enAutorizzazioneElevata.Autorizzato
-                    bll = True
+                    boAutorizzato = True
                 Case enAutorizzazioneElevata.NecessitaPassword
-                    bll = True
+                    boAutorizzato = True
                 Case enAutorizzazioneElevata.NonAutorizzato
-                    bll = False
+                    boAutorizzato = False
             End Select
         End If
 
-        If bll Then
+        If boAutorizzato Then
             Dim frm As New frmExportRaccolta
             Call frm.ShowDialog(Me)
         End If
@@ -314,42 +304,40 @@ Partial Public Class mdiMain
     End Sub
 
     Private Sub mnuFileImportMacchina_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileImportMacchina.Click
-        Dim bll As Boolean
-        Dim isBLL As Boolean
+        Dim boAutorizzato As Boolean
 
-        Dim frm2 As System.Windows.Forms.Form
+        Dim frmChild As System.Windows.Forms.Form
 
         Dim clAuth As clAutorizzazioneUtente = clUtente.LibreriaAutorizzazioni(2755)
-        isBLL = clAuth Is Nothing
-        If Not isBLL Then
+        If clAuth IsNot Nothing Then
             Dim clUserAuth As clAutorizzazioneUtente = clUtente.CurrentUser.Autorizzazioni(2755)
             If Not clUserAuth Is Nothing Then
                 If clUserAuth.Valore = &HFF Then
-                    bll = True
+                    boAutorizzato = True
                 Else
                     If clUserAuth.Valore = 0 AndAlso clUtente.CurrentUser.UserGUID = BaseApp.Current.GlobalGUID("Admin") Then
-                        bll = True
+                        boAutorizzato = True
                     End If
                 End If
             End If
         Else
-            bll = True
+            boAutorizzato = True
         End If
-        If bll = False Then
+        If Not boAutorizzato Then
             Dim iAuth As enAutorizzazioneElevata = clUtente.CurrentUser.GetAuthorizationFromAnotherUser(2755, clAuth, clUtente.CurrentUser.ToString)
             Select Case iAuth
                 Case enAutorizzazioneElevata.Autorizzato
-                    bll = True
+                    boAutorizzato = True
                 Case enAutorizzazioneElevata.NecessitaPassword
-                    bll = True
+                    boAutorizzato = True
                 Case enAutorizzazioneElevata.NonAutorizzato
-                    bll = False
+                    boAutorizzato = False
             End Select
         End If
 
-        If bll Then
+        If boAutorizzato Then
             ' Import runs only with no MDI children open. If event 2703 is not generated or not
-            ' confirmed with 1, the children stay open and the check below skips the import
+            ' confirmed with Ok, the children stay open and the check below skips the import
             ' without further notice.
             If MdiChildren.Length > 0 Then
                 'una macchina è aperta e può essere modificata,
@@ -357,12 +345,12 @@ Partial Public Class mdiMain
                 '  ATTENZIONE: ISTANZA ESISTENTE
                 If App.BaseApp.Current.EventMan.Generate(2703) Then
                     'chiede conferma sulla chiusura
-                    If App.BaseApp.Current.EventMan.Display = 1 Then
+                    If App.BaseApp.Current.EventMan.Display = clEvent.MsgBoxResult.Ok Then
                         ' MdiChildren returns a new array on each read, so closing forms inside
                         ' the loop does not disturb the iteration. A child that cancels its own
                         ' closing stays open and still blocks the import.
-                        For Each frm2 In MdiChildren
-                            frm2.Close()
+                        For Each frmChild In MdiChildren
+                            frmChild.Close()
                         Next
                     End If
                 End If
@@ -395,49 +383,47 @@ Partial Public Class mdiMain
     End Sub
 
     Private Sub mnuFileImportNorma_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileImportNorma.Click
-        Dim bll As Boolean
-        Dim isBLL As Boolean
+        Dim boAutorizzato As Boolean
 
-        Dim frm2 As System.Windows.Forms.Form
+        Dim frmChild As System.Windows.Forms.Form
 
         Dim clAuth As clAutorizzazioneUtente = clUtente.LibreriaAutorizzazioni(2765)
-        isBLL = clAuth Is Nothing
-        If Not isBLL Then
+        If clAuth IsNot Nothing Then
             Dim clUserAuth As clAutorizzazioneUtente = clUtente.CurrentUser.Autorizzazioni(2765)
             If Not clUserAuth Is Nothing Then
                 If clUserAuth.Valore = &HFF Then
-                    bll = True
+                    boAutorizzato = True
                 Else
                     If clUserAuth.Valore = 0 AndAlso clUtente.CurrentUser.UserGUID = BaseApp.Current.GlobalGUID("Admin") Then
-                        bll = True
+                        boAutorizzato = True
                     End If
                 End If
             End If
         Else
-            bll = True
+            boAutorizzato = True
         End If
-        If bll = False Then
+        If Not boAutorizzato Then
             Dim iAuth As enAutorizzazioneElevata = clUtente.CurrentUser.GetAuthorizationFromAnotherUser(2765, clAuth, clUtente.CurrentUser.ToString)
             Select Case iAuth
                 Case enAutorizzazioneElevata.Autorizzato
-                    bll = True
+                    boAutorizzato = True
                 Case enAutorizzazioneElevata.NecessitaPassword
-                    bll = True
+                    boAutorizzato = True
                 Case enAutorizzazioneElevata.NonAutorizzato
-                    bll = False
+                    boAutorizzato = False
             End Select
         End If
 
-        If bll Then
+        If boAutorizzato Then
             If MdiChildren.Length > 0 Then
                 'una norma è aperta e può essere modificata,
                 'scelgo se procedere alla importazione e permettere la chiusura automatica
                 '  ATTENZIONE: ISTANZA ESISTENTE
                 If App.BaseApp.Current.EventMan.Generate(2703) Then
                     'chiede conferma sulla chiusura
-                    If App.BaseApp.Current.EventMan.Display = 1 Then
-                        For Each frm2 In MdiChildren
-                            frm2.Close()
+                    If App.BaseApp.Current.EventMan.Display = clEvent.MsgBoxResult.Ok Then
+                        For Each frmChild In MdiChildren
+                            frmChild.Close()
                         Next
                     End If
                 End If
@@ -469,51 +455,49 @@ Partial Public Class mdiMain
     End Sub
 
     Private Sub mnuFileImportCollection_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileImportCollection.Click
-        Dim bll As Boolean
-        Dim isBLL As Boolean
+        Dim boAutorizzato As Boolean
 
-        Dim frm2 As System.Windows.Forms.Form
+        Dim frmChild As System.Windows.Forms.Form
 
         ' Guarded by the same id, 12975, as the collection export, so one permission covers both
         ' directions.
         Dim clAuth As clAutorizzazioneUtente = clUtente.LibreriaAutorizzazioni(12975)
-        isBLL = clAuth Is Nothing
-        If Not isBLL Then
+        If clAuth IsNot Nothing Then
             Dim clUserAuth As clAutorizzazioneUtente = clUtente.CurrentUser.Autorizzazioni(12975)
             If Not clUserAuth Is Nothing Then
                 If clUserAuth.Valore = &HFF Then
-                    bll = True
+                    boAutorizzato = True
                 Else
                     If clUserAuth.Valore = 0 AndAlso clUtente.CurrentUser.UserGUID = BaseApp.Current.GlobalGUID("Admin") Then
-                        bll = True
+                        boAutorizzato = True
                     End If
                 End If
             End If
         Else
-            bll = True
+            boAutorizzato = True
         End If
-        If bll = False Then
+        If Not boAutorizzato Then
             Dim iAuth As enAutorizzazioneElevata = clUtente.CurrentUser.GetAuthorizationFromAnotherUser(12975, clAuth, clUtente.CurrentUser.ToString)
             Select Case iAuth
                 Case enAutorizzazioneElevata.Autorizzato
-                    bll = True
+                    boAutorizzato = True
                 Case enAutorizzazioneElevata.NecessitaPassword
-                    bll = True
+                    boAutorizzato = True
                 Case enAutorizzazioneElevata.NonAutorizzato
-                    bll = False
+                    boAutorizzato = False
             End Select
         End If
 
-        If bll Then
+        If boAutorizzato Then
             If MdiChildren.Length > 0 Then
                 'una norma è aperta e può essere modificata,
                 'scelgo se procedere alla importazione e permettere la chiusura automatica
                 '  ATTENZIONE: ISTANZA ESISTENTE
                 If App.BaseApp.Current.EventMan.Generate(2703) Then
                     'chiede conferma sulla chiusura
-                    If App.BaseApp.Current.EventMan.Display = 1 Then
-                        For Each frm2 In MdiChildren
-                            frm2.Close()
+                    If App.BaseApp.Current.EventMan.Display = clEvent.MsgBoxResult.Ok Then
+                        For Each frmChild In MdiChildren
+                            frmChild.Close()
                         Next
                     End If
                 End If
@@ -677,7 +661,7 @@ Partial Public Class mdiMain
 
 
         'Lista Temi da Config.Temi.xml dei temi disponibili
-        Dim m_oList As List(Of String) = CType(App.BaseApp.Current.ThemeMan.GetThemeList, List(Of String))
+        Dim lstTemi As List(Of String) = App.BaseApp.Current.ThemeMan.GetThemeList
 
         'Temi caricato dalle impostazioni REG dell'utente 
         sThemePref = clUtente.CurrentUser.Configurazione("CEM447.ThemeManager.Custom.Theme")
@@ -702,27 +686,27 @@ Partial Public Class mdiMain
                     ' An item without a Tag stands for the default theme. It is checked only when
                     ' neither a user preference nor a framework setting exists.
                     Dim sTag As String = If(.Tag Is Nothing, String.Empty, .Tag.ToString)
-                    Dim b As Boolean = False
+                    Dim boChecked As Boolean = False
                     If String.IsNullOrEmpty(sTag) Then
-                        b = String.IsNullOrEmpty(sThemePref)
+                        boChecked = String.IsNullOrEmpty(sThemePref)
                     Else
                         ' Removing a matched name keeps the loop below from adding a second item
                         ' for a theme that already has one.
-                        If m_oList.Contains(sTag) Then
-                            m_oList.Remove(sTag)
-                            b = (sThemePref = sTag)
+                        If lstTemi.Contains(sTag) Then
+                            lstTemi.Remove(sTag)
+                            boChecked = (sThemePref = sTag)
                         Else
                             ' This tag stays visible even when the theme list does not contain it.
                             ' Any other tagged item missing from the list is hidden, not removed.
                             If sTag = "Redmond2007" Then
                                 'lascialo
-                                b = (sThemePref = sTag)
+                                boChecked = (sThemePref = sTag)
                             Else
                                 .Visible = False
                             End If
                         End If
                     End If
-                    .Checked = b
+                    .Checked = boChecked
                 End With
             End If
         Next
@@ -732,7 +716,7 @@ Partial Public Class mdiMain
         ' are each inserted at index 0, so they appear in reverse order above the existing items.
         ' Names after it are appended at the end. Example: A, B, -, C gives B, A, existing items,
         ' C.
-        For Each sName As String In m_oList
+        For Each sName As String In lstTemi
             If sName = "-" Then
                 bInserisciSeparatore = False
             Else
