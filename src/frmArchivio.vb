@@ -360,7 +360,7 @@ Public Class frmArchivio
 
             Me.tree.GetChildren(Aga.Controls.Tree.TreePath.Empty)
             ' Only walk the loaded nodes when the row is already in the local dataset.
-            If ds.Tables.Contains(sOggetto) AndAlso ds.Tables(sOggetto).Rows.Find(gGUID) Is Nothing = False Then
+            If ds.Tables.Contains(sOggetto) AndAlso ds.Tables(sOggetto).Rows.Find(gGUID) IsNot Nothing Then
                 boFound = Me.FindNode(sOggetto, gGUID)
             End If
 

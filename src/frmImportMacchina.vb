@@ -389,7 +389,7 @@ Public Class frmImportMacchina
     ''' again later, a new one is created.
     ''' </summary>
     Private Sub frmImportMacchina_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
-        If dsDataSource Is Nothing = False Then
+        If dsDataSource IsNot Nothing Then
             dsDataSource.Dispose()
             dsDataSource = Nothing
         End If
