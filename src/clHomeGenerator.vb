@@ -1344,7 +1344,7 @@ Public Class clHomeGenerator
 
                 'Change Page Buttons
                 sb.AppendFormat(String.Concat("<p><a href=""{0}"">", BaseApp.GetString("Ultime"), " 10</a> - "), CreateURL(iPagina, "10"))
-                sb.AppendFormat(String.Concat("<a href=""{0}"">", BaseApp.GetString("Ultime"), " 20</a> - "), CreateURL(iPagina, "20"))
+                sb.AppendFormat(String.Concat("<a href=""{0}"">", BaseApp.GetString("Ultime"), " 20</a> - "), CreateURL(iPagina, RESULTS_PER_PAGE))
                 sb.AppendFormat(String.Concat("<a href=""{0}"">", BaseApp.GetString("Tutte"), "</a></p>"), CreateURL(iPagina, "0"))
 
                 qObj = factory.Create("Macchina")
@@ -1417,7 +1417,7 @@ Public Class clHomeGenerator
 
                 'Change Page Buttons
                 sb.AppendFormat(String.Concat("<p><a href=""{0}"">", BaseApp.GetString("Prime"), " 10</a> - "), CreateURL(iPagina, "10"))
-                sb.AppendFormat(String.Concat("<a href=""{0}"">", BaseApp.GetString("Prime"), " 20</a> - "), CreateURL(iPagina, "20"))
+                sb.AppendFormat(String.Concat("<a href=""{0}"">", BaseApp.GetString("Prime"), " 20</a> - "), CreateURL(iPagina, RESULTS_PER_PAGE))
                 sb.AppendFormat(String.Concat("<a href=""{0}"">", BaseApp.GetString("Tutte"), "</a></p>"), CreateURL(iPagina, "0"))
 
                 qObj = factory.Create("Macchina")

@@ -1132,7 +1132,7 @@ Public Class clHomeGeneratorClassic
                 End If
 
                 sb.AppendFormat("<p><a href=""{0}"">Ultime 10</a> - ", CreateURL(iPagina, "10"))
-                sb.AppendFormat("<a href=""{0}"">Ultime 20</a> - ", CreateURL(iPagina, "20"))
+                sb.AppendFormat("<a href=""{0}"">Ultime 20</a> - ", CreateURL(iPagina, RESULTS_PER_PAGE))
                 sb.AppendFormat("<a href=""{0}"">Tutte</a></p>", CreateURL(iPagina, "0"))
 
                 Dim oData As IDataObject(Of DataSet)
@@ -1187,7 +1187,7 @@ Public Class clHomeGeneratorClassic
                 End If
 
                 sb.AppendFormat("<p><a href=""{0}"">Prime 10</a> - ", CreateURL(iPagina, "10"))
-                sb.AppendFormat("<a href=""{0}"">Prime 20</a> - ", CreateURL(iPagina, "20"))
+                sb.AppendFormat("<a href=""{0}"">Prime 20</a> - ", CreateURL(iPagina, RESULTS_PER_PAGE))
                 sb.AppendFormat("<a href=""{0}"">Tutte</a></p>", CreateURL(iPagina, "0"))
 
                 Dim oData As IDataObject(Of DataSet)
